@@ -1,0 +1,40 @@
+Public Module SupExtArc
+
+    ''' <summary>
+    ''' A half circle (TotalAngle = π) gives a bulge of 1 and a quarter circle about 0.414. A
+    ''' positive bulge marks a counterclockwise segment.
+    ''' </summary>
+    Public Function Bulge(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As Double
+        '-- tangent of a quarter of the included angle in radians
+        Return System.Math.Tan(ArcObj.TotalAngle * 0.25)
+    End Function
+
+    Public Function Clockwise(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As Boolean
+        Dim PointList = New List(Of Autodesk.AutoCAD.Geometry.Point3d)(
+            {ArcObj.StartPoint, ArcObj.EndPoint, ArcObj.Center})
+        Return PointList.Clockwise
+    End Function
+
+    Public Function MidPoint(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As Autodesk.AutoCAD.Geometry.Point3d
+        '-- get equivalent point along the parameter representation
+        Return ArcObj.GetPointAtParameter((ArcObj.StartParam + ArcObj.EndParam) * 0.5)
+    End Function
+
+    Public Function ToPolyline(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As _
+        Autodesk.AutoCAD.DatabaseServices.Polyline
+
+        Dim OutObj = New Autodesk.AutoCAD.DatabaseServices.Polyline
+        OutObj.SetPropertiesFrom(ArcObj)
+
+        '-- extract bulge from arc
+        Dim BulgeVal = Bulge(ArcObj)
+        '-- new add both ends nodes into polyline
+        OutObj.AddVertexAt(0, ArcObj.StartPoint.To2D, BulgeVal, 0, 0)
+        ' The bulge sits on the first vertex because it shapes the segment to the next vertex. The
+        ' last vertex starts no segment, so its bulge is 0.
+        OutObj.AddVertexAt(1, ArcObj.EndPoint.To2D, 0, 0, 0)
+
+        Return OutObj
+    End Function
+
+End Module
