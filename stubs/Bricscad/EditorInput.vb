@@ -1,0 +1,844 @@
+' Stand-in for the BricsCAD .NET API (Bricscad.EditorInput: Editor, prompts, selection), written for
+' the TaltaZa project from its callers. It is not BricsCAD's code: every prompt reads the next line of
+' the host's script (see Bricscad.StandIn.Host for the input syntax).
+
+Imports System.Globalization
+Imports Bricscad.ApplicationServices
+Imports Bricscad.StandIn
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Teigha.Runtime
+
+Namespace Teigha.DatabaseServices
+
+    ''' <summary>A path to a (sub)entity; the stand-in only has top-level entities.</summary>
+    Public Structure FullSubentityPath
+
+        Private ReadOnly IdnLst As ObjectId()
+
+        Friend Sub New(IdnLst As ObjectId())
+            Me.IdnLst = IdnLst
+        End Sub
+
+        Public Function GetObjectIds() As ObjectId()
+            Return If(IdnLst, New ObjectId() {})
+        End Function
+    End Structure
+
+End Namespace
+
+Namespace Bricscad.EditorInput
+
+    Public Enum PromptStatus
+        None = 5000
+        Modeless = 5027
+        Other = 5028
+        OK = 5100
+        Keyword = -5005
+        Cancel = -5002
+        [Error] = -5001
+    End Enum
+
+    ''' <summary>Keywords of a prompt; input matches a keyword by name or by a unique beginning.</summary>
+    Public Class KeywordCollection
+        Implements IEnumerable(Of String)
+
+        Private ReadOnly KeyLst As New List(Of String)
+
+        Public Sub Add(globalName As String)
+            KeyLst.Add(globalName)
+        End Sub
+
+        Public Sub Add(globalName As String, localName As String)
+            KeyLst.Add(globalName)
+        End Sub
+
+        Public Sub Add(globalName As String, localName As String, displayName As String)
+            KeyLst.Add(globalName)
+        End Sub
+
+        Public Sub Clear()
+            KeyLst.Clear()
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return KeyLst.Count
+            End Get
+        End Property
+
+        ''' <summary>The keyword Enter gives.</summary>
+        Public Property [Default] As String = ""
+
+        ''' <summary>The keyword an input names, or Nothing.</summary>
+        Friend Function Match(InpTxt As String) As String
+            Dim TrmTxt As String = InpTxt.Trim.TrimStart("_"c)
+            If TrmTxt = "" Then Return Nothing
+            Dim ExaKey As String = KeyLst.FirstOrDefault(Function(K) String.Equals(K, TrmTxt, StringComparison.OrdinalIgnoreCase))
+            If ExaKey IsNot Nothing Then Return ExaKey
+            Dim PfxLst As List(Of String) = KeyLst.Where(Function(K) K.StartsWith(TrmTxt, StringComparison.OrdinalIgnoreCase)).ToList()
+            If PfxLst.Count = 1 Then Return PfxLst(0)
+            Return Nothing
+        End Function
+
+        Friend Function Display() As String
+            If KeyLst.Count = 0 Then Return ""
+            Return " [" & String.Join("/", KeyLst) & "]"
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator(Of String) Implements IEnumerable(Of String).GetEnumerator
+            Return KeyLst.GetEnumerator()
+        End Function
+
+        Private Function GetEnumeratorOld() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return KeyLst.GetEnumerator()
+        End Function
+    End Class
+
+    Public MustInherit Class PromptOptions
+
+        Protected Sub New(message As String)
+            Me.Message = message
+        End Sub
+
+        Public Property Message As String
+        Public ReadOnly Property Keywords As New KeywordCollection
+        Public Property AllowNone As Boolean
+        Public Property AppendKeywordsToMessage As Boolean = True
+
+        Friend Function PromptText() As String
+            Dim MsgTxt As String = If(Message, "")
+            If AppendKeywordsToMessage AndAlso Keywords.Count > 0 AndAlso Not MsgTxt.Contains("[") Then
+                Dim TrlTxt As String = ""
+                MsgTxt = MsgTxt.TrimEnd()
+                If MsgTxt.EndsWith(":") Then MsgTxt = MsgTxt.Substring(0, MsgTxt.Length - 1) : TrlTxt = ":"
+                MsgTxt &= Keywords.Display() & TrlTxt & " "
+            End If
+            Return MsgTxt
+        End Function
+    End Class
+
+    Public MustInherit Class PromptEditorOptions
+        Inherits PromptOptions
+
+        Protected Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+    End Class
+
+    Public Class PromptCornerOptions
+        Inherits PromptEditorOptions
+
+        Public Sub New(message As String, basePoint As Point3d)
+            MyBase.New(message)
+            Me.BasePoint = basePoint
+            UseBasePoint = True
+        End Sub
+
+        Protected Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property BasePoint As Point3d
+        Public Property UseBasePoint As Boolean
+        Public Property UseDashedLine As Boolean
+    End Class
+
+    Public Class PromptPointOptions
+        Inherits PromptCornerOptions
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property AllowArbitraryInput As Boolean
+    End Class
+
+    Public Class PromptEntityOptions
+        Inherits PromptEditorOptions
+
+        Friend ReadOnly ClsLst As New List(Of KeyValuePair(Of Type, Boolean))
+        Friend RejMsg As String = "Invalid entity type."
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property AllowObjectOnLockedLayer As Boolean
+
+        Public Sub AddAllowedClass(type As Type, exactMatch As Boolean)
+            ClsLst.Add(New KeyValuePair(Of Type, Boolean)(type, exactMatch))
+        End Sub
+
+        Public Sub RemoveAllowedClass(type As Type)
+            ClsLst.RemoveAll(Function(K) K.Key Is type)
+        End Sub
+
+        Public Sub SetRejectMessage(message As String)
+            RejMsg = message
+        End Sub
+
+        Friend Function Allows(EntTyp As Type) As Boolean
+            If ClsLst.Count = 0 Then Return True
+            Return ClsLst.Any(Function(K) If(K.Value, EntTyp Is K.Key, K.Key.IsAssignableFrom(EntTyp)))
+        End Function
+    End Class
+
+    Public MustInherit Class PromptNumericalOptions
+        Inherits PromptEditorOptions
+
+        Protected Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property AllowZero As Boolean = True
+        Public Property AllowNegative As Boolean = True
+        Public Property AllowArbitraryInput As Boolean
+        Public Property UseDefaultValue As Boolean
+    End Class
+
+    Public Class PromptDoubleOptions
+        Inherits PromptNumericalOptions
+
+        Private DefVal As Double
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        ''' <summary>Setting a default also makes Enter return it.</summary>
+        Public Property DefaultValue As Double
+            Get
+                Return DefVal
+            End Get
+            Set(value As Double)
+                DefVal = value
+                UseDefaultValue = True
+            End Set
+        End Property
+    End Class
+
+    Public Class PromptDistanceOptions
+        Inherits PromptDoubleOptions
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property BasePoint As Point3d
+        Public Property UseBasePoint As Boolean
+        Public Property Only2d As Boolean
+    End Class
+
+    Public Class PromptIntegerOptions
+        Inherits PromptNumericalOptions
+
+        Private DefVal As Integer
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property DefaultValue As Integer
+            Get
+                Return DefVal
+            End Get
+            Set(value As Integer)
+                DefVal = value
+                UseDefaultValue = True
+            End Set
+        End Property
+
+        Public Property LowerLimit As Integer = Integer.MinValue
+        Public Property UpperLimit As Integer = Integer.MaxValue
+    End Class
+
+    Public Class PromptStringOptions
+        Inherits PromptEditorOptions
+
+        Private DefVal As String = ""
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property AllowSpaces As Boolean
+
+        Public Property DefaultValue As String
+            Get
+                Return DefVal
+            End Get
+            Set(value As String)
+                DefVal = value
+                UseDefaultValue = True
+            End Set
+        End Property
+
+        Public Property UseDefaultValue As Boolean
+    End Class
+
+    Public Class PromptKeywordOptions
+        Inherits PromptEditorOptions
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property AllowArbitraryInput As Boolean
+    End Class
+
+    ''' <summary>Status and text of an answer.</summary>
+    Public Class PromptResult
+
+        Friend Sub New(status As PromptStatus, stringResult As String)
+            Me.Status = status
+            Me.StringResult = stringResult
+        End Sub
+
+        Public ReadOnly Property Status As PromptStatus
+        Public ReadOnly Property StringResult As String
+
+        Public Overrides Function ToString() As String
+            Return "(" & Status.ToString & "," & StringResult & ")"
+        End Function
+    End Class
+
+    Public Class PromptPointResult
+        Inherits PromptResult
+
+        Friend Sub New(status As PromptStatus, stringResult As String, value As Point3d)
+            MyBase.New(status, stringResult)
+            Me.Value = value
+        End Sub
+
+        Public ReadOnly Property Value As Point3d
+    End Class
+
+    Public Class PromptDoubleResult
+        Inherits PromptResult
+
+        Friend Sub New(status As PromptStatus, stringResult As String, value As Double)
+            MyBase.New(status, stringResult)
+            Me.Value = value
+        End Sub
+
+        Public ReadOnly Property Value As Double
+    End Class
+
+    Public Class PromptIntegerResult
+        Inherits PromptResult
+
+        Friend Sub New(status As PromptStatus, stringResult As String, value As Integer)
+            MyBase.New(status, stringResult)
+            Me.Value = value
+        End Sub
+
+        Public ReadOnly Property Value As Integer
+    End Class
+
+    Public Class PromptEntityResult
+        Inherits PromptResult
+
+        Friend Sub New(status As PromptStatus, stringResult As String, objectId As ObjectId, pickedPoint As Point3d)
+            MyBase.New(status, stringResult)
+            Me.ObjectId = objectId
+            Me.PickedPoint = pickedPoint
+        End Sub
+
+        Public ReadOnly Property ObjectId As ObjectId
+        Public ReadOnly Property PickedPoint As Point3d
+    End Class
+
+    Public Class PromptSelectionResult
+
+        Friend Sub New(status As PromptStatus, value As SelectionSet)
+            Me.Status = status
+            Me.Value = value
+        End Sub
+
+        Public ReadOnly Property Status As PromptStatus
+        ''' <summary>The selection, or Nothing when nothing was selected.</summary>
+        Public ReadOnly Property Value As SelectionSet
+    End Class
+
+    Public Class SelectedObject
+
+        Friend Sub New(objectId As ObjectId)
+            Me.ObjectId = objectId
+        End Sub
+
+        Public ReadOnly Property ObjectId As ObjectId
+    End Class
+
+    ''' <summary>A set of selected entities (For Each gives SelectedObject).</summary>
+    Public Class SelectionSet
+        Implements IEnumerable(Of SelectedObject)
+
+        Private ReadOnly IdnLst As List(Of ObjectId)
+
+        Friend Sub New(IdnLst As List(Of ObjectId))
+            Me.IdnLst = IdnLst
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return IdnLst.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Integer) As SelectedObject
+            Get
+                Return New SelectedObject(IdnLst(index))
+            End Get
+        End Property
+
+        Public Function GetObjectIds() As ObjectId()
+            Return IdnLst.ToArray()
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator(Of SelectedObject) Implements IEnumerable(Of SelectedObject).GetEnumerator
+            Return IdnLst.Select(Function(I) New SelectedObject(I)).GetEnumerator()
+        End Function
+
+        Private Function GetEnumeratorOld() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>A filter of group codes: 0 type names, 2 block name, 8 layer, 6 linetype, 62 colour,
+    ''' 410 layout, 1001 application with XData; -4 "&lt;OR" ... "OR&gt;", "&lt;AND", "&lt;NOT" group them.
+    ''' Names take wildcards (* ? # @ . [..] ~ and comma lists).</summary>
+    Public NotInheritable Class SelectionFilter
+
+        Private ReadOnly FltVal As TypedValue()
+
+        Public Sub New(value As TypedValue())
+            FltVal = If(value, New TypedValue() {})
+        End Sub
+
+        Public Function GetFilter() As TypedValue()
+            Return FltVal
+        End Function
+
+        Friend Function Matches(EntVal As Entity) As Boolean
+            Dim PosIdx As Integer = 0
+            Return EvalList(EntVal, PosIdx, "AND", Nothing)
+        End Function
+
+        ''' <summary>Evaluates items up to the closing operator EndOpr (or the end).</summary>
+        Private Function EvalList(EntVal As Entity, ByRef PosIdx As Integer, Mode As String, EndOpr As String) As Boolean
+            Dim ResLst As New List(Of Boolean)
+            Do While PosIdx < FltVal.Length
+                Dim CurVal As TypedValue = FltVal(PosIdx)
+                PosIdx += 1
+                If CurVal.TypeCode = -4 Then
+                    Dim OprTxt As String = CStr(CurVal.Value).Trim.ToUpperInvariant
+                    If OprTxt.StartsWith("<") Then
+                        Dim SubMod As String = OprTxt.Substring(1)
+                        ResLst.Add(EvalList(EntVal, PosIdx, SubMod, SubMod & ">"))
+                    ElseIf EndOpr IsNot Nothing AndAlso OprTxt = EndOpr Then
+                        Exit Do
+                    End If
+                Else
+                    ResLst.Add(EvalItem(EntVal, CurVal))
+                End If
+            Loop
+            Select Case Mode
+                Case "OR" : Return ResLst.Any(Function(R) R)
+                Case "NOT" : Return Not ResLst.All(Function(R) R)
+                Case "XOR" : Return ResLst.Where(Function(R) R).Count() = 1
+                Case Else : Return ResLst.All(Function(R) R)
+            End Select
+        End Function
+
+        Private Shared Function EvalItem(EntVal As Entity, CurVal As TypedValue) As Boolean
+            Dim PatTxt As String = Convert.ToString(CurVal.Value, CultureInfo.InvariantCulture)
+            Select Case CurVal.TypeCode
+                Case 0 : Return WildMatch(RXClass.OfType(EntVal.GetType).DxfName, PatTxt)
+                Case 2
+                    Dim BlkRef As BlockReference = TryCast(EntVal, BlockReference)
+                    Return BlkRef IsNot Nothing AndAlso WildMatch(BlkRef.Name, PatTxt)
+                Case 8 : Return WildMatch(EntVal.Layer, PatTxt)
+                Case 6 : Return WildMatch(EntVal.Linetype, PatTxt)
+                Case 62 : Return EntVal.ColorIndex = CInt(CurVal.Value)
+                Case 410
+                    Dim LayNam As String = If(EntVal.OwnerId = EntVal.Dbs.CurrentSpaceId, "Model", "Layout1")
+                    Return WildMatch(LayNam, PatTxt)
+                Case 1001
+                    Return EntVal.XdaLst.Any(Function(X) X.TypeCode = 1001 AndAlso WildMatch(CStr(X.Value), PatTxt))
+                Case 1000
+                    Return EntVal.XdaLst.Any(Function(X) X.TypeCode = 1000 AndAlso WildMatch(CStr(X.Value), PatTxt))
+                Case Else
+                    Return True
+            End Select
+        End Function
+
+        ''' <summary>Wildcard match as CAD names use it (case-insensitive).</summary>
+        Friend Shared Function WildMatch(NamTxt As String, PatTxt As String) As Boolean
+            For Each PatOne As String In PatTxt.Split(","c)
+                Dim NegFlg As Boolean = PatOne.StartsWith("~")
+                If NegFlg Then PatOne = PatOne.Substring(1)
+                Dim RgxTxt As New Text.StringBuilder("^")
+                Dim Idx As Integer = 0
+                Do While Idx < PatOne.Length
+                    Dim ChrVal As Char = PatOne(Idx)
+                    Select Case ChrVal
+                        Case "*"c : RgxTxt.Append(".*")
+                        Case "?"c : RgxTxt.Append(".")
+                        Case "#"c : RgxTxt.Append("[0-9]")
+                        Case "@"c : RgxTxt.Append("[A-Za-z]")
+                        Case "."c : RgxTxt.Append("[^A-Za-z0-9]")
+                        Case "["c
+                            Dim EndIdx As Integer = PatOne.IndexOf("]"c, Idx + 1)
+                            If EndIdx < 0 Then RgxTxt.Append("\[") Else RgxTxt.Append("[" & PatOne.Substring(Idx + 1, EndIdx - Idx - 1).Replace("~", "^") & "]") : Idx = EndIdx
+                        Case "`"c
+                            If Idx + 1 < PatOne.Length Then Idx += 1 : RgxTxt.Append(Text.RegularExpressions.Regex.Escape(PatOne(Idx).ToString))
+                        Case Else : RgxTxt.Append(Text.RegularExpressions.Regex.Escape(ChrVal.ToString))
+                    End Select
+                    Idx += 1
+                Loop
+                RgxTxt.Append("$")
+                Dim IsHit As Boolean = Text.RegularExpressions.Regex.IsMatch(If(NamTxt, ""), RgxTxt.ToString, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                If IsHit Xor NegFlg Then Return True
+            Next
+            Return False
+        End Function
+    End Class
+
+    ''' <summary>What the cursor is over when the point monitor runs.</summary>
+    Public Class InputPointContext
+
+        Private ReadOnly PthLst As FullSubentityPath()
+
+        Friend Sub New(RawPnt As Point3d, PthLst As FullSubentityPath())
+            RawPoint = RawPnt
+            ComputedPoint = RawPnt
+            Me.PthLst = PthLst
+        End Sub
+
+        Public ReadOnly Property RawPoint As Point3d
+        Public ReadOnly Property ComputedPoint As Point3d
+
+        Public Function GetPickedEntities() As FullSubentityPath()
+            Return PthLst
+        End Function
+    End Class
+
+    Public Class PointMonitorEventArgs
+        Inherits EventArgs
+
+        Friend ReadOnly TipLst As New List(Of String)
+
+        Friend Sub New(Context As InputPointContext)
+            Me.Context = Context
+        End Sub
+
+        Public ReadOnly Property Context As InputPointContext
+
+        ''' <summary>The tooltip is printed after the point.</summary>
+        Public Sub AppendToolTipText(value As String)
+            TipLst.Add(value)
+        End Sub
+    End Class
+
+    Public Delegate Sub PointMonitorEventHandler(sender As Object, e As PointMonitorEventArgs)
+
+    ''' <summary>The command line of a document: messages and prompts answered by the script.</summary>
+    Public NotInheritable Class Editor
+
+        Private ReadOnly EdtDoc As Document
+
+        Friend Sub New(EdtDoc As Document)
+            Me.EdtDoc = EdtDoc
+        End Sub
+
+        Public ReadOnly Property Document As Document
+            Get
+                Return EdtDoc
+            End Get
+        End Property
+
+        Public Event PointMonitor As PointMonitorEventHandler
+
+        Public Property CurrentUserCoordinateSystem As Matrix3d = Matrix3d.Identity
+
+        ''' <summary>The stand-in has no viewports.</summary>
+        Public ReadOnly Property ActiveViewportId As ObjectId
+            Get
+                Return ObjectId.Null
+            End Get
+        End Property
+
+        ''' <summary>A view around the drawing's extents.</summary>
+        Public Function GetCurrentView() As ViewTableRecord
+            Dim ExtVal As New Extents3d
+            For Each EntVal As Entity In EdtDoc.Database.ModelEntities()
+                ExtVal.AddExtents(EntVal.ComputeExtents())
+            Next
+            Dim VueRec As New ViewTableRecord
+            If Not ExtVal.IsEmpty Then
+                VueRec.CenterPoint = New Point2d((ExtVal.MinPoint.X + ExtVal.MaxPoint.X) / 2, (ExtVal.MinPoint.Y + ExtVal.MaxPoint.Y) / 2)
+                VueRec.Width = Math.Max(1, ExtVal.MaxPoint.X - ExtVal.MinPoint.X)
+                VueRec.Height = Math.Max(1, ExtVal.MaxPoint.Y - ExtVal.MinPoint.Y)
+            End If
+            Return VueRec
+        End Function
+
+        Public Sub WriteMessage(message As String)
+            Host.Print(message)
+        End Sub
+
+        Public Sub WriteMessage(message As String, ParamArray parameter As Object())
+            Host.Print(String.Format(CultureInfo.InvariantCulture, message, parameter))
+        End Sub
+
+        Public Sub Regen()
+        End Sub
+
+        Public Sub UpdateScreen()
+        End Sub
+
+        ''' <summary>Runs a native command at once with the given inputs (strings, numbers, points, ids, selections).</summary>
+        Public Sub Command(ParamArray parameter As Object())
+            Host.RunNow(parameter)
+        End Sub
+
+        ' ------------------------------------------------------------------ points
+
+        Public Function GetPoint(message As String) As PromptPointResult
+            Return GetPoint(New PromptPointOptions(message))
+        End Function
+
+        Public Function GetPoint(options As PromptPointOptions) As PromptPointResult
+            Do
+                Dim InpTxt As String = Host.ReadAnswer(options.PromptText())
+                If InpTxt Is Nothing Then Return New PromptPointResult(PromptStatus.Cancel, "", Point3d.Origin)
+                If InpTxt.Trim = "" Then Return New PromptPointResult(PromptStatus.None, "", Point3d.Origin)
+                Dim PntVal As Point3d
+                If Host.TryPoint(InpTxt, PntVal) Then
+                    Host.LastPoint = PntVal
+                    RaisePointMonitor(PntVal)
+                    Return New PromptPointResult(PromptStatus.OK, "", PntVal)
+                End If
+                Dim KeyTxt As String = options.Keywords.Match(InpTxt)
+                If KeyTxt IsNot Nothing Then Return New PromptPointResult(PromptStatus.Keyword, KeyTxt, Point3d.Origin)
+                If options.AllowArbitraryInput Then Return New PromptPointResult(PromptStatus.Keyword, InpTxt.Trim, Point3d.Origin)
+                Host.PrintLine("Point or option keyword required.")
+            Loop
+        End Function
+
+        Private Sub RaisePointMonitor(PntVal As Point3d)
+            Dim PthLst As FullSubentityPath() = Host.EntitiesNear(EdtDoc.Database, PntVal).Select(Function(I) New FullSubentityPath(New ObjectId() {I})).ToArray()
+            Dim EvtArg As New PointMonitorEventArgs(New InputPointContext(PntVal, PthLst))
+            Try
+                RaiseEvent PointMonitor(Me, EvtArg)
+            Catch ExcVal As System.Exception
+                Host.PrintLine("PointMonitor: " & ExcVal.Message)
+            End Try
+            For Each TipTxt As String In EvtArg.TipLst
+                Host.PrintLine("[" & TipTxt & "]")
+            Next
+        End Sub
+
+        ' ------------------------------------------------------------------ numbers, strings, keywords
+
+        Public Function GetDouble(message As String) As PromptDoubleResult
+            Return GetDouble(New PromptDoubleOptions(message))
+        End Function
+
+        Public Function GetDouble(options As PromptDoubleOptions) As PromptDoubleResult
+            Return ReadNumber(options, options.DefaultValue, "Requires numeric value.")
+        End Function
+
+        Public Function GetDistance(message As String) As PromptDoubleResult
+            Return GetDistance(New PromptDistanceOptions(message))
+        End Function
+
+        ''' <summary>A number, or a point whose distance from the base point is taken.</summary>
+        Public Function GetDistance(options As PromptDistanceOptions) As PromptDoubleResult
+            Return ReadNumber(options, options.DefaultValue, "Requires numeric distance or second point.", If(options.UseBasePoint, CType(options.BasePoint, Point3d?), Nothing))
+        End Function
+
+        Private Function ReadNumber(Opt As PromptNumericalOptions, DefVal As Double, ErrTxt As String, Optional BasPnt As Point3d? = Nothing) As PromptDoubleResult
+            Do
+                Dim InpTxt As String = Host.ReadAnswer(Opt.PromptText())
+                If InpTxt Is Nothing Then Return New PromptDoubleResult(PromptStatus.Cancel, "", 0)
+                If InpTxt.Trim = "" Then
+                    If Opt.UseDefaultValue Then Return New PromptDoubleResult(PromptStatus.OK, "", DefVal)
+                    Return New PromptDoubleResult(PromptStatus.None, "", 0)
+                End If
+                Dim NumVal As Double
+                Dim PntVal As Point3d
+                Dim GotNum As Boolean = Double.TryParse(InpTxt.Trim, NumberStyles.Float, CultureInfo.InvariantCulture, NumVal)
+                If Not GotNum AndAlso BasPnt.HasValue AndAlso Host.TryPoint(InpTxt, PntVal) Then NumVal = BasPnt.Value.DistanceTo(PntVal) : GotNum = True
+                If GotNum Then
+                    If Not Opt.AllowZero AndAlso NumVal = 0 Then
+                        Host.PrintLine("Value must be nonzero.")
+                    ElseIf Not Opt.AllowNegative AndAlso NumVal < 0 Then
+                        Host.PrintLine("Value must be positive.")
+                    Else
+                        Return New PromptDoubleResult(PromptStatus.OK, "", NumVal)
+                    End If
+                Else
+                    Dim KeyTxt As String = Opt.Keywords.Match(InpTxt)
+                    If KeyTxt IsNot Nothing Then Return New PromptDoubleResult(PromptStatus.Keyword, KeyTxt, 0)
+                    If Opt.AllowArbitraryInput Then Return New PromptDoubleResult(PromptStatus.Keyword, InpTxt.Trim, 0)
+                    Host.PrintLine(ErrTxt)
+                End If
+            Loop
+        End Function
+
+        Public Function GetInteger(message As String) As PromptIntegerResult
+            Return GetInteger(New PromptIntegerOptions(message))
+        End Function
+
+        Public Function GetInteger(options As PromptIntegerOptions) As PromptIntegerResult
+            Do
+                Dim InpTxt As String = Host.ReadAnswer(options.PromptText())
+                If InpTxt Is Nothing Then Return New PromptIntegerResult(PromptStatus.Cancel, "", 0)
+                If InpTxt.Trim = "" Then
+                    If options.UseDefaultValue Then Return New PromptIntegerResult(PromptStatus.OK, "", options.DefaultValue)
+                    Return New PromptIntegerResult(PromptStatus.None, "", 0)
+                End If
+                Dim NumVal As Integer
+                If Integer.TryParse(InpTxt.Trim, NumberStyles.Integer, CultureInfo.InvariantCulture, NumVal) Then
+                    If Not options.AllowZero AndAlso NumVal = 0 Then
+                        Host.PrintLine("Value must be nonzero.")
+                    ElseIf Not options.AllowNegative AndAlso NumVal < 0 Then
+                        Host.PrintLine("Value must be positive.")
+                    ElseIf NumVal < options.LowerLimit OrElse NumVal > options.UpperLimit Then
+                        Host.PrintLine("Value out of range.")
+                    Else
+                        Return New PromptIntegerResult(PromptStatus.OK, "", NumVal)
+                    End If
+                Else
+                    Dim KeyTxt As String = options.Keywords.Match(InpTxt)
+                    If KeyTxt IsNot Nothing Then Return New PromptIntegerResult(PromptStatus.Keyword, KeyTxt, 0)
+                    Host.PrintLine("Requires an integer value.")
+                End If
+            Loop
+        End Function
+
+        Public Function GetString(message As String) As PromptResult
+            Return GetString(New PromptStringOptions(message))
+        End Function
+
+        Public Function GetString(options As PromptStringOptions) As PromptResult
+            Dim InpTxt As String = Host.ReadAnswer(options.PromptText())
+            If InpTxt Is Nothing Then Return New PromptResult(PromptStatus.Cancel, "")
+            If InpTxt = "" AndAlso options.UseDefaultValue Then Return New PromptResult(PromptStatus.OK, options.DefaultValue)
+            If Not options.AllowSpaces AndAlso InpTxt.Contains(" ") Then InpTxt = InpTxt.Split(" "c)(0)
+            Return New PromptResult(PromptStatus.OK, InpTxt)
+        End Function
+
+        Public Function GetKeywords(message As String, ParamArray globalKeywords As String()) As PromptResult
+            Dim KeyOpt As New PromptKeywordOptions(message)
+            For Each KeyTxt As String In globalKeywords
+                KeyOpt.Keywords.Add(KeyTxt)
+            Next
+            Return GetKeywords(KeyOpt)
+        End Function
+
+        Public Function GetKeywords(options As PromptKeywordOptions) As PromptResult
+            Do
+                Dim MsgTxt As String = options.PromptText()
+                If options.Keywords.Default <> "" Then MsgTxt = MsgTxt.TrimEnd().TrimEnd(":"c) & " <" & options.Keywords.Default & ">: "
+                Dim InpTxt As String = Host.ReadAnswer(MsgTxt)
+                If InpTxt Is Nothing Then Return New PromptResult(PromptStatus.Cancel, "")
+                If InpTxt.Trim = "" Then
+                    If options.Keywords.Default <> "" Then Return New PromptResult(PromptStatus.OK, options.Keywords.Default)
+                    If options.AllowNone Then Return New PromptResult(PromptStatus.None, "")
+                    Host.PrintLine("Invalid option keyword.")
+                    Continue Do
+                End If
+                Dim KeyTxt As String = options.Keywords.Match(InpTxt)
+                If KeyTxt IsNot Nothing Then Return New PromptResult(PromptStatus.OK, KeyTxt)
+                If options.AllowArbitraryInput Then Return New PromptResult(PromptStatus.OK, InpTxt.Trim)
+                Host.PrintLine("Invalid option keyword.")
+            Loop
+        End Function
+
+        ' ------------------------------------------------------------------ entities and selection
+
+        Public Function GetEntity(message As String) As PromptEntityResult
+            Return GetEntity(New PromptEntityOptions(message))
+        End Function
+
+        ''' <summary>"#HANDLE" or a point (the nearest entity there).</summary>
+        Public Function GetEntity(options As PromptEntityOptions) As PromptEntityResult
+            Do
+                Dim InpTxt As String = Host.ReadAnswer(options.PromptText())
+                If InpTxt Is Nothing Then Return New PromptEntityResult(PromptStatus.Cancel, "", ObjectId.Null, Point3d.Origin)
+                If InpTxt.Trim = "" Then Return New PromptEntityResult(PromptStatus.None, "", ObjectId.Null, Point3d.Origin)
+                Dim KeyTxt As String = options.Keywords.Match(InpTxt)
+                If KeyTxt IsNot Nothing AndAlso Not InpTxt.Trim.StartsWith("#") Then Return New PromptEntityResult(PromptStatus.Keyword, KeyTxt, ObjectId.Null, Point3d.Origin)
+                Dim PikPnt As Point3d
+                Dim EntIdn As ObjectId = Host.PickEntity(EdtDoc.Database, InpTxt, PikPnt)
+                If EntIdn.IsNull Then
+                    Host.PrintLine("Nothing selected.")
+                    Continue Do
+                End If
+                If Not options.Allows(EdtDoc.Database.ObjTbl(EntIdn.Hnd).GetType) Then
+                    Host.PrintLine(options.RejMsg)
+                    Continue Do
+                End If
+                Return New PromptEntityResult(PromptStatus.OK, "", EntIdn, PikPnt)
+            Loop
+        End Function
+
+        Public Function GetSelection() As PromptSelectionResult
+            Return GetSelection(New SelectionFilter(Nothing))
+        End Function
+
+        ''' <summary>Reads selection lines (ALL, L, #H ..., W p1 p2, C p1 p2, a point) until an empty line.</summary>
+        Public Function GetSelection(filter As SelectionFilter) As PromptSelectionResult
+            Dim SelLst As New List(Of ObjectId)
+            Do
+                Dim InpTxt As String = Host.ReadAnswer("Select entities: ")
+                If InpTxt Is Nothing OrElse InpTxt.Trim.ToUpperInvariant = "*CANCEL*" Then Return New PromptSelectionResult(PromptStatus.Cancel, Nothing)
+                If InpTxt.Trim = "" Then Exit Do
+                Dim AddLst As List(Of ObjectId) = Host.SelectByInput(EdtDoc.Database, InpTxt)
+                If AddLst Is Nothing Then
+                    Host.PrintLine("Invalid selection.")
+                    Continue Do
+                End If
+                Dim NewCnt As Integer = 0
+                For Each EntIdn As ObjectId In AddLst
+                    If Not SelLst.Contains(EntIdn) AndAlso (filter Is Nothing OrElse filter.Matches(CType(EdtDoc.Database.ObjTbl(EntIdn.Hnd), Entity))) Then
+                        SelLst.Add(EntIdn)
+                        NewCnt += 1
+                    End If
+                Next
+                Host.PrintLine(NewCnt & " found, " & SelLst.Count & " total")
+            Loop
+            Return MakeResult(SelLst)
+        End Function
+
+        Public Function SelectAll() As PromptSelectionResult
+            Return SelectAll(Nothing)
+        End Function
+
+        Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult
+            Return MakeResult(Host.FilterIds(EdtDoc.Database, Host.AllSpaceEntities(EdtDoc.Database), filter))
+        End Function
+
+        Public Function SelectCrossingWindow(pt1 As Point3d, pt2 As Point3d) As PromptSelectionResult
+            Return SelectCrossingWindow(pt1, pt2, Nothing)
+        End Function
+
+        Public Function SelectCrossingWindow(pt1 As Point3d, pt2 As Point3d, filter As SelectionFilter) As PromptSelectionResult
+            Return MakeResult(Host.FilterIds(EdtDoc.Database, Host.WindowSelect(EdtDoc.Database, pt1, pt2, True), filter))
+        End Function
+
+        ''' <summary>The stand-in has no pick-first selection.</summary>
+        Public Function SelectImplied() As PromptSelectionResult
+            Return MakeResult(New List(Of ObjectId))
+        End Function
+
+        Private Shared Function MakeResult(IdnLst As List(Of ObjectId)) As PromptSelectionResult
+            If IdnLst.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
+            Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(IdnLst))
+        End Function
+    End Class
+
+End Namespace

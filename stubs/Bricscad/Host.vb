@@ -1,0 +1,848 @@
+' Stand-in for the BricsCAD .NET API: the small host program that loads a plug-in and runs its
+' commands from a script. Written for the TaltaZa project; it is not BricsCAD's code.
+'
+' Command line (stdin, a script file, or Host.Execute):
+' - A line is a command (case-insensitive; leading _ - . ' are ignored) or the answer to the prompt
+'   that is waiting. Words after a command name on the same line answer its first prompts (a space is
+'   Enter, as when typing), except for the host commands below which take the rest of the line.
+' - Answers: points x,y[,z]; numbers; keywords (a unique beginning is enough); an empty line is Enter;
+'   *CANCEL* is Esc. Entity pick: #HANDLE (hex) or a point (the nearest entity). Selection lines:
+'   ALL, L (last), #H #H ..., W x1,y1 x2,y2 (window), C x1,y1 x2,y2 (crossing), a point; an empty
+'   line ends the selection.
+' - (name arg ...) calls a LispFunction: strings in quotes, numbers, points as (x y z), nil, T.
+' - Host commands: OPEN FILE, SAVEAS FILE, DUMP, NETLOAD FILE, QUIT. Native commands the plug-in
+'   sends: REGEN, REGENALL, REDRAW, ZOOM, ERASE, LINE.
+' - Lines starting with @ act on an open dialog or palette (see Dialogs.vb).
+' Everything is written to Console.Out, so tests can capture it with Console.SetOut.
+
+Imports System.Globalization
+Imports System.IO
+Imports System.Reflection
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Teigha.Runtime
+
+Namespace Bricscad.StandIn
+
+    ''' <summary>Starts the stand-in host, loads plug-ins and runs command lines.</summary>
+    Public Module Host
+
+        Private Class CmdDef
+            Friend Name As String
+            Friend Method As MethodInfo
+            Friend Source As String
+        End Class
+
+        Private ReadOnly CmdTbl As New Dictionary(Of String, CmdDef)(StringComparer.OrdinalIgnoreCase)
+        Private ReadOnly LspTbl As New Dictionary(Of String, CmdDef)(StringComparer.OrdinalIgnoreCase)
+        Private ReadOnly ExtApp As New List(Of IExtensionApplication)
+        Private ReadOnly InsTbl As New Dictionary(Of Tuple(Of Type, Document), Object)
+        Private ReadOnly PlgDir As New List(Of String)
+
+        Private InpRdr As TextReader
+        Private ReadOnly FrontQ As New LinkedList(Of String)
+        Private ReadOnly PendQ As New List(Of String)
+        Private ReadOnly ArgStk As New Stack(Of Queue(Of String))
+        Private ArgExh As Boolean
+        Private AtLinBeg As Boolean = True
+        Private QuitReq As Boolean
+        Private ShutDone As Boolean
+
+        ''' <summary>The command running now (CMDNAMES), or "".</summary>
+        Friend CurrentCommand As String = ""
+        Friend LastPoint As Point3d
+
+        ' ------------------------------------------------------------------ public entry points
+
+        ''' <summary>Runs the host: [--drawing FILE] PLUGIN.dll ... ; reads stdin until EOF or QUIT.
+        ''' BehindCheck keeps a plug-in's commands when its Initialize throws (tests and tries only).</summary>
+        Public Function Start(Args As String(), BehindCheck As Boolean) As Integer
+            Dim DwgFil As String = Nothing
+            Dim PlgLst As New List(Of String)
+            Dim ArgIdx As Integer = 0
+            Do While ArgIdx < Args.Length
+                If Args(ArgIdx) = "--drawing" AndAlso ArgIdx + 1 < Args.Length Then
+                    DwgFil = Args(ArgIdx + 1)
+                    ArgIdx += 2
+                ElseIf Args(ArgIdx).StartsWith("--") Then
+                    Console.Error.WriteLine("usage: Bricscad.exe [--drawing FILE] PLUGIN.dll ...")
+                    Return 2
+                Else
+                    PlgLst.Add(Args(ArgIdx))
+                    ArgIdx += 1
+                End If
+            Loop
+            Try
+                EnsureDocument(DwgFil)
+            Catch ExcVal As System.Exception
+                PrintLine("Error: cannot open " & DwgFil & ": " & ExcVal.Message)
+                Return 2
+            End Try
+            Dim AllLod As Boolean = True
+            For Each PlgFil As String In PlgLst
+                If Not NetLoad(PlgFil, BehindCheck) Then AllLod = False
+            Next
+            InpRdr = Console.In
+            RunLoop()
+            Shutdown()
+            Console.Out.Flush()
+            Return If(AllLod, 0, 1)
+        End Function
+
+        ''' <summary>NETLOADs a plug-in: registers its CommandMethod / LispFunction methods and calls
+        ''' Initialize of its IExtensionApplication classes. False when the load was aborted.</summary>
+        Public Function NetLoad(Path As String, BehindCheck As Boolean) As Boolean
+            EnsureDocument(Nothing)
+            Dim FulPth As String = IO.Path.GetFullPath(Path)
+            Dim PlgAsm As Assembly
+            Try
+                If Not PlgDir.Contains(IO.Path.GetDirectoryName(FulPth)) Then PlgDir.Add(IO.Path.GetDirectoryName(FulPth))
+                PlgAsm = Assembly.LoadFrom(FulPth)
+            Catch ExcVal As System.Exception
+                PrintLine("NETLOAD: cannot load " & Path & ": " & ExcVal.Message)
+                Return False
+            End Try
+            Dim TypLst As Type()
+            Try
+                TypLst = PlgAsm.GetTypes()
+            Catch ExcVal As ReflectionTypeLoadException
+                TypLst = ExcVal.Types.Where(Function(T) T IsNot Nothing).ToArray()
+                For Each LodExc As System.Exception In ExcVal.LoaderExceptions.Take(5)
+                    PrintLine("NETLOAD: " & LodExc.Message)
+                Next
+            End Try
+            Dim NewCmd As New List(Of String), NewLsp As New List(Of String)
+            For Each TypVal As Type In TypLst.Where(Function(T) T.IsPublic OrElse T.IsNestedPublic)
+                For Each MthVal As MethodInfo In TypVal.GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
+                    For Each CmdAtt As CommandMethodAttribute In MthVal.GetCustomAttributes(GetType(CommandMethodAttribute), False)
+                        If CmdTbl.ContainsKey(CmdAtt.GlobalName) Then PrintLine("NETLOAD: command " & CmdAtt.GlobalName & " is defined again")
+                        CmdTbl(CmdAtt.GlobalName) = New CmdDef With {.Name = CmdAtt.GlobalName.ToUpperInvariant, .Method = MthVal, .Source = FulPth}
+                        NewCmd.Add(CmdAtt.GlobalName)
+                    Next
+                    For Each LspAtt As LispFunctionAttribute In MthVal.GetCustomAttributes(GetType(LispFunctionAttribute), False)
+                        LspTbl(LspAtt.GlobalName) = New CmdDef With {.Name = LspAtt.GlobalName, .Method = MthVal, .Source = FulPth}
+                        NewLsp.Add(LspAtt.GlobalName)
+                    Next
+                Next
+            Next
+            For Each TypVal As Type In TypLst.Where(Function(T) T.IsClass AndAlso Not T.IsAbstract AndAlso GetType(IExtensionApplication).IsAssignableFrom(T))
+                Dim AppObj As IExtensionApplication = Nothing
+                Try
+                    AppObj = CType(Activator.CreateInstance(TypVal), IExtensionApplication)
+                    AppObj.Initialize()
+                Catch ExcVal As System.Exception
+                    Dim InnExc As System.Exception = Unwrap(ExcVal)
+                    PrintLine("Error: " & TypVal.Name & ".Initialize failed: " & InnExc.Message & " (" & InnExc.GetType.FullName & ")")
+                    TraceError(InnExc)
+                    If Not BehindCheck Then
+                        For Each CmdNam As String In NewCmd
+                            CmdTbl.Remove(CmdNam)
+                        Next
+                        For Each LspNam As String In NewLsp
+                            LspTbl.Remove(LspNam)
+                        Next
+                        PrintLine("NETLOAD: loading of " & IO.Path.GetFileName(FulPth) & " was aborted.")
+                        Return False
+                    End If
+                    PrintLine("NETLOAD: " & IO.Path.GetFileName(FulPth) & " stays loaded behind the start-up check.")
+                End Try
+                If AppObj IsNot Nothing Then ExtApp.Add(AppObj)
+            Next
+            FlushPending()
+            Return True
+        End Function
+
+        ''' <summary>Runs script text (one or more lines) as if typed: commands with their answers.
+        ''' Prompts read only from this text; when it runs out a waiting prompt is cancelled.</summary>
+        Public Sub Execute(Line As String)
+            EnsureDocument(Nothing)
+            Dim OldRdr As TextReader = InpRdr
+            InpRdr = New StringReader(If(Line, ""))
+            Try
+                RunLoop()
+            Finally
+                InpRdr = OldRdr
+                QuitReq = False
+            End Try
+        End Sub
+
+        ''' <summary>Ends the session: BeginQuit, QuitWillStart, DocumentToBeDestroyed, Terminate of loaded plug-ins.</summary>
+        Public Sub Shutdown()
+            If ShutDone Then Exit Sub
+            ShutDone = True
+            Dialogs.CloseAll()
+            Try
+                Application.RaiseQuit()
+            Catch ExcVal As System.Exception
+                PrintLine("Error: " & Unwrap(ExcVal).Message)
+            End Try
+            For Each DocVal As Document In Application.DocumentManager.ToList()
+                Try
+                    Application.DocumentManager.Close(DocVal)
+                Catch ExcVal As System.Exception
+                    PrintLine("Error: " & Unwrap(ExcVal).Message)
+                End Try
+            Next
+            If Not AtLinBeg Then Print(vbLf)
+            For Each AppObj As IExtensionApplication In ExtApp
+                Try
+                    AppObj.Terminate()
+                Catch ExcVal As System.Exception
+                    PrintLine("Error: " & AppObj.GetType.Name & ".Terminate failed: " & Unwrap(ExcVal).Message)
+                End Try
+            Next
+            Console.Out.Flush()
+        End Sub
+
+        ''' <summary>The database of the active document.</summary>
+        Public ReadOnly Property WorkingDatabase As Database
+            Get
+                Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+                Return If(ActDoc Is Nothing, Nothing, ActDoc.Database)
+            End Get
+        End Property
+
+        ''' <summary>Names of the registered commands.</summary>
+        Public Function CommandNames() As List(Of String)
+            Return CmdTbl.Keys.ToList()
+        End Function
+
+        ' ------------------------------------------------------------------ documents
+
+        Private Sub EnsureDocument(DwgFil As String)
+            If Application.DocumentManager.Count > 0 Then Exit Sub
+            OpenDocument(DwgFil)
+        End Sub
+
+        Private Sub OpenDocument(DwgFil As String)
+            Dim NewDbs As New Database(DwgFil Is Nothing, False)
+            If DwgFil IsNot Nothing Then NewDbs.ReadDwgFile(DwgFil, FileOpenMode.OpenForReadAndAllShare, True, "")
+            Dim OldDoc As Document = Application.DocumentManager.MdiActiveDocument
+            If OldDoc IsNot Nothing Then Application.DocumentManager.Close(OldDoc)
+            Application.DocumentManager.Add(New Document(NewDbs, If(DwgFil, "Drawing1.dwg")))
+        End Sub
+
+        ' ------------------------------------------------------------------ output
+
+        ''' <summary>Writes text as the command line shows it (CR and CRLF become LF).</summary>
+        Friend Sub Print(Txt As String)
+            If String.IsNullOrEmpty(Txt) Then Exit Sub
+            Txt = Txt.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
+            If AtLinBeg AndAlso Txt.StartsWith(vbLf) Then Txt = Txt.Substring(1)
+            If Txt = "" Then Exit Sub
+            Console.Out.Write(Txt)
+            AtLinBeg = Txt.EndsWith(vbLf)
+        End Sub
+
+        ''' <summary>Writes a line of its own.</summary>
+        Friend Sub PrintLine(Txt As String)
+            If Not AtLinBeg Then Console.Out.Write(vbLf)
+            Console.Out.Write(Txt.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf) & vbLf)
+            AtLinBeg = True
+        End Sub
+
+        Private Sub TraceError(ExcVal As System.Exception)
+            If Environment.GetEnvironmentVariable("STANDIN_TRACE") IsNot Nothing Then PrintLine(ExcVal.ToString)
+        End Sub
+
+        Private Function Unwrap(ExcVal As System.Exception) As System.Exception
+            Do While TypeOf ExcVal Is TargetInvocationException AndAlso ExcVal.InnerException IsNot Nothing
+                ExcVal = ExcVal.InnerException
+            Loop
+            Return ExcVal
+        End Function
+
+        ' ------------------------------------------------------------------ input
+
+        ''' <summary>The next input line: arguments of a running Editor.Command, typed-ahead words, then the script.</summary>
+        Friend Function NextLine() As String
+            If ArgStk.Count > 0 Then
+                Dim ArgQue As Queue(Of String) = ArgStk.Peek
+                If ArgQue.Count > 0 Then Return ArgQue.Dequeue()
+                If Not ArgExh Then ArgExh = True : Return ""
+                Return Nothing
+            End If
+            If FrontQ.Count > 0 Then
+                Dim LinTxt As String = FrontQ.First.Value
+                FrontQ.RemoveFirst()
+                Return LinTxt
+            End If
+            If InpRdr Is Nothing Then Return Nothing
+            Dim RdrTxt As String = InpRdr.ReadLine()
+            If RdrTxt IsNot Nothing Then RdrTxt = RdrTxt.TrimEnd(ChrW(13))
+            Return RdrTxt
+        End Function
+
+        ''' <summary>Puts a line back to be read next.</summary>
+        Friend Sub PushBack(LinTxt As String)
+            FrontQ.AddFirst(LinTxt)
+        End Sub
+
+        ''' <summary>Shows a prompt, reads the answer and echoes it; Nothing for Esc or the end of input.</summary>
+        Friend Function ReadAnswer(PmtTxt As String) As String
+            PmtTxt = If(PmtTxt, "").Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
+            If AtLinBeg Then PmtTxt = PmtTxt.TrimStart(ChrW(10)) Else If Not PmtTxt.StartsWith(vbLf) Then PmtTxt = vbLf & PmtTxt
+            Print(PmtTxt)
+            Dim InpTxt As String = NextLine()
+            If InpTxt Is Nothing OrElse InpTxt.Trim.ToUpperInvariant = "*CANCEL*" Then
+                Print("*Cancel*" & vbLf)
+                Return Nothing
+            End If
+            Print(InpTxt & vbLf)
+            AtLinBeg = True
+            Return InpTxt
+        End Function
+
+        ''' <summary>SendStringToExecute: the words run after the current command (a space is Enter).</summary>
+        Friend Sub QueueTyped(CmdTxt As String)
+            Dim TxtVal As String = CmdTxt.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ")
+            If TxtVal.EndsWith(" ") Then TxtVal = TxtVal.Substring(0, TxtVal.Length - 1)
+            PendQ.AddRange(TxtVal.Split(" "c))
+            If CurrentCommand = "" AndAlso ArgStk.Count = 0 Then FlushPending()
+        End Sub
+
+        Private Sub FlushPending()
+            For Idx As Integer = PendQ.Count - 1 To 0 Step -1
+                FrontQ.AddFirst(PendQ(Idx))
+            Next
+            PendQ.Clear()
+        End Sub
+
+        ''' <summary>Editor.Command: runs a command at once, its prompts answered by the given values.</summary>
+        Friend Sub RunNow(ParLst As Object())
+            Dim TokLst As New List(Of String)
+            For Each ParVal As Object In ParLst
+                TokLst.Add(InputText(ParVal))
+            Next
+            If TokLst.Count = 0 Then Exit Sub
+            Dim CmdNam As String = TokLst(0)
+            ArgStk.Push(New Queue(Of String)(TokLst.Skip(1)))
+            Dim OldExh As Boolean = ArgExh
+            ArgExh = False
+            Try
+                RunCommand(CleanName(CmdNam))
+            Finally
+                ArgStk.Pop()
+                ArgExh = OldExh
+            End Try
+        End Sub
+
+        Private Function InputText(ParVal As Object) As String
+            If ParVal Is Nothing Then Return ""
+            If TypeOf ParVal Is Point3d Then Return PropWriter.ValueText(ParVal)
+            If TypeOf ParVal Is Point2d Then Return PropWriter.ValueText(ParVal)
+            If TypeOf ParVal Is ObjectId Then Return "#" & CType(ParVal, ObjectId).Handle.ToString
+            If TypeOf ParVal Is SelectionSet Then Return String.Join(" ", CType(ParVal, SelectionSet).GetObjectIds().Select(Function(I) "#" & I.Handle.ToString))
+            If TypeOf ParVal Is ObjectIdCollection Then Return String.Join(" ", CType(ParVal, ObjectIdCollection).Cast(Of ObjectId).Select(Function(I) "#" & I.Handle.ToString))
+            Return Convert.ToString(ParVal, CultureInfo.InvariantCulture)
+        End Function
+
+        ' ------------------------------------------------------------------ the command loop
+
+        Private Sub RunLoop()
+            Do While Not QuitReq
+                FlushPending()
+                Dim LinTxt As String = NextLine()
+                If LinTxt Is Nothing Then Exit Do
+                ProcessLine(LinTxt)
+            Loop
+        End Sub
+
+        Private Function CleanName(CmdTxt As String) As String
+            Return CmdTxt.Trim.TrimStart("_"c, "-"c, "."c, "'"c)
+        End Function
+
+        Private Sub ProcessLine(LinTxt As String)
+            Dim TrmTxt As String = LinTxt.Trim
+            If TrmTxt = "" OrElse TrmTxt.ToUpperInvariant = "*CANCEL*" Then Exit Sub
+            PrintLine("Command: " & TrmTxt)
+            If TrmTxt.StartsWith("@") Then
+                Dialogs.ApplyToPalette(TrmTxt)
+                Exit Sub
+            End If
+            If TrmTxt.StartsWith("(") Then
+                CallLisp(TrmTxt)
+                Exit Sub
+            End If
+            Dim SpcPos As Integer = TrmTxt.IndexOf(" "c)
+            Dim CmdNam As String = CleanName(If(SpcPos < 0, TrmTxt, TrmTxt.Substring(0, SpcPos)))
+            Dim RstTxt As String = If(SpcPos < 0, "", TrmTxt.Substring(SpcPos + 1).Trim)
+            Select Case CmdNam.ToUpperInvariant
+                Case "QUIT", "EXIT"
+                    QuitReq = True
+                    Exit Sub
+                Case "OPEN", "SAVEAS", "NETLOAD"
+                    If RstTxt = "" Then RstTxt = ReadAnswer("File name: ")
+                    If String.IsNullOrWhiteSpace(RstTxt) Then Exit Sub
+                    HostCommand(CmdNam.ToUpperInvariant, RstTxt.Trim(""""c))
+                    Exit Sub
+                Case "DUMP"
+                    DrawingFile.Dump(WorkingDatabase)
+                    Exit Sub
+            End Select
+            If RstTxt <> "" Then
+                Dim WrdLst As String() = RstTxt.Split(" "c)
+                For Idx As Integer = WrdLst.Length - 1 To 0 Step -1
+                    FrontQ.AddFirst(WrdLst(Idx))
+                Next
+            End If
+            RunCommand(CmdNam)
+        End Sub
+
+        Private Sub HostCommand(CmdNam As String, FilNam As String)
+            Try
+                Select Case CmdNam
+                    Case "OPEN" : OpenDocument(FilNam)
+                    Case "SAVEAS"
+                        Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+                        ActDoc.Database.SaveAs(FilNam, DwgVersion.Current)
+                        ActDoc.Name = FilNam
+                    Case "NETLOAD" : NetLoad(FilNam, False)
+                End Select
+            Catch ExcVal As System.Exception
+                PrintLine("Error: " & Unwrap(ExcVal).Message)
+            End Try
+        End Sub
+
+        ''' <summary>Runs a plug-in or native command between CommandWillStart and CommandEnded.</summary>
+        Private Sub RunCommand(CmdNam As String)
+            Dim CmdVal As CmdDef = Nothing
+            Dim NatAct As Action = Nothing
+            If Not CmdTbl.TryGetValue(CmdNam, CmdVal) AndAlso Not NativeCommand(CmdNam, NatAct) Then
+                PrintLine("Unknown command """ & CmdNam.ToUpperInvariant & """.")
+                Exit Sub
+            End If
+            Dim GlbNam As String = If(CmdVal IsNot Nothing, CmdVal.Name, CmdNam.ToUpperInvariant)
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim OldCmd As String = CurrentCommand
+            CurrentCommand = GlbNam
+            Try
+                ActDoc.RaiseWillStart(GlbNam)
+                If CmdVal IsNot Nothing Then
+                    Dim TgtObj As Object = Nothing
+                    If Not CmdVal.Method.IsStatic Then TgtObj = Instance(CmdVal.Method.DeclaringType, ActDoc)
+                    CmdVal.Method.Invoke(TgtObj, Nothing)
+                Else
+                    NatAct()
+                End If
+            Catch ExcVal As System.Exception
+                Dim InnExc As System.Exception = Unwrap(ExcVal)
+                PrintLine("Error: " & InnExc.Message & " (" & InnExc.GetType.FullName & ")")
+                TraceError(InnExc)
+            Finally
+                Try
+                    ActDoc.RaiseEnded(GlbNam)
+                Catch ExcVal As System.Exception
+                    PrintLine("Error: " & Unwrap(ExcVal).Message)
+                End Try
+                CurrentCommand = OldCmd
+                If OldCmd = "" AndAlso ArgStk.Count = 0 Then FlushPending()
+            End Try
+        End Sub
+
+        Private Function Instance(TypVal As Type, DocVal As Document) As Object
+            Dim KeyVal As Tuple(Of Type, Document) = Tuple.Create(TypVal, DocVal)
+            Dim ObjVal As Object = Nothing
+            If Not InsTbl.TryGetValue(KeyVal, ObjVal) Then
+                ObjVal = Activator.CreateInstance(TypVal)
+                InsTbl(KeyVal) = ObjVal
+            End If
+            Return ObjVal
+        End Function
+
+        ' ------------------------------------------------------------------ native commands
+
+        Private Function NativeCommand(CmdNam As String, ByRef NatAct As Action) As Boolean
+            Select Case CmdNam.ToUpperInvariant
+                Case "REGEN", "REGENALL", "REDRAW", "REDRAWALL", "UPDATESCREEN"
+                    NatAct = Sub()
+                             End Sub
+                Case "ZOOM" : NatAct = AddressOf NativeZoom
+                Case "ERASE" : NatAct = AddressOf NativeErase
+                Case "LINE" : NatAct = AddressOf NativeLine
+                Case Else : Return False
+            End Select
+            Return True
+        End Function
+
+        Private Sub NativeZoom()
+            Dim OptTxt As String = ReadAnswer("Zoom [All/Center/Extents/Previous/Window/Object] <Extents>: ")
+            If OptTxt Is Nothing Then Exit Sub
+            Select Case OptTxt.Trim.TrimStart("_"c).ToUpperInvariant
+                Case "W", "WINDOW"
+                    If ReadAnswer("First corner: ") Is Nothing Then Exit Sub
+                    If ReadAnswer("Opposite corner: ") Is Nothing Then Exit Sub
+                Case "C", "CENTER"
+                    If ReadAnswer("Center point: ") Is Nothing Then Exit Sub
+                    If ReadAnswer("Magnification or height: ") Is Nothing Then Exit Sub
+                Case "O", "OBJECT"
+                    Application.DocumentManager.MdiActiveDocument.Editor.GetSelection()
+            End Select
+            Application.DocumentManager.MdiActiveDocument.RaiseViewChanged()
+        End Sub
+
+        Private Sub NativeErase()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim SelRes As PromptSelectionResult = ActDoc.Editor.GetSelection()
+            If SelRes.Status <> PromptStatus.OK Then Exit Sub
+            Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                For Each EntIdn As ObjectId In SelRes.Value.GetObjectIds()
+                    ActTrn.GetObject(EntIdn, OpenMode.ForWrite).Erase()
+                Next
+                ActTrn.Commit()
+            End Using
+        End Sub
+
+        Private Sub NativeLine()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim PntRes As PromptPointResult = ActDoc.Editor.GetPoint("Start of line: ")
+            If PntRes.Status <> PromptStatus.OK Then Exit Sub
+            Dim PrvPnt As Point3d = PntRes.Value
+            Do
+                PntRes = ActDoc.Editor.GetPoint("Next point: ")
+                If PntRes.Status <> PromptStatus.OK Then Exit Do
+                Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                    Dim MdlRec As BlockTableRecord = CType(ActTrn.GetObject(ActDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                    Dim NewLin As New Line(PrvPnt, PntRes.Value)
+                    NewLin.SetDatabaseDefaults(ActDoc.Database)
+                    MdlRec.AppendEntity(NewLin)
+                    ActTrn.AddNewlyCreatedDBObject(NewLin, True)
+                    ActTrn.Commit()
+                End Using
+                PrvPnt = PntRes.Value
+            Loop
+        End Sub
+
+        ' ------------------------------------------------------------------ LISP
+
+        Private Sub CallLisp(LinTxt As String)
+            Dim Pos As Integer = 0
+            Dim ExpVal As Object
+            Try
+                ExpVal = ReadExpr(LinTxt, Pos)
+            Catch ExcVal As FormatException
+                PrintLine("; error: malformed list: " & ExcVal.Message)
+                Exit Sub
+            End Try
+            Dim ExpLst As List(Of Object) = TryCast(ExpVal, List(Of Object))
+            If ExpLst Is Nothing OrElse ExpLst.Count = 0 OrElse Not TypeOf ExpLst(0) Is LspSym Then
+                PrintLine("; error: bad function")
+                Exit Sub
+            End If
+            Dim FncNam As String = CType(ExpLst(0), LspSym).Name
+            Dim FncDef As CmdDef = Nothing
+            If Not LspTbl.TryGetValue(FncNam, FncDef) Then
+                PrintLine("; error: no function definition: " & FncNam.ToUpperInvariant)
+                Exit Sub
+            End If
+            Dim ArgBuf As ResultBuffer = Nothing
+            If ExpLst.Count > 1 Then
+                ArgBuf = New ResultBuffer
+                For Each ArgVal As Object In ExpLst.Skip(1)
+                    AddLispValue(ArgBuf, ArgVal)
+                Next
+            End If
+            Try
+                Dim TgtObj As Object = Nothing
+                If Not FncDef.Method.IsStatic Then TgtObj = Instance(FncDef.Method.DeclaringType, Application.DocumentManager.MdiActiveDocument)
+                Dim ParCnt As Integer = FncDef.Method.GetParameters().Length
+                Dim ResVal As Object = FncDef.Method.Invoke(TgtObj, If(ParCnt = 0, Nothing, New Object() {ArgBuf}))
+                PrintLine(LispText(ResVal))
+            Catch ExcVal As System.Exception
+                Dim InnExc As System.Exception = Unwrap(ExcVal)
+                PrintLine("; error: " & InnExc.Message)
+                TraceError(InnExc)
+            End Try
+        End Sub
+
+        Private Class LspSym
+            Friend Name As String
+        End Class
+
+        Private Function ReadExpr(Txt As String, ByRef Pos As Integer) As Object
+            Do While Pos < Txt.Length AndAlso Char.IsWhiteSpace(Txt(Pos))
+                Pos += 1
+            Loop
+            If Pos >= Txt.Length Then Throw New FormatException("unexpected end")
+            If Txt(Pos) = "("c Then
+                Pos += 1
+                Dim LstVal As New List(Of Object)
+                Do
+                    Do While Pos < Txt.Length AndAlso Char.IsWhiteSpace(Txt(Pos))
+                        Pos += 1
+                    Loop
+                    If Pos >= Txt.Length Then Throw New FormatException("missing )")
+                    If Txt(Pos) = ")"c Then Pos += 1 : Return LstVal
+                    LstVal.Add(ReadExpr(Txt, Pos))
+                Loop
+            End If
+            If Txt(Pos) = """"c Then
+                Dim SbdVal As New Text.StringBuilder
+                Pos += 1
+                Do While Pos < Txt.Length AndAlso Txt(Pos) <> """"c
+                    If Txt(Pos) = "\"c AndAlso Pos + 1 < Txt.Length Then Pos += 1
+                    SbdVal.Append(Txt(Pos))
+                    Pos += 1
+                Loop
+                Pos += 1
+                Return SbdVal.ToString
+            End If
+            Dim BegPos As Integer = Pos
+            Do While Pos < Txt.Length AndAlso Not Char.IsWhiteSpace(Txt(Pos)) AndAlso Txt(Pos) <> ")"c AndAlso Txt(Pos) <> "("c
+                Pos += 1
+            Loop
+            Dim AtmTxt As String = Txt.Substring(BegPos, Pos - BegPos)
+            Dim IntVal As Integer
+            If Integer.TryParse(AtmTxt, NumberStyles.Integer, CultureInfo.InvariantCulture, IntVal) Then Return IntVal
+            Dim DblVal As Double
+            If Double.TryParse(AtmTxt, NumberStyles.Float, CultureInfo.InvariantCulture, DblVal) Then Return DblVal
+            Return New LspSym With {.Name = AtmTxt}
+        End Function
+
+        Private Sub AddLispValue(ArgBuf As ResultBuffer, ArgVal As Object)
+            If TypeOf ArgVal Is String Then
+                ArgBuf.Add(New TypedValue(LispDataType.Text, ArgVal))
+            ElseIf TypeOf ArgVal Is Integer Then
+                Dim IntVal As Integer = CInt(ArgVal)
+                If IntVal >= Short.MinValue AndAlso IntVal <= Short.MaxValue Then ArgBuf.Add(New TypedValue(LispDataType.Int16, CShort(IntVal))) Else ArgBuf.Add(New TypedValue(LispDataType.Int32, IntVal))
+            ElseIf TypeOf ArgVal Is Double Then
+                ArgBuf.Add(New TypedValue(LispDataType.Double, ArgVal))
+            ElseIf TypeOf ArgVal Is LspSym Then
+                Dim SymNam As String = CType(ArgVal, LspSym).Name.ToUpperInvariant
+                If SymNam = "NIL" Then
+                    ArgBuf.Add(New TypedValue(LispDataType.Nil))
+                ElseIf SymNam = "T" Then
+                    ArgBuf.Add(New TypedValue(LispDataType.T_atom))
+                Else
+                    ArgBuf.Add(New TypedValue(LispDataType.Text, CType(ArgVal, LspSym).Name))
+                End If
+            Else
+                Dim LstVal As List(Of Object) = CType(ArgVal, List(Of Object))
+                If (LstVal.Count = 2 OrElse LstVal.Count = 3) AndAlso LstVal.All(Function(V) TypeOf V Is Integer OrElse TypeOf V Is Double) Then
+                    Dim CrdLst As Double() = LstVal.Select(Function(V) Convert.ToDouble(V, CultureInfo.InvariantCulture)).ToArray()
+                    If CrdLst.Length = 2 Then
+                        ArgBuf.Add(New TypedValue(LispDataType.Point2d, New Point2d(CrdLst(0), CrdLst(1))))
+                    Else
+                        ArgBuf.Add(New TypedValue(LispDataType.Point3d, New Point3d(CrdLst(0), CrdLst(1), CrdLst(2))))
+                    End If
+                Else
+                    ArgBuf.Add(New TypedValue(LispDataType.ListBegin))
+                    For Each SubVal As Object In LstVal
+                        AddLispValue(ArgBuf, SubVal)
+                    Next
+                    ArgBuf.Add(New TypedValue(LispDataType.ListEnd))
+                End If
+            End If
+        End Sub
+
+        Private Function LispText(ResVal As Object) As String
+            If ResVal Is Nothing Then Return "nil"
+            If TypeOf ResVal Is ResultBuffer Then
+                Dim ValLst As TypedValue() = CType(ResVal, ResultBuffer).AsArray()
+                If ValLst.Length = 0 Then Return "nil"
+                Dim TxtLst As List(Of String) = ValLst.Select(Function(V) LispAtom(V)).ToList()
+                If TxtLst.Count = 1 Then Return TxtLst(0)
+                Return ("(" & String.Join(" ", TxtLst) & ")").Replace("( ", "(").Replace(" )", ")")
+            End If
+            If TypeOf ResVal Is TypedValue Then Return LispAtom(CType(ResVal, TypedValue))
+            Return LispAtom(New TypedValue(0, ResVal))
+        End Function
+
+        Private Function LispAtom(TypVal As TypedValue) As String
+            Select Case TypVal.TypeCode
+                Case LispDataType.Nil : Return "nil"
+                Case LispDataType.T_atom : Return "T"
+                Case LispDataType.ListBegin : Return "("
+                Case LispDataType.ListEnd : Return ")"
+            End Select
+            Dim ObjVal As Object = TypVal.Value
+            If ObjVal Is Nothing Then Return "nil"
+            If TypeOf ObjVal Is String Then Return """" & CStr(ObjVal).Replace("\", "\\").Replace("""", "\""") & """"
+            If TypeOf ObjVal Is Point3d Then
+                Dim PntVal As Point3d = CType(ObjVal, Point3d)
+                Return "(" & PropWriter.Num(PntVal.X) & " " & PropWriter.Num(PntVal.Y) & " " & PropWriter.Num(PntVal.Z) & ")"
+            End If
+            If TypeOf ObjVal Is Point2d Then Return "(" & PropWriter.Num(CType(ObjVal, Point2d).X) & " " & PropWriter.Num(CType(ObjVal, Point2d).Y) & ")"
+            If TypeOf ObjVal Is ObjectId Then Return "<Entity name: " & CType(ObjVal, ObjectId).Handle.ToString & ">"
+            If TypeOf ObjVal Is Boolean Then Return If(CBool(ObjVal), "T", "nil")
+            Return PropWriter.ValueText(ObjVal)
+        End Function
+
+        ' ------------------------------------------------------------------ points, picks, selections
+
+        ''' <summary>x,y or x,y,z.</summary>
+        Friend Function TryPoint(InpTxt As String, ByRef PntVal As Point3d) As Boolean
+            Dim PrtLst As String() = InpTxt.Trim.Split(","c)
+            If PrtLst.Length < 2 OrElse PrtLst.Length > 3 Then Return False
+            Dim CrdLst(2) As Double
+            For Idx As Integer = 0 To PrtLst.Length - 1
+                If Not Double.TryParse(PrtLst(Idx).Trim, NumberStyles.Float, CultureInfo.InvariantCulture, CrdLst(Idx)) Then Return False
+            Next
+            PntVal = New Point3d(CrdLst(0), CrdLst(1), CrdLst(2))
+            Return True
+        End Function
+
+        ''' <summary>Entities of all layouts (model space first), not erased.</summary>
+        Friend Function AllSpaceEntities(Dbs As Database) As List(Of ObjectId)
+            Dim IdnLst As New List(Of ObjectId)(Dbs.ModelEntities().Select(Function(E) E.ObjectId))
+            Dim PprIdn As ObjectId = Dbs.TableEntry(Dbs.BlkTbl, BlockTableRecord.PaperSpace)
+            If Not PprIdn.IsNull Then IdnLst.AddRange(CType(Dbs.ObjTbl(PprIdn.Hnd), BlockTableRecord))
+            Return IdnLst
+        End Function
+
+        Friend Function FilterIds(Dbs As Database, IdnLst As List(Of ObjectId), FltVal As SelectionFilter) As List(Of ObjectId)
+            If FltVal Is Nothing Then Return IdnLst
+            Return IdnLst.Where(Function(I) FltVal.Matches(CType(Dbs.ObjTbl(I.Hnd), Entity))).ToList()
+        End Function
+
+        Private Function PickTolerance(Dbs As Database) As Double
+            Dim ExtVal As New Extents3d
+            For Each EntVal As Entity In Dbs.ModelEntities()
+                ExtVal.AddExtents(SafeExtents(EntVal))
+            Next
+            If ExtVal.IsEmpty Then Return 0.000001
+            Dim DiaLen As Double = Math.Sqrt((ExtVal.MaxPoint.X - ExtVal.MinPoint.X) ^ 2 + (ExtVal.MaxPoint.Y - ExtVal.MinPoint.Y) ^ 2)
+            Return Math.Max(0.000001, DiaLen * 0.01)
+        End Function
+
+        Private Function SafeExtents(EntVal As Entity) As Extents3d
+            Try
+                Return EntVal.ComputeExtents()
+            Catch
+                Return New Extents3d
+            End Try
+        End Function
+
+        ''' <summary>Model space entities within the pick tolerance of a point, nearest first.</summary>
+        Friend Function EntitiesNear(Dbs As Database, PntVal As Point3d) As List(Of ObjectId)
+            Dim TolVal As Double = PickTolerance(Dbs)
+            Return Dbs.ModelEntities().Select(Function(E) New KeyValuePair(Of Entity, Double)(E, SafeDistance(E, PntVal))).
+                Where(Function(K) K.Value <= TolVal).OrderBy(Function(K) K.Value).Select(Function(K) K.Key.ObjectId).ToList()
+        End Function
+
+        Private Function SafeDistance(EntVal As Entity, PntVal As Point3d) As Double
+            Try
+                Return EntVal.PlanDistance(PntVal)
+            Catch
+                Return Double.MaxValue
+            End Try
+        End Function
+
+        ''' <summary>#HANDLE or a point; Null when nothing is there.</summary>
+        Friend Function PickEntity(Dbs As Database, InpTxt As String, ByRef PikPnt As Point3d) As ObjectId
+            Dim TrmTxt As String = InpTxt.Trim
+            If TrmTxt.StartsWith("#") Then
+                Dim HndVal As Long
+                If Not Long.TryParse(TrmTxt.Substring(1), NumberStyles.HexNumber, CultureInfo.InvariantCulture, HndVal) Then Return ObjectId.Null
+                Dim ObjVal As DBObject = Nothing
+                If Not Dbs.ObjTbl.TryGetValue(HndVal, ObjVal) OrElse ObjVal.ErsFlg OrElse Not TypeOf ObjVal Is Entity Then Return ObjectId.Null
+                Dim CrvVal As Curve = TryCast(ObjVal, Curve)
+                If CrvVal IsNot Nothing Then
+                    PikPnt = CrvVal.StartPoint
+                Else
+                    Dim ExtVal As Extents3d = SafeExtents(CType(ObjVal, Entity))
+                    PikPnt = If(ExtVal.IsEmpty, Point3d.Origin, New Point3d((ExtVal.MinPoint.X + ExtVal.MaxPoint.X) / 2, (ExtVal.MinPoint.Y + ExtVal.MaxPoint.Y) / 2, (ExtVal.MinPoint.Z + ExtVal.MaxPoint.Z) / 2))
+                End If
+                Return ObjVal.ObjectId
+            End If
+            Dim PntVal As Point3d
+            If Not TryPoint(TrmTxt, PntVal) Then Return ObjectId.Null
+            PikPnt = PntVal
+            Dim NeaLst As List(Of ObjectId) = EntitiesNear(Dbs, PntVal)
+            Return If(NeaLst.Count = 0, ObjectId.Null, NeaLst(0))
+        End Function
+
+        ''' <summary>The entities one selection line names; Nothing when the line is not valid.</summary>
+        Friend Function SelectByInput(Dbs As Database, InpTxt As String) As List(Of ObjectId)
+            Dim TokLst As String() = InpTxt.Trim.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+            Dim ResLst As New List(Of ObjectId)
+            Dim Idx As Integer = 0
+            Do While Idx < TokLst.Length
+                Dim TokTxt As String = TokLst(Idx).ToUpperInvariant
+                Select Case TokTxt
+                    Case "ALL"
+                        ResLst.AddRange(AllSpaceEntities(Dbs))
+                    Case "L", "LAST"
+                        Dim MdlLst As List(Of Entity) = Dbs.ModelEntities()
+                        If MdlLst.Count > 0 Then ResLst.Add(MdlLst(MdlLst.Count - 1).ObjectId)
+                    Case "W", "C", "WINDOW", "CROSSING"
+                        Dim PntA As Point3d, PntB As Point3d
+                        If Idx + 2 >= TokLst.Length OrElse Not TryPoint(TokLst(Idx + 1), PntA) OrElse Not TryPoint(TokLst(Idx + 2), PntB) Then Return Nothing
+                        ResLst.AddRange(WindowSelect(Dbs, PntA, PntB, TokTxt.StartsWith("C")))
+                        Idx += 2
+                    Case Else
+                        Dim PikPnt As Point3d
+                        Dim EntIdn As ObjectId = PickEntity(Dbs, TokLst(Idx), PikPnt)
+                        If EntIdn.IsNull Then
+                            If TokTxt.StartsWith("#") OrElse TryPoint(TokTxt, PikPnt) Then PrintLine("Nothing found at " & TokLst(Idx) & ".") : Exit Select
+                            Return Nothing
+                        End If
+                        ResLst.Add(EntIdn)
+                End Select
+                Idx += 1
+            Loop
+            Return ResLst.Distinct().ToList()
+        End Function
+
+        ''' <summary>Window (entirely inside) or crossing (inside or crossing the border) selection in plan.</summary>
+        Friend Function WindowSelect(Dbs As Database, PntA As Point3d, PntB As Point3d, IsCrs As Boolean) As List(Of ObjectId)
+            Dim MinX As Double = Math.Min(PntA.X, PntB.X), MaxX As Double = Math.Max(PntA.X, PntB.X)
+            Dim MinY As Double = Math.Min(PntA.Y, PntB.Y), MaxY As Double = Math.Max(PntA.Y, PntB.Y)
+            Dim ResLst As New List(Of ObjectId)
+            For Each EntVal As Entity In Dbs.ModelEntities()
+                Dim ExtVal As Extents3d = SafeExtents(EntVal)
+                If ExtVal.IsEmpty Then Continue For
+                Dim IsInn As Boolean = ExtVal.MinPoint.X >= MinX AndAlso ExtVal.MaxPoint.X <= MaxX AndAlso ExtVal.MinPoint.Y >= MinY AndAlso ExtVal.MaxPoint.Y <= MaxY
+                If IsInn Then
+                    ResLst.Add(EntVal.ObjectId)
+                ElseIf IsCrs AndAlso ExtVal.MaxPoint.X >= MinX AndAlso ExtVal.MinPoint.X <= MaxX AndAlso ExtVal.MaxPoint.Y >= MinY AndAlso ExtVal.MinPoint.Y <= MaxY Then
+                    If Not TypeOf EntVal Is Curve OrElse CrossesBox(EntVal.SamplePoints(), MinX, MinY, MaxX, MaxY) Then ResLst.Add(EntVal.ObjectId)
+                End If
+            Next
+            Return ResLst
+        End Function
+
+        Private Function CrossesBox(PntLst As List(Of Point3d), MinX As Double, MinY As Double, MaxX As Double, MaxY As Double) As Boolean
+            For Idx As Integer = 0 To PntLst.Count - 1
+                Dim PntA As Point3d = PntLst(Idx)
+                If PntA.X >= MinX AndAlso PntA.X <= MaxX AndAlso PntA.Y >= MinY AndAlso PntA.Y <= MaxY Then Return True
+                If Idx = PntLst.Count - 1 Then Exit For
+                Dim PntB As Point3d = PntLst(Idx + 1)
+                ' Clip the piece against the box (Liang-Barsky).
+                Dim DltX As Double = PntB.X - PntA.X, DltY As Double = PntB.Y - PntA.Y
+                Dim TBeg As Double = 0, TEnd As Double = 1, IsOut As Boolean = False
+                For Each Edg As Double() In {New Double() {-DltX, PntA.X - MinX}, New Double() {DltX, MaxX - PntA.X}, New Double() {-DltY, PntA.Y - MinY}, New Double() {DltY, MaxY - PntA.Y}}
+                    If Edg(0) = 0 Then
+                        If Edg(1) < 0 Then IsOut = True
+                    Else
+                        Dim TVal As Double = Edg(1) / Edg(0)
+                        If Edg(0) < 0 Then TBeg = Math.Max(TBeg, TVal) Else TEnd = Math.Min(TEnd, TVal)
+                    End If
+                Next
+                If Not IsOut AndAlso TBeg <= TEnd Then Return True
+            Next
+            Return False
+        End Function
+
+        ' ------------------------------------------------------------------ assembly resolution
+
+        Sub New()
+            AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf ResolveAssembly
+        End Sub
+
+        Private Function ResolveAssembly(sender As Object, e As ResolveEventArgs) As Assembly
+            Dim AsmNam As String = New AssemblyName(e.Name).Name
+            If AsmNam = "Bricscad" Then Return GetType(Host).Assembly
+            For Each DirNam As String In PlgDir
+                For Each ExtTxt As String In {".dll", ".exe"}
+                    Dim FilNam As String = Path.Combine(DirNam, AsmNam & ExtTxt)
+                    If File.Exists(FilNam) Then Return Assembly.LoadFrom(FilNam)
+                Next
+            Next
+            Return Nothing
+        End Function
+    End Module
+
+End Namespace
