@@ -1,9 +1,10 @@
 Imports System.IO
 Imports System.Text
 Imports System.Xml
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Core = Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports DotNetSupp
 Imports DotNetSupp.Logger
 Imports TaltaZa.Project
@@ -98,7 +99,7 @@ Public Module Project
 
         CurStr &= SysDet.DesStr
         CurStr &= " " & SupExtUnits.UnitName(SysDet.UniVal)
-        If IsValid(SysDet.SysRef) Then CurStr &= " / " & SysDet.SysRef
+        If GenStrings.IsValid(SysDet.SysRef) Then CurStr &= " / " & SysDet.SysRef
 
         ' Removes the unit name when the description already ends with it.
         CurStr = CurStr.Replace("Foot Foot", "Foot")
@@ -145,11 +146,11 @@ Public Module Project
         ' Each corner is transformed separately because a box in one system is generally not
         ' axis-aligned in another. The drawn outline can therefore be a general quadrilateral, and
         ' BoxExt3 is its bounding box.
-        If IsValid(DwgSys) AndAlso IsValid(BoxSys) AndAlso Not DwgSys.ToUpper.Equals(BoxSys.ToUpper) Then
+        If GenStrings.IsValid(DwgSys) AndAlso GenStrings.IsValid(BoxSys) AndAlso Not DwgSys.ToUpper.Equals(BoxSys.ToUpper) Then
             CrnLst = TransformPoints(BoxSys, DwgSys, CrnLst)
         End If
 
-        Dim BoxExt3 As Extents3d = Extents(CrnLst)
+        Dim BoxExt3 As Extents3d = SupExtPoint3d.Extents(CrnLst)
         Dim UseCnt As Point3d = Center(BoxExt3)
         Dim TxtSze As Double = ActDbs.Textsize
         ' Scales the label to one fiftieth of the box width when the current text size is out of
@@ -206,7 +207,7 @@ Public Module Project
         PrjCod = Core.Application.GetSystemVariable("CGEOCS").ToString
         If IsInvalid(PrjCod) Then
             PrjCod = EvaluateDwgXrecord()
-            If IsValid(PrjCod) Then DwgCodeSet(PrjCod)
+            If GenStrings.IsValid(PrjCod) Then DwgCodeSet(PrjCod)
         End If
         Return PrjCod
     End Function ' ------------------------------------------------------------------
@@ -274,7 +275,7 @@ Public Module Project
                     Exit For
                 End If
             Next
-            If IsValid(IdsNam) Then Exit For
+            If GenStrings.IsValid(IdsNam) Then Exit For
         Next
         Return IdsNam
     End Function ' ------------------------------------------------------------------
@@ -293,7 +294,7 @@ Public Module Project
                     Exit For
                 End If
             Next
-            If IsValid(SysCat) Then Exit For
+            If GenStrings.IsValid(SysCat) Then Exit For
         Next
         Return SysCat
     End Function ' ------------------------------------------------------------------
@@ -302,7 +303,7 @@ Public Module Project
         Dim EpgNum As Integer = 0
 
         ' An empty name gives 0.
-        If IsValid(SysNam) Then
+        If GenStrings.IsValid(SysNam) Then
             Dim PrjSys As GeoCoordinateSystem = GeoCoordinateSystem.Create(SysNam)
 
             EpgNum = PrjSys.EPSGcode
@@ -432,7 +433,7 @@ Public Module Project
 
                             Case ".PRJ"
                                 Dim PrjTxt As String = File.ReadAllText(PrjFil).ToUpper
-                                If IsValid(PrjTxt) Then
+                                If GenStrings.IsValid(PrjTxt) Then
                                     PrjId = EvaluatePrjString(PrjTxt)
                                 End If
 
@@ -444,7 +445,7 @@ Public Module Project
                                 End If
                         End Select
                     End If
-                    If IsValid(PrjId) Then Exit For
+                    If GenStrings.IsValid(PrjId) Then Exit For
 
                 Next
         End Select
@@ -487,7 +488,7 @@ Public Module Project
         Dim DwgSys As String = Core.Application.GetSystemVariable("CGEOCS")
         ' The point is returned untransformed when the drawing has no system or already uses
         ' GeoSys.
-        If IsValid(DwgSys) AndAlso Not DwgSys.Equals(GeoSys) Then
+        If GenStrings.IsValid(DwgSys) AndAlso Not DwgSys.Equals(GeoSys) Then
             NewPnt = GeoCoordinateTransformer.TransformPoint(GeoSys, DwgSys, GeoPnt)
         End If
         ' A negative NumDec means no rounding. Only X and Y are rounded, and Z is kept as it is.
@@ -517,7 +518,7 @@ Public Module Project
 
     Public Function IsProjected(ByVal SysNam As String) As Boolean
         Dim PrjOk As Boolean = False
-        If IsValid(SysNam) Then
+        If GenStrings.IsValid(SysNam) Then
             Dim PrjSys As GeoCoordinateSystem = GeoCoordinateSystem.Create(SysNam)
 
             ' Any type other than projected, including geographic, gives False.
@@ -567,7 +568,7 @@ Public Module Project
     ''' DwgCodeGet.
     ''' </summary>
     Public Function SystemAssigned() As Boolean
-        Return IsValid(DwgCodeGet)
+        Return GenStrings.IsValid(DwgCodeGet)
     End Function ' ------------------------------------------------------------------------
 
     Public Function SystemDetails(Optional ByVal SysNam As String = "") As PrjDatRec
@@ -580,7 +581,7 @@ Public Module Project
         NewItm.UniVal = Core.Application.GetSystemVariable("INSUNITS")
         ' An empty name means the drawing's own system.
         If SysNam = "" Then SysNam = DwgCodeGet()
-        If IsValid(SysNam) Then
+        If GenStrings.IsValid(SysNam) Then
             ' If creating the system fails, the exception is caught. Fields set before the failure
             ' keep their values, and ValRes stays False.
             Try
@@ -839,7 +840,7 @@ Public Module Project
     Public Sub TransformFile(ByVal SrcNam As String,
                              ByVal TarNam As String,
                              ByVal FilNam As String)
-        If File.Exists(FilNam) AndAlso IsValid(SrcNam) AndAlso IsValid(TarNam) Then
+        If File.Exists(FilNam) AndAlso GenStrings.IsValid(SrcNam) AndAlso GenStrings.IsValid(TarNam) Then
             ' Output goes to a temporary file that is copied over the source only after every
             ' point has been written, so a failure partway through leaves the source file
             ' unchanged.
@@ -907,7 +908,7 @@ Public Module Project
     End Function ' ----------------------------------------------
     Public Function WktInfo(ByVal SysNam As String) As String
         Dim WktPrj As String = ""
-        If IsValid(SysNam) Then
+        If GenStrings.IsValid(SysNam) Then
             Dim PrjSys As GeoCoordinateSystem = GeoCoordinateSystem.Create(SysNam)
             WktPrj = PrjSys.WktRepresentation
         End If
@@ -916,7 +917,7 @@ Public Module Project
 
     Public Function XmlInfo(ByVal SysNam As String) As String
         Dim XmlPrj As String = ""
-        If IsValid(SysNam) Then
+        If GenStrings.IsValid(SysNam) Then
             Dim PrjSys As GeoCoordinateSystem = GeoCoordinateSystem.Create(SysNam)
             ' The declaration is changed to UTF-8 so that the text carries no UTF-16 declaration
             ' when it is saved as UTF-8.
@@ -1193,7 +1194,7 @@ Public Module Project
             Else
                 Dim MapDef As XmlElement = PrjDoc.SelectSingleNode("Metadata/MapProjectionDefinition")
 
-                If IsValid(MapDef.InnerText) Then
+                If GenStrings.IsValid(MapDef.InnerText) Then
                     PrjStr = EvaluatePrjString(MapDef.InnerText)
                 End If
             End If
@@ -1206,7 +1207,7 @@ Public Module Project
                     ' Takes the digits between "EPSG::" and the next tag. For example,
                     ' "EPSG::26915<" gives 26915.
                     Dim EpsStr As String = PrjTxt.Substring(KeyIdx + 6, EndIdx - KeyIdx - 6)
-                    If IsValid(EpsStr) Then PrjStr = FindAliasFromEpsg(GenStrings.ToInteger(EpsStr))
+                    If GenStrings.IsValid(EpsStr) Then PrjStr = FindAliasFromEpsg(GenStrings.ToInteger(EpsStr))
                 End If
             End If
         End If

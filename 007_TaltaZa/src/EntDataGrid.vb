@@ -1,11 +1,11 @@
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Teigha.DatabaseServices
 Imports System.Reflection
 
-Imports Acad = Autodesk.AutoCAD.ApplicationServices.Core.Application
-Imports MgdApp = Autodesk.AutoCAD.ApplicationServices
-Imports AcEd = Autodesk.AutoCAD.EditorInput
-Imports AcDbEnt = Autodesk.AutoCAD.DatabaseServices.Entity
-Imports AcDbObj = Autodesk.AutoCAD.DatabaseServices.DBObject
+Imports Acad = Bricscad.ApplicationServices.Application
+Imports MgdApp = Bricscad.ApplicationServices
+Imports AcEd = Bricscad.EditorInput
+Imports AcDbEnt = Teigha.DatabaseServices.Entity
+Imports AcDbObj = Teigha.DatabaseServices.DBObject
 Imports GenStr = DotNetSupp.GenStrings
 Imports GenDia = DotNetSupp.GenDialogs
 Imports GenMem = DotNetSupp.GenMemory
@@ -21,12 +21,12 @@ Imports GenNum = DotNetSupp.GenNumeric
 Imports GenOls = DotNetSupp.GenOutlook
 Imports GenReg = DotNetSupp.GenRegistry
 
-Imports AcadDb = Autodesk.AutoCAD.DatabaseServices
-Imports AcadGe = Autodesk.AutoCAD.Geometry
-Imports AcadGi = Autodesk.AutoCAD.GraphicsInterface
-Imports AcadWn = Autodesk.AutoCAD.Windows
+Imports AcadDb = Teigha.DatabaseServices
+Imports AcadGe = Teigha.Geometry
+Imports AcadGi = Teigha.GraphicsInterface
+Imports AcadWn = Bricscad.Windows
 
-Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Application
+Imports AcadApp = Bricscad.ApplicationServices.Application
 
 ''' <summary>
 ''' Grid editor for one entity data table. A single transaction, TrnAct, lives for the whole life of
@@ -39,7 +39,7 @@ Public Class EntDataGrid
     Dim HndStr As String = "Handle"
     Dim OidLst As New List(Of ObjectId)
     Dim WrkTbl As New System.Data.DataTable
-    Dim TrnAct As Autodesk.AutoCAD.DatabaseServices.Transaction = Nothing
+    Dim TrnAct As Teigha.DatabaseServices.Transaction = Nothing
     Dim NulCol As Color = Color.LightGray
     ''' <summary>
     ''' Maps property names to type names without the "System." prefix. Lookups ignore case, so
@@ -198,7 +198,7 @@ Public Class EntDataGrid
                         LstOid.Add(ObjMix2Oid(Str))
                     Next
                     Call SetSelection(ActEdt, LstOid)
-                    Call Highlight(ActEdt, LstOid)
+                    Call SupExtEditor.Highlight(ActEdt, LstOid)
                 End If
             ElseIf ActLst.Text.Equals("Select Range") = True Then
                 ' Positions are copied first because changing Selected inside the loop would
@@ -500,8 +500,8 @@ Public Class EntDataGrid
         WrkTbl = EntityData.GetDataTable(TblNam.Text, OidLst, DatOnl.Checked)
         Dim NamCol As System.Data.DataColumn = Nothing
         Dim DscCol As System.Data.DataColumn = Nothing
-        If WrkTbl.Columns.Contains("Name") = False Then NamCol = WrkTbl.Columns.Add("Name", GetType(String))
-        If WrkTbl.Columns.Contains("Desc") = False Then DscCol = WrkTbl.Columns.Add("Desc", GetType(String))
+        NamCol = If(WrkTbl.Columns("Name"), WrkTbl.Columns.Add("Name", GetType(String)))
+        DscCol = If(WrkTbl.Columns("Desc"), WrkTbl.Columns.Add("Desc", GetType(String)))
         For Each Rw As System.Data.DataRow In WrkTbl.Rows
             Dim Eid As ObjectId = ObjMix2Oid(CStr(Rw.ItemArray(0)))
             Dim Eqp As GenStr.StringPair = GetNameDesc(Eid.GetObject(AcadDb.OpenMode.ForRead))

@@ -19,35 +19,35 @@ Public Module ExtBrowser
             End If
 
             ' ask user for upper left corner point insetion
-            Dim PntOpts = New Autodesk.AutoCAD.EditorInput.PromptPointOptions(
+            Dim PntOpts = New Bricscad.EditorInput.PromptPointOptions(
                 vbNewLine & "DS> Pick Upper Left Corner:")
             ' Cancel or any other non-OK result skips creation but still restores the form.
             Dim PntRslt = SupExtEditor.ActEdt.GetPoint(PntOpts)
-            Dim Status As Autodesk.AutoCAD.EditorInput.PromptStatus = PntRslt.Status
+            Dim Status As Bricscad.EditorInput.PromptStatus = PntRslt.Status
 
-            If Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+            If Status = Bricscad.EditorInput.PromptStatus.OK Then
                 ' assign selected point to variable
-                Dim Point3d As Autodesk.AutoCAD.Geometry.Point3d = PntRslt.Value
-                Dim CurDb As Autodesk.AutoCAD.DatabaseServices.Database = Autodesk.AutoCAD.ApplicationServices.Core _
+                Dim Point3d As Teigha.Geometry.Point3d = PntRslt.Value
+                Dim CurDb As Teigha.DatabaseServices.Database = Bricscad.ApplicationServices _
                         .Application.DocumentManager.MdiActiveDocument.Database
 
                 'open table
-                Using Trn As Autodesk.AutoCAD.DatabaseServices.Transaction = CurDb.TransactionManager.StartTransaction
+                Using Trn As Teigha.DatabaseServices.Transaction = CurDb.TransactionManager.StartTransaction
                     'open table for writing
-                    Dim BlkTbl As Autodesk.AutoCAD.DatabaseServices.BlockTable = DirectCast(
-                            CurDb.BlockTableId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite),
-                            Autodesk.AutoCAD.DatabaseServices.BlockTable)
+                    Dim BlkTbl As Teigha.DatabaseServices.BlockTable = DirectCast(
+                            CurDb.BlockTableId.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite),
+                            Teigha.DatabaseServices.BlockTable)
                     'get current space for writing
-                    Dim BlkTrc As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord =
-                        DirectCast(Trn.GetObject(CurDb.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite),
-                                      Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+                    Dim BlkTrc As Teigha.DatabaseServices.BlockTableRecord =
+                        DirectCast(Trn.GetObject(CurDb.CurrentSpaceId, Teigha.DatabaseServices.OpenMode.ForWrite),
+                                      Teigha.DatabaseServices.BlockTableRecord)
 
                     ' create autocad MText 
-                    Using MxtObj = New Autodesk.AutoCAD.DatabaseServices.MText
+                    Using MxtObj = New Teigha.DatabaseServices.MText
                         MxtObj.SetDatabaseDefaults(CurDb)
                         ' define MText dimension & main data
                         MxtObj.Location = Point3d
-                        MxtObj.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.TopLeft
+                        MxtObj.Attachment = Teigha.DatabaseServices.AttachmentPoint.TopLeft
                         MxtObj.Width = 0.0#
                         ' \P is the MText paragraph break, so each browser line becomes its own
                         ' paragraph.

@@ -3,8 +3,8 @@ Public Class FigDetReport
     Private IsInit As Boolean = True
     Private FigPik As Boolean = False
 
-    Private FltCrv As Autodesk.AutoCAD.DatabaseServices.Curve = Nothing
-    Private FigCrv As Autodesk.AutoCAD.DatabaseServices.Curve = Nothing
+    Private FltCrv As Teigha.DatabaseServices.Curve = Nothing
+    Private FigCrv As Teigha.DatabaseServices.Curve = Nothing
     Private FigDat As List(Of Vertex3d)
 
     Private ObjKey As String = "FigDetRep"
@@ -25,30 +25,30 @@ Public Class FigDetReport
         'Pre-Select
         '================================================================================
 
-        Dim PtO As New Autodesk.AutoCAD.EditorInput.PromptEntityOptions(vbLf & "DS> Select Figure: ")
+        Dim PtO As New Bricscad.EditorInput.PromptEntityOptions(vbLf & "DS> Select Figure: ")
         PtO.SetRejectMessage(vbLf & "DS> Selection Error !")
         ' The True argument asks for an exact type match, so only these three entity types can be
         ' picked.
-        PtO.AddAllowedClass(GetType(Autodesk.AutoCAD.DatabaseServices.Line), True)
-        PtO.AddAllowedClass(GetType(Autodesk.AutoCAD.DatabaseServices.Polyline), True)
-        PtO.AddAllowedClass(GetType(Autodesk.AutoCAD.DatabaseServices.Polyline3d), True)
+        PtO.AddAllowedClass(GetType(Teigha.DatabaseServices.Line), True)
+        PtO.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline), True)
+        PtO.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline3d), True)
         ' Locked layers are allowed because the figure is only read, never changed.
         PtO.AllowObjectOnLockedLayer = True
 
-        Dim PtR As Autodesk.AutoCAD.EditorInput.PromptEntityResult = SupExtEditor.ActEdt.GetEntity(PtO)
+        Dim PtR As Bricscad.EditorInput.PromptEntityResult = SupExtEditor.ActEdt.GetEntity(PtO)
 
         '================================================================================
         'Process Figure
         '================================================================================
 
-        If PtR.Status <> Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+        If PtR.Status <> Bricscad.EditorInput.PromptStatus.OK Then
         Else
 
-            Dim crvId As Autodesk.AutoCAD.DatabaseServices.ObjectId = PtR.ObjectId
+            Dim crvId As Teigha.DatabaseServices.ObjectId = PtR.ObjectId
             ' The transaction is never committed; it only has to stay open while the entity is
             ' read and the report is built.
-            Using Trx As Autodesk.AutoCAD.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
-                Dim crvEn As Autodesk.AutoCAD.DatabaseServices.Entity = Trx.GetObject(crvId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+            Using Trx As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+                Dim crvEn As Teigha.DatabaseServices.Entity = Trx.GetObject(crvId, Teigha.DatabaseServices.OpenMode.ForRead)
                 FigCrv = crvEn
                 ' Stations are measured along this flattened copy, matching the vertices that are
                 ' dropped to elevation 0 below.
@@ -86,7 +86,7 @@ Public Class FigDetReport
             Dim numFormat0 As String = DotNetSupp.GenFormat.FormatStr(NumDec.Text, UseCom.Checked)
             Dim aziBrg As String = CStr(IIf(MapDefault.GenUseAzi, "Azi", "Brg"))
 
-            Dim DwgNam As String = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DWGPREFIX") & Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DWGNAME")
+            Dim DwgNam As String = Bricscad.ApplicationServices.Application.GetSystemVariable("DWGPREFIX") & Bricscad.ApplicationServices.Application.GetSystemVariable("DWGNAME")
             ' Takes the first character of the size entry as the HTML font size, e.g. "2 (10 pt)"
             ' gives size='2'. Every entry must therefore start with a single digit from 1 to 7.
             Dim FntHdr As String = "<font face='" & FntNam.Text & "' size='" & FntSiz.Text.Substring(0, 1) & "'>"
@@ -155,10 +155,10 @@ Public Class FigDetReport
             Dim sumRat As Double = 0.0
             Dim sumDeg As Double = 0.0
 
-            Dim pntBeg As Autodesk.AutoCAD.Geometry.Point3d = FigDat(0).Point
+            Dim pntBeg As Teigha.Geometry.Point3d = FigDat(0).Point
             ' PntEnd is walked along each leg using the bearing and distance as printed, rounded.
             ' This way the closure reflects the report's own numbers, not the drawing.
-            Dim PntEnd As Autodesk.AutoCAD.Geometry.Point3d = pntBeg
+            Dim PntEnd As Teigha.Geometry.Point3d = pntBeg
 
             For iPnt = 0 To FigDat.Count - 1
 
@@ -174,7 +174,7 @@ Public Class FigDetReport
                         sbHtml.Append(TD_Str & Format(FigDat(iPnt).Point.X, numFormat0) & TD_End)
                     End If
                     If ShoSta.Checked Then
-                        Dim VerPnt As Autodesk.AutoCAD.Geometry.Point3d = SupExtPoint3d.Flattened(FigDat(iPnt).Point, 0.0)
+                        Dim VerPnt As Teigha.Geometry.Point3d = SupExtPoint3d.Flattened(FigDat(iPnt).Point, 0.0)
                         Dim VerPrm As Double = FltCrv.GetParameterAtPoint(VerPnt)
                         Dim VerDis As Double = FltCrv.GetDistanceAtParameter(VerPrm)
                         sbHtml.Append(TD_Str & VerDis.ToString(numFormat0) & TD_End)
@@ -205,17 +205,17 @@ Public Class FigDetReport
                             sbHtml.Append("<td>&nbsp;</td>")
                         End If
 
-                        Dim pnt1 As Autodesk.AutoCAD.Geometry.Point3d = FigDat(iPnt + 0).Point
-                        Dim pnt2 As Autodesk.AutoCAD.Geometry.Point3d = FigDat(iPnt + 1).Point
+                        Dim pnt1 As Teigha.Geometry.Point3d = FigDat(iPnt + 0).Point
+                        Dim pnt2 As Teigha.Geometry.Point3d = FigDat(iPnt + 1).Point
 
-                        Dim hwtPnt As Autodesk.AutoCAD.Geometry.Point3d = SupExtPoint3d.HalfWayTo(pnt1, pnt2)
+                        Dim hwtPnt As Teigha.Geometry.Point3d = SupExtPoint3d.HalfWayTo(pnt1, pnt2)
 
                         Dim Az12 As Double = ExtMath.Azimuth(pnt1, pnt2)                                '03/19/2021
                         Dim Brg12 As String = IIf(MapDefault.GenUseAzi, DotNetSupp.GenFormat.FmtDmsAng(Az12, 0), DotNetSupp.GenFormat.FmtBearing(Az12, 0, 0))
                         Dim Dis12 As Double = ExtMath.Distance(pnt1, pnt2, False)
                         Dim Ddd12 As String = Format(Dis12, numFormat0)
 
-                        Dim pntHlf As Autodesk.AutoCAD.Geometry.Point3d = SupExtPoint3d.HalfWayTo(pnt1, pnt2)
+                        Dim pntHlf As Teigha.Geometry.Point3d = SupExtPoint3d.HalfWayTo(pnt1, pnt2)
                         ' The distance is parsed back from its formatted text, so the traverse
                         ' uses the value rounded to the chosen decimals. With 3 decimals, 100.0004
                         ' is walked as 100.000.
@@ -248,7 +248,7 @@ Public Class FigDetReport
                                     ' three-point arc below pass through the real curve.
                                     pntHlf = ExtCrv.ArcMid
                                     ArcLen = ExtCrv.ArcLen
-                                    Dim crvCen As Autodesk.AutoCAD.Geometry.Point3d
+                                    Dim crvCen As Teigha.Geometry.Point3d
                                     ' A positive bulge runs counterclockwise, so the center lies
                                     ' on the opposite side of the chord from a negative bulge. The
                                     ' center is offset from the chord midpoint by Radius − MidOrd.
@@ -317,7 +317,7 @@ Public Class FigDetReport
                             ' For arcs, both the 2D and 3D lengths are measured along the arc, not
                             ' along the chord.
                             If FigDat(iPnt).Bulge <> 0 Then
-                                Using objArc As New Autodesk.AutoCAD.Geometry.CircularArc3d(pnt1, pntHlf, pnt2)
+                                Using objArc As New Teigha.Geometry.CircularArc3d(pnt1, pntHlf, pnt2)
                                     ArcLen2D = ExtCircularArc.ArcLength2D(objArc)
                                     ArcLen3D = ExtCircularArc.ArcLength3D(objArc)
                                 End Using
@@ -402,7 +402,7 @@ Public Class FigDetReport
                 sbHtml.Append("</tr>")
                 ' Acres are shown only when INSUNITS is 2. At 43560 square feet per acre, 87120
                 ' gives 2.
-                If DotNetSupp.GenStrings.ToInteger(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("INSUNITS").ToString) = 2 Then    ' Feet
+                If DotNetSupp.GenStrings.ToInteger(Bricscad.ApplicationServices.Application.GetSystemVariable("INSUNITS").ToString) = 2 Then    ' Feet
                     sbHtml.Append("<tr>")
                     sbHtml.Append(TD_Str & "Acres:" & TD_End)
                     sbHtml.Append(TD_Str & DotNetSupp.GenDouble.DivideBy(Vertex3dList.Area(FigDat), 43560.0).ToString(numFormat0) & TD_End)

@@ -1,6 +1,6 @@
 Imports System.IO
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Teigha.Geometry
+Imports Teigha.DatabaseServices
 Imports DotNetSupp
 
 ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Text
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
 Imports DotNetSupp
 
 Partial Public Class MapPublish

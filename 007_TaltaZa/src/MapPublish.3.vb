@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Windows
 
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Teigha.DatabaseServices
 
 Imports DotNetSupp
 

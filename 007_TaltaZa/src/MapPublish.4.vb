@@ -1,10 +1,10 @@
 Imports System.Configuration.ConfigurationManager               'Ref: System.Configuration
 Imports System.Text                                             'Ref: System.Runtime
 Imports System.Windows.Forms                                    'Ref: System.Windows.Forms
-Imports Autodesk.AutoCAD.ApplicationServices.Core.Application
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices.Application
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
 Imports TaltaZa.ApplicationServices
 Imports DotNetSupp
 Imports TaltaZa.Symbology

@@ -1,5 +1,5 @@
 Imports DotNetSupp
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.Geometry
 
 Partial Public Class MapPublish
     Inherits System.Windows.Forms.Form

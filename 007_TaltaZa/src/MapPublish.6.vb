@@ -1,12 +1,12 @@
-Imports Autodesk.AutoCAD.Runtime
+Imports Teigha.Runtime
 Imports DotNetSupp.GenColor
 Imports DotNetSupp.GenFile
 Imports DotNetSupp.GenMath
 Imports DotNetSupp.GenStrings
 Imports DotNetSupp.GenSystem
 Imports Timer = System.Timers.Timer
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 
 Partial Public Class MapPublish
     Inherits System.Windows.Forms.Form
@@ -22,7 +22,7 @@ Partial Public Class MapPublish
             ' Converts from the drawing's coordinate code to LL84 latitude and longitude, and is
             ' disposed when the page is finished.
             Using Prj = New ProjectX(DwgCod, "LL84")
-                Dim DbsAct = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+                Dim DbsAct = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
                 Using Trn As Transaction = DbsAct.TransactionManager.StartTransaction
                     Dim ExtCen As Point3d = Prj.ToLatLon(SupExtEditor.Center(SupExtEditor.ActEdt))
                     ' The initial capacity only avoids early reallocations; the builder grows past

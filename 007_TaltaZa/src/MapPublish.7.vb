@@ -1,10 +1,10 @@
 Imports System.IO
 Imports System.Text
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Bricscad.EditorInput
+Imports Teigha.Runtime
+Imports Bricscad.ApplicationServices
 Imports DotNetSupp
 Imports TaltaZa.MapUtilities
 Imports TaltaZa.ProjectXUtilities
@@ -27,7 +27,7 @@ Partial Public Class MapPublish
             GenSystem.DoEvents()
             Dim rTblSft As Single = GeoFpv.Value / 100.0
             Using prjObj As New ProjectX(DwgCod, "LL84")
-                Dim docCur As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                Dim docCur As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                 Dim dbCur As Database = docCur.Database
                 Using tr As Transaction = dbCur.TransactionManager.StartTransaction()
                     ' The centre of the active view, turned into latitude and longitude, becomes
@@ -200,7 +200,7 @@ Partial Public Class MapPublish
                                             ' only when its DisplayString is not already a key, so
                                             ' XData wins when the same key appears in both.
                                             Dim dbHlt As Dictionary(Of String, String) = SupExtEntity.GetExtended(BlkRef, "DSMW_XDATA")
-                                            For Each hltCur As Autodesk.AutoCAD.DatabaseServices.Hyperlink In BlkRef.Hyperlinks
+                                            For Each hltCur As Teigha.DatabaseServices.HyperLink In BlkRef.Hyperlinks
                                                 If Not dbHlt.ContainsKey(hltCur.DisplayString) Then
                                                     dbHlt.Add(hltCur.DisplayString, hltCur.Name)
                                                 End If

@@ -1,8 +1,8 @@
 Imports System.IO
 Imports System.Text
 
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 
 Imports DotNetSupp
 Imports DotNetSupp.GenFormat

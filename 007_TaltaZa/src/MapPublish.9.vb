@@ -1,7 +1,7 @@
 Imports System.Text
 
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports DotNetSupp
 
 Partial Public Class MapPublish

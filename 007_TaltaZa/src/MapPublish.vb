@@ -1,14 +1,14 @@
 Imports System.ComponentModel
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.Windows
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Colors
-Imports Autodesk.AutoCAD.BoundaryRepresentation
-Imports acApp = Autodesk.AutoCAD.ApplicationServices.Application
-Imports acWinApp = Autodesk.AutoCAD.ApplicationServices.Application
+Imports Teigha.Runtime
+Imports Teigha.Geometry
+Imports Bricscad.Windows
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.Colors
+Imports Teigha.BoundaryRepresentation
+Imports acApp = Bricscad.ApplicationServices.Application
+Imports acWinApp = Bricscad.ApplicationServices.Application
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class MapPublish

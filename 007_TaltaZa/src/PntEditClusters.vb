@@ -1,10 +1,10 @@
 #Region "Imports"
 
 Imports DotNetSupp
-Imports Autodesk
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 
 #End Region
 
@@ -245,7 +245,7 @@ Partial Public Class PntEditClusters
             ' The group name is added only when the temporary group was made. Selecting it then
             ' rebuilds the grid.
             If Points.GroupMakeTemp Then
-                CheckAdd(GrpLst, "TempPointGroup")
+                GrpLst.CheckAdd("TempPointGroup")
                 GrpLst.Text = "TempPointGroup"
             End If
             Trans.Commit()

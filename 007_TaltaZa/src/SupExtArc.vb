@@ -4,26 +4,28 @@ Public Module SupExtArc
     ''' A half circle (TotalAngle = π) gives a bulge of 1 and a quarter circle about 0.414. A
     ''' positive bulge marks a counterclockwise segment.
     ''' </summary>
-    Public Function Bulge(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As Double
+    <Runtime.CompilerServices.Extension>
+    Public Function Bulge(ByVal ArcObj As Teigha.DatabaseServices.Arc) As Double
         '-- tangent of a quarter of the included angle in radians
         Return System.Math.Tan(ArcObj.TotalAngle * 0.25)
     End Function
 
-    Public Function Clockwise(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As Boolean
-        Dim PointList = New List(Of Autodesk.AutoCAD.Geometry.Point3d)(
+    Public Function Clockwise(ByVal ArcObj As Teigha.DatabaseServices.Arc) As Boolean
+        Dim PointList = New List(Of Teigha.Geometry.Point3d)(
             {ArcObj.StartPoint, ArcObj.EndPoint, ArcObj.Center})
         Return PointList.Clockwise
     End Function
 
-    Public Function MidPoint(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As Autodesk.AutoCAD.Geometry.Point3d
+    <Runtime.CompilerServices.Extension>
+    Public Function MidPoint(ByVal ArcObj As Teigha.DatabaseServices.Arc) As Teigha.Geometry.Point3d
         '-- get equivalent point along the parameter representation
         Return ArcObj.GetPointAtParameter((ArcObj.StartParam + ArcObj.EndParam) * 0.5)
     End Function
 
-    Public Function ToPolyline(ByVal ArcObj As Autodesk.AutoCAD.DatabaseServices.Arc) As _
-        Autodesk.AutoCAD.DatabaseServices.Polyline
+    Public Function ToPolyline(ByVal ArcObj As Teigha.DatabaseServices.Arc) As _
+        Teigha.DatabaseServices.Polyline
 
-        Dim OutObj = New Autodesk.AutoCAD.DatabaseServices.Polyline
+        Dim OutObj = New Teigha.DatabaseServices.Polyline
         OutObj.SetPropertiesFrom(ArcObj)
 
         '-- extract bulge from arc

@@ -4,37 +4,37 @@
 Public Module SupExtAttributeRef
 
     ' reference to the parent block definition
-    Public Function DefinitionId(ByRef AttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference) _
-        As Autodesk.AutoCAD.DatabaseServices.ObjectId
+    Public Function DefinitionId(ByRef AttRef As Teigha.DatabaseServices.AttributeReference) _
+        As Teigha.DatabaseServices.ObjectId
 
         ' This stays ObjectId.Null when the block has no attribute definitions or none matches the
         ' tag, so callers should test IsNull.
-        Dim OutObjID As Autodesk.AutoCAD.DatabaseServices.ObjectId = Autodesk.AutoCAD.DatabaseServices.ObjectId.Null
+        Dim OutObjID As Teigha.DatabaseServices.ObjectId = Teigha.DatabaseServices.ObjectId.Null
 
         ' get parent insert ObjectId
         Dim InsOid = AttRef.OwnerId
         ' get parent insert block data
-        InsOid = DirectCast(InsOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),
-            Autodesk.AutoCAD.DatabaseServices.BlockReference).BlockTableRecord
+        InsOid = DirectCast(InsOid.GetObject(Teigha.DatabaseServices.OpenMode.ForRead),
+            Teigha.DatabaseServices.BlockReference).BlockTableRecord
         ' get BlockTableRecord from associated block reference blockObjectId
-        Dim BlkTmr As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = DirectCast(
-            InsOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),
-            Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+        Dim BlkTmr As Teigha.DatabaseServices.BlockTableRecord = DirectCast(
+            InsOid.GetObject(Teigha.DatabaseServices.OpenMode.ForRead),
+            Teigha.DatabaseServices.BlockTableRecord)
 
         ' if block has attribute definitions
         If (BlkTmr.HasAttributeDefinitions) Then
             ' loop thru definition
-            For Each ObjOid As Autodesk.AutoCAD.DatabaseServices.ObjectId In BlkTmr
+            For Each ObjOid As Teigha.DatabaseServices.ObjectId In BlkTmr
                 ' check current definition
-                Dim Ent As Autodesk.AutoCAD.DatabaseServices.Entity =
-                    DirectCast(ObjOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),
-                        Autodesk.AutoCAD.DatabaseServices.Entity)
+                Dim Ent As Teigha.DatabaseServices.Entity =
+                    DirectCast(ObjOid.GetObject(Teigha.DatabaseServices.OpenMode.ForRead),
+                        Teigha.DatabaseServices.Entity)
                 ' if current entity is attrib definition
-                If TypeOf Ent Is Autodesk.AutoCAD.DatabaseServices.AttributeDefinition Then
+                If TypeOf Ent Is Teigha.DatabaseServices.AttributeDefinition Then
 
                     ' assign attribute definition to current entity
-                    Dim AttDef As Autodesk.AutoCAD.DatabaseServices.AttributeDefinition =
-                        DirectCast(Ent, Autodesk.AutoCAD.DatabaseServices.AttributeDefinition)
+                    Dim AttDef As Teigha.DatabaseServices.AttributeDefinition =
+                        DirectCast(Ent, Teigha.DatabaseServices.AttributeDefinition)
                     ' if attribute tag equal definition tag
                     If String.Compare(AttDef.Tag, AttRef.Tag, True) = 0 Then
                         ' new definition found assigned outObject
@@ -52,37 +52,37 @@ Public Module SupExtAttributeRef
     End Function
 
     ' reference to the parent block definition
-    Public Function Definition(ByRef AttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference) _
-        As Autodesk.AutoCAD.DatabaseServices.AttributeDefinition
+    Public Function Definition(ByRef AttRef As Teigha.DatabaseServices.AttributeReference) _
+        As Teigha.DatabaseServices.AttributeDefinition
 
         ' This is the same lookup as DefinitionId, but it returns the definition opened ForRead,
         ' or Nothing when no tag matches.
-        Dim OutObjID As Autodesk.AutoCAD.DatabaseServices.AttributeDefinition = Nothing
+        Dim OutObjID As Teigha.DatabaseServices.AttributeDefinition = Nothing
 
         ' get parent insert ObjectId
         Dim InsOid = AttRef.OwnerId
         ' get parent insert block data
-        InsOid = DirectCast(InsOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),
-            Autodesk.AutoCAD.DatabaseServices.BlockReference).BlockTableRecord
+        InsOid = DirectCast(InsOid.GetObject(Teigha.DatabaseServices.OpenMode.ForRead),
+            Teigha.DatabaseServices.BlockReference).BlockTableRecord
         ' get BlockTableRecord from associated block reference blockObjectId
-        Dim BlkTmr As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = DirectCast(
-            InsOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),
-            Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+        Dim BlkTmr As Teigha.DatabaseServices.BlockTableRecord = DirectCast(
+            InsOid.GetObject(Teigha.DatabaseServices.OpenMode.ForRead),
+            Teigha.DatabaseServices.BlockTableRecord)
 
         ' if block has attribute definitions
         If (BlkTmr.HasAttributeDefinitions) Then
             ' loop thru definition
-            For Each ObjOid As Autodesk.AutoCAD.DatabaseServices.ObjectId In BlkTmr
+            For Each ObjOid As Teigha.DatabaseServices.ObjectId In BlkTmr
                 ' check current definition
-                Dim Ent As Autodesk.AutoCAD.DatabaseServices.Entity =
-                    DirectCast(ObjOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),
-                        Autodesk.AutoCAD.DatabaseServices.Entity)
+                Dim Ent As Teigha.DatabaseServices.Entity =
+                    DirectCast(ObjOid.GetObject(Teigha.DatabaseServices.OpenMode.ForRead),
+                        Teigha.DatabaseServices.Entity)
                 ' if current entity is attrib definition
-                If TypeOf Ent Is Autodesk.AutoCAD.DatabaseServices.AttributeDefinition Then
+                If TypeOf Ent Is Teigha.DatabaseServices.AttributeDefinition Then
 
                     ' assign attribute definition to current entity
-                    Dim AttDef As Autodesk.AutoCAD.DatabaseServices.AttributeDefinition =
-                        DirectCast(Ent, Autodesk.AutoCAD.DatabaseServices.AttributeDefinition)
+                    Dim AttDef As Teigha.DatabaseServices.AttributeDefinition =
+                        DirectCast(Ent, Teigha.DatabaseServices.AttributeDefinition)
                     ' if attribute tag equal definition tag
                     If String.Compare(AttDef.Tag, AttRef.Tag, True) = 0 Then
                         ' new definition found assigned outObject
@@ -98,8 +98,8 @@ Public Module SupExtAttributeRef
     End Function
 
     ' update attribute field based on provided object Id
-    Public Sub FieldUpdate(ByRef AttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference,
-                               ByVal InsOid As Autodesk.AutoCAD.DatabaseServices.ObjectId)
+    Public Sub FieldUpdate(ByRef AttRef As Teigha.DatabaseServices.AttributeReference,
+                               ByVal InsOid As Teigha.DatabaseServices.ObjectId)
         ' if  attribute has field
         If (AttRef.HasFields) Then
             ' assign InsOid ObjectID to string
@@ -109,10 +109,10 @@ Public Module SupExtAttributeRef
             ' second call with another id changes nothing. A child without the placeholder is
             ' still re-evaluated unchanged. The field is opened ForWrite, so it needs a writable
             ' transaction.
-            Dim FldOid As Autodesk.AutoCAD.DatabaseServices.ObjectId = AttRef.GetField
-            Dim FldCld As Autodesk.AutoCAD.DatabaseServices.Field() =
-                DirectCast(FldOid.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite),
-                    Autodesk.AutoCAD.DatabaseServices.Field).GetChildren
+            Dim FldOid As Teigha.DatabaseServices.ObjectId = AttRef.GetField
+            Dim FldCld As Teigha.DatabaseServices.Field() =
+                DirectCast(FldOid.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite),
+                    Teigha.DatabaseServices.Field).GetChildren
 
             For Ik As Integer = 0 To FldCld.Length - 1
                 With FldCld(Ik)
@@ -130,12 +130,12 @@ Public Module SupExtAttributeRef
     End Sub
 
     ' return insert object that own the current attribute
-    Public Function ParentInsert(ByRef AttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference,
-            Optional ByVal OpnMod As Autodesk.AutoCAD.DatabaseServices.OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead) _
-            As Autodesk.AutoCAD.DatabaseServices.BlockReference
+    Public Function ParentInsert(ByRef AttRef As Teigha.DatabaseServices.AttributeReference,
+            Optional ByVal OpnMod As Teigha.DatabaseServices.OpenMode = Teigha.DatabaseServices.OpenMode.ForRead) _
+            As Teigha.DatabaseServices.BlockReference
         ' The cast assumes the owner is a block reference. Pass ForWrite in OpnMod to edit the
         ' insert.
-        Return DirectCast(AttRef.OwnerId.GetObject(OpnMod), Autodesk.AutoCAD.DatabaseServices.BlockReference)
+        Return DirectCast(AttRef.OwnerId.GetObject(OpnMod), Teigha.DatabaseServices.BlockReference)
     End Function
 
     ''' <summary>
@@ -143,17 +143,17 @@ Public Module SupExtAttributeRef
     ''' attribute's color index. A single-line attribute gets a new MText that is not added to any
     ''' database, so the caller must append it.
     ''' </summary>
-    Public Function ToMtext(ByVal AttRef As Autodesk.AutoCAD.DatabaseServices.AttributeReference) _
-        As Autodesk.AutoCAD.DatabaseServices.MText
+    Public Function ToMtext(ByVal AttRef As Teigha.DatabaseServices.AttributeReference) _
+        As Teigha.DatabaseServices.MText
 
         If AttRef.IsMTextAttribute Then
-            Dim attMTxt As Autodesk.AutoCAD.DatabaseServices.MText = AttRef.MTextAttribute
+            Dim attMTxt As Teigha.DatabaseServices.MText = AttRef.MTextAttribute
             attMTxt.ColorIndex = AttRef.ColorIndex
             Return attMTxt
         Else
             ' %%d is the degree control code in single-line text, and MText needs the real
             ' character instead.
-            Dim multTxt = New Autodesk.AutoCAD.DatabaseServices.MText With {
+            Dim multTxt = New Teigha.DatabaseServices.MText With {
                             .Color = AttRef.Color,
                             .Contents = AttRef.TextString.Replace("%%d", "°"),
                             .Layer = AttRef.Layer,
@@ -162,7 +162,7 @@ Public Module SupExtAttributeRef
             Dim rotVal = AttRef.Rotation
             ' Rotation is in radians, and cos/sin turn it into a unit direction. For example, π/2
             ' gives (0, 1, 0).
-            multTxt.Direction = New Autodesk.AutoCAD.Geometry.Vector3d(System.Math.Cos(rotVal),
+            multTxt.Direction = New Teigha.Geometry.Vector3d(System.Math.Cos(rotVal),
                 System.Math.Sin(rotVal), 0)
             multTxt.TextHeight = AttRef.Height
             multTxt.TextStyleId = AttRef.TextStyleId
@@ -175,29 +175,29 @@ Public Module SupExtAttributeRef
             ' to AlignmentPoint. Left bottom text keeps Position, since left baseline text does
             ' not use AlignmentPoint.
             Select Case AttRef.VerticalMode
-                Case Autodesk.AutoCAD.DatabaseServices.TextVerticalMode.TextTop
+                Case Teigha.DatabaseServices.TextVerticalMode.TextTop
                     Select Case AttRef.HorizontalMode
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextLeft
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.TopLeft
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextLeft
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.TopLeft
                             multTxt.Location = AttRef.AlignmentPoint
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextCenter
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.TopCenter
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextCenter
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.TopCenter
                             multTxt.Location = AttRef.AlignmentPoint
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextRight
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.TopRight
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextRight
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.TopRight
                             multTxt.Location = AttRef.AlignmentPoint
                     End Select
                     multTxt.Location = AttRef.AlignmentPoint
-                Case Autodesk.AutoCAD.DatabaseServices.TextVerticalMode.TextVerticalMid
+                Case Teigha.DatabaseServices.TextVerticalMode.TextVerticalMid
                     Select Case AttRef.HorizontalMode
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextLeft
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.MiddleLeft
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextLeft
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.MiddleLeft
                             multTxt.Location = AttRef.AlignmentPoint
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextCenter
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.MiddleCenter
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextCenter
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.MiddleCenter
                             multTxt.Location = AttRef.AlignmentPoint
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextRight
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.MiddleRight
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextRight
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.MiddleRight
                             multTxt.Location = AttRef.AlignmentPoint
                     End Select
                     ' Middle alignment shifts by an eighth of the actual height. For example, an
@@ -205,13 +205,13 @@ Public Module SupExtAttributeRef
                     modeShift = -(multTxt.ActualHeight * 0.125)
                 Case Else
                     Select Case AttRef.HorizontalMode
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextLeft
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.BottomLeft
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextCenter
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.BottomCenter
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextLeft
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.BottomLeft
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextCenter
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.BottomCenter
                             multTxt.Location = AttRef.AlignmentPoint
-                        Case Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextRight
-                            multTxt.Attachment = Autodesk.AutoCAD.DatabaseServices.AttachmentPoint.BottomRight
+                        Case Teigha.DatabaseServices.TextHorizontalMode.TextRight
+                            multTxt.Attachment = Teigha.DatabaseServices.AttachmentPoint.BottomRight
                             multTxt.Location = AttRef.AlignmentPoint
                     End Select
             End Select
@@ -222,7 +222,7 @@ Public Module SupExtAttributeRef
                 ' The angle of Direction is measured on a default Plane and passed through
                 ' Math2Azimuth before the 270 offset is added.
                 Dim angVal = DotNetSupp.GenMath.Math2Azimuth(
-                    multTxt.Direction.AngleOnPlane(New Autodesk.AutoCAD.Geometry.Plane))
+                    multTxt.Direction.AngleOnPlane(New Teigha.Geometry.Plane))
                 multTxt.Location = ExtMath.PntPolar(locVal, angVal + 270.0#, modeShift, Double.MinValue)
             End If
 

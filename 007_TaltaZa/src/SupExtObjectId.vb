@@ -1,9 +1,10 @@
 Imports System.Runtime.CompilerServices
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.Colors
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.Runtime
+Imports Bricscad.ApplicationServices
+Imports Core = Bricscad.ApplicationServices
+Imports Teigha.Colors
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Teigha.Runtime
 Imports DotNetSupp
 
 #Disable Warning IDE1006 ' Naming Styles

@@ -209,7 +209,7 @@ Partial Public Class AppCommand
                   LocStr = SupExtPoint3d.ToStringXYZ(BlkRef.Position, "")
                   ' The first character of the tag is dropped and the rest is read as the number.
                   ' For example, "C12" gives 12.
-                  TagNum = ToInteger(TagAtt.Substring(1))
+                  TagNum = GenStrings.ToInteger(TagAtt.Substring(1))
                   LnkStr = BlkXd(2).Value.ToString
                   ' SortedDictionary keeps the rows in tag-number order. For a duplicate number
                   ' only the first tag is kept and a warning is echoed.
@@ -556,7 +556,7 @@ Partial Public Class AppCommand
                     ' example, 10 + 360 - 30 = 340.
                     AglMid = Azimuth(CrvCen, MidPnt) + 360.0
                     PntLst = New List(Of Point3d) From {MidPnt, EndPnt, CrvCen}
-                    If Clockwise(PntLst) = True Then
+                    If SupExtPoint3d.Clockwise(PntLst) = True Then
                       ArcCen = PntPolar(CrvCen, AglMid - CrvFac, Distance(CrvCen, MidPnt, False), Double.MinValue)
                     Else
                       ArcCen = PntPolar(CrvCen, AglMid + CrvFac, Distance(CrvCen, MidPnt, False), Double.MinValue)
@@ -739,7 +739,7 @@ Partial Public Class AppCommand
                     For Each LstOid As ObjectId In CurLst
                       TblNms = EntityData.TableList(LstOid)
                       For Each TblLnk As String In TblNms
-                        CheckAdd(TblLst, TblLnk)
+                        GenStrings.CheckAdd(TblLst, TblLnk)
                       Next
                     Next
                     ' Attached tables are merged in name order. For a column found in several
@@ -836,7 +836,7 @@ Partial Public Class AppCommand
                                   Case "Integer"
                                     FltTxt = FltVal
                                   Case "Station"
-                                    FltTxt = FmtStation(FltVal, ToInteger(FltWrd(1)))
+                                    FltTxt = FmtStation(FltVal, GenStrings.ToInteger(FltWrd(1)))
                                   Case "String"
                                     FltTxt = FltVal
                                 End Select
@@ -1057,11 +1057,11 @@ Partial Public Class AppCommand
             AttDic("ZVALUE") = ElevAtP.ToString(SurSptFmt)
             Dim ColArr() As String = ColFrm.Split(","c)
             If ElevAtP < 0 Then
-              BlkRef.ColorIndex = ToInteger(ColArr(0))
+              BlkRef.ColorIndex = GenStrings.ToInteger(ColArr(0))
             ElseIf ElevAtP > 0 Then
-              BlkRef.ColorIndex = ToInteger(ColArr(2))
+              BlkRef.ColorIndex = GenStrings.ToInteger(ColArr(2))
             Else
-              BlkRef.ColorIndex = ToInteger(ColArr(1))
+              BlkRef.ColorIndex = GenStrings.ToInteger(ColArr(1))
             End If
           Else
             AttDic("ZVALUE") = "????"

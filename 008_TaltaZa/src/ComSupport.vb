@@ -13,7 +13,8 @@ Imports Teigha.Runtime
 
 Imports TgaExt = Teigha.DatabaseServices
 
-Imports ClipEngine
+Imports ClipEngine = Clipper2Lib
+Imports Clipper2Lib
 
 Module ComSupport
 
@@ -143,7 +144,7 @@ Module ComSupport
         Dim Tction As Transaction = ActDbs.TransactionManager.TopTransaction
         Dim BltRec As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForWrite)
         ExtPts = BoxExt.Points2D(False)
-        If IsValid(DwgCod) And IsValid(BoxSys) Then
+        If GenStrings.IsValid(DwgCod) And GenStrings.IsValid(BoxSys) Then
             ' Reprojection happens only when both systems are known and their codes differ,
             ' ignoring case.
             If Not DwgCod.ToUpper.Equals(BoxSys.ToUpper) Then
@@ -305,7 +306,7 @@ Module ComSupport
                     ' Each layer is reprojected from its EPSG alias to the drawing system after it
                     ' is drawn. Its extents are reprojected with it, so the final zoom covers the
                     ' reprojected geometry.
-                    If IsValid(DwgCod) AndAlso IsValid(EpsNam) Then
+                    If GenStrings.IsValid(DwgCod) AndAlso GenStrings.IsValid(EpsNam) Then
                         If EpsNam.ToUpper <> DwgCod.ToUpper Then
                             Using NewPrj As New ProjectX(EpsNam, DwgCod)
                                 NewPrj.TransformObjects(TrnLst)

@@ -68,7 +68,7 @@ Public Class EntDataLabel
                             ' Fewer than three points cannot enclose an area, so lines and points
                             ' get no centroid label.
                             If ObjPts.Count > 2 Then
-                                Dim AppPnt As Point3d = Flattened(Centroid(ObjPts, SupExtPoint3d.CentroidMethod.AlwaysInside), 0)
+                                Dim AppPnt As Point3d = SupExtPoint3d.Flattened(Centroid(ObjPts, SupExtPoint3d.CentroidMethod.AlwaysInside), 0)
                                 ' The text starts as "???"; the label's content lives in the XData
                                 ' attached below.
                                 Dim AppOid As ObjectId = AddMtext(MspRec, AppPnt, 0, AttachmentPoint.MiddleCenter, "???")

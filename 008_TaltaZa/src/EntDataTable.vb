@@ -228,7 +228,7 @@ Public Class EntDataTable
         If Not System.Diagnostics.Debugger.IsAttached Then Me.Text = "TaltaZa " & Me.Text
         ' Clips the button to its inner area. On a 24x24 button this is a 16x16 square at (6,6),
         ' which hides the border.
-        LnkScn.Region = New Region(New Rectangle(6, 6, LnkScn.Width - 8, LnkScn.Height - 8))
+        LnkScn.Region = New System.Drawing.Region(New Rectangle(6, 6, LnkScn.Width - 8, LnkScn.Height - 8))
         ' Restores the Update Table toggle that FormClosing saved.
         TblUpd.Checked = CBool(DotNetSupp.GenRegistry.RegGetValue("TaltaZa", ObjKey, "TblUpd", False))
         Using Trans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction

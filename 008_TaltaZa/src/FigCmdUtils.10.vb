@@ -301,12 +301,13 @@ Partial Module FigCmdUtils
                 Dim FltSet As Boolean = False
                 Dim LstStd As New List(Of Vertex3d)
                 Dim LstPnt As List(Of Point3d) = Vertex3dList.Points(FigVrt)
-                For Inx As Integer = 0 To LstStp.Count - 1
+                For Inx As Integer = 0 To LstStp.Count
                     ' Each entry of LstStp describes the segment from vertex Inx to Inx + 1. A
                     ' run of consecutive segments equal to StpVal shrinks to its first vertex,
                     ' the midpoint of its first segment and the midpoint of its last segment.
-                    ' Every other segment keeps only its start vertex.
-                    If LstStp.Item(Inx) <> StpVal Then
+                    ' Every other segment keeps only its start vertex; the last pass (Inx =
+                    ' LstStp.Count) adds the end vertex.
+                    If Inx = LstStp.Count OrElse LstStp.Item(Inx) <> StpVal Then
                         If FltSet Then
                             ' FltSet is only true after an earlier pass, so Inx is at least 1
                             ' here. The midpoint is taken on the last step segment of the run,

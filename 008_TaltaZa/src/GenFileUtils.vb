@@ -357,7 +357,7 @@ Public Module GenFileUtils
                         verDat = verDat.Substring(17).Replace("(", "").Replace(");", "")
                         verDat = verDat.Replace("#", "").Replace(".", "")
                         ifcStr = New List(Of String)(verDat.Split(","))
-                        Dim parId As Integer = ToInteger(ifcStr(0))
+                        Dim parId As Integer = GenStrings.ToInteger(ifcStr(0))
                         If ifcFace.ContainsKey(parId) Then
                             ' IfcObject is a structure, so the dictionary returns a copy. The copy
                             ' has to be written back or the change to ObjTyp is lost.
@@ -375,7 +375,7 @@ Public Module GenFileUtils
                         Dim ptmLst As New List(Of Point3d)
                         For Each verIdS As String In ifcStr
                             ' A reference that is not a single cartesian point makes Item throw.
-                            ptmLst.Add(ifcPnt.Item(ToInteger(verIdS)))
+                            ptmLst.Add(ifcPnt.Item(GenStrings.ToInteger(verIdS)))
                         Next
                         ' Loops with fewer vertices than the prompted minimum are dropped.
                         If ptmLst.Count >= verRes.Value Then
@@ -394,7 +394,7 @@ Public Module GenFileUtils
                         verDat = verDat.Substring(22).Replace(",$,$,(", "),").Replace("),$);", "")
                         verDat = verDat.Replace("),(", "|").Replace("(", "").Replace(")", "")
                         ifcStr = New List(Of String)(verDat.Split("|"))
-                        Dim gmtKey As Integer = ToInteger(ifcStr(0).Replace("#", ""))
+                        Dim gmtKey As Integer = GenStrings.ToInteger(ifcStr(0).Replace("#", ""))
                         If ifcLst.ContainsKey(gmtKey) Then
                             Dim ptmLst As List(Of Point3d) = ifcLst(gmtKey)
                             For II As Integer = 1 To ifcStr.Count - 1
@@ -408,7 +408,7 @@ Public Module GenFileUtils
                                 For Each vertId As String In faceNxt
                                     ' Face indices in the file start at 1, and list indices start
                                     ' at 0.
-                                    newIfc.PntLst.Add(ptmLst(ToInteger(vertId) - 1))
+                                    newIfc.PntLst.Add(ptmLst(GenStrings.ToInteger(vertId) - 1))
                                 Next
                                 ifcFace.Add(ifcFace.Count, newIfc)
                             Next

@@ -7,8 +7,8 @@ Imports Teigha.GraphicsInterface
 Imports Teigha.Colors
 Imports System.Math
 Imports Teigha.Runtime
-Imports HostMgd.EditorInput
-Imports HostMgd.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Bricscad.ApplicationServices
 Imports Teigha.LayerManager
 Imports Teigha.Windows
 

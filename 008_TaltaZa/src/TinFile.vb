@@ -147,7 +147,7 @@ Public Class TinFile
 	''' <summary>
 	''' Filters in plan only, with inclusive bounds; Z is ignored. The result is a new list.
 	''' </summary>
-	Default Public ReadOnly Property Points(LimExt As Extents3d) As List(Of Point3d)
+	Public ReadOnly Property Points(LimExt As Extents3d) As List(Of Point3d)
 		Get
 			Dim ExtPnt As New List(Of Point3d)
 			Dim LimPnt As Point3d
@@ -563,7 +563,7 @@ Public Class TinFile
 						Dim FleNum As Integer = FreeFile()
 						' Record length -1 with FileGet and no record number reads from the
 						' current position.
-						FileOpen(FleNum, FilNam, OpenMode.Binary, OpenAccess.Default, OpenShare.Default, -1)
+						FileOpen(FleNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary, OpenAccess.Default, OpenShare.Default, -1)
 						FileGet(FleNum, OldHed)
 						SetVarsFromHeader(OldHed)
 						If Not HdrOnl Then
@@ -713,7 +713,7 @@ Public Class TinFile
 					SvyNum = CInt((FileLen(FleNam) - 30) / 30)
 					SvyLst = New List(Of SvyPoint)
 					FleNum = FreeFile()
-					FileOpen(FleNum, FleNam, OpenMode.Binary, OpenAccess.Default, OpenShare.Default, -1)
+					FileOpen(FleNum, FleNam, Microsoft.VisualBasic.OpenMode.Binary, OpenAccess.Default, OpenShare.Default, -1)
 					'throw away the first 30 bytes
 					LinTmp = InputString(FleNum, 30)
 					For TinNum As Integer = 0 To SvyNum - 1
@@ -748,7 +748,7 @@ Public Class TinFile
 					Dim ColMin As Integer
 					LstTri = 0
 					TinHdl = FreeFile()
-					FileOpen(TinHdl, FilNam, OpenMode.Binary, OpenAccess.Default, OpenShare.Default, -1)
+					FileOpen(TinHdl, FilNam, Microsoft.VisualBasic.OpenMode.Binary, OpenAccess.Default, OpenShare.Default, -1)
 					Seek(TinHdl, 1)
 					FileGet(TinHdl, DefEsp)
 					FileGet(TinHdl, LstTri)
@@ -866,7 +866,7 @@ Public Class TinFile
 				Dim NxtPnt As Point3d
 				Dim CurTri As TinSupport.TinTriangle
 				FleNum = FreeFile()
-				FileOpen(FleNum, FilNam, OpenMode.Binary, OpenAccess.Read, OpenShare.Default, -1)
+				FileOpen(FleNum, FilNam, Microsoft.VisualBasic.OpenMode.Binary, OpenAccess.Read, OpenShare.Default, -1)
 				' The header check looks only at the first 256 characters of the file.
 				FirLin = InputString(FleNum, 256)
 				FileClose(FleNum)

@@ -20,9 +20,43 @@ Namespace Teigha.DatabaseServices
         BottomRight = 9
     End Enum
 
+    Public Enum DataType
+        Unknown = 0
+        [Long] = 1
+        [Double] = 2
+        [String] = 4
+        [Date] = 8
+        Point = 16
+        Point3d = 32
+        ObjectId = 64
+        Buffer = 128
+        ResultBuffer = 256
+        General = 512
+    End Enum
+
+    Public Enum UnitType
+        Unitless = 0
+        Distance = 1
+        Angle = 2
+        Area = 4
+        Volume = 8
+    End Enum
+
+    ''' <summary>A cell value's data type and unit type.</summary>
+    Public Structure DataTypeParameter
+        Public Sub New(dataType As DataType, unitType As UnitType)
+            Me.DataType = dataType
+            Me.UnitType = unitType
+        End Sub
+
+        Public ReadOnly Property DataType As DataType
+        Public ReadOnly Property UnitType As UnitType
+    End Structure
+
     ''' <summary>The stored state of one table cell.</summary>
     Friend Structure TblCel
-        Friend Val As Object, TxtHgt As Double, Aln As CellAlignment, Sty As String, MrgLft As Double, MrgRgt As Double
+        Friend Val As Object, TxtHgt As Double, Aln As CellAlignment, Sty As String, MrgLft As Double, MrgRgt As Double, DatFmt As String
+        Friend BlkIdn As ObjectId, BlkScl As Double, BlkFit As Boolean
     End Structure
 
     ''' <summary>One border of a cell (only its margin).</summary>
@@ -92,6 +126,34 @@ Namespace Teigha.DatabaseServices
             TblVal.CelAt(RowIdx, ColIdx)
             Me.RowIdx = RowIdx : Me.ColIdx = ColIdx
         End Sub
+
+        ''' <summary>The type of the cell's value: Long for whole numbers, Double, String, Date, or General when empty.</summary>
+        Public ReadOnly Property DataType As DataTypeParameter
+            Get
+                Dim CelVal As Object = Value
+                Dim TypVal As Teigha.DatabaseServices.DataType = Teigha.DatabaseServices.DataType.General
+                If TypeOf CelVal Is Double OrElse TypeOf CelVal Is Single OrElse TypeOf CelVal Is Decimal Then
+                    TypVal = Teigha.DatabaseServices.DataType.Double
+                ElseIf TypeOf CelVal Is Integer OrElse TypeOf CelVal Is Long OrElse TypeOf CelVal Is Short Then
+                    TypVal = Teigha.DatabaseServices.DataType.Long
+                ElseIf TypeOf CelVal Is String Then
+                    TypVal = Teigha.DatabaseServices.DataType.String
+                ElseIf TypeOf CelVal Is Date Then
+                    TypVal = Teigha.DatabaseServices.DataType.Date
+                End If
+                Return New DataTypeParameter(TypVal, UnitType.Unitless)
+            End Get
+        End Property
+
+        ''' <summary>Format string of the value, e.g. "%lu2%pr3" (decimal units, 3 places).</summary>
+        Public Property DataFormat As String
+            Get
+                Return If(TblVal.CelAt(RowIdx, ColIdx).DatFmt, "")
+            End Get
+            Set(value As String)
+                TblVal.EditCel(RowIdx, ColIdx, Sub(ByRef C As TblCel) C.DatFmt = value)
+            End Set
+        End Property
 
         Public Property Value As Object
             Get
@@ -303,6 +365,20 @@ Namespace Teigha.DatabaseServices
         Public Sub RecomputeTableBlock(forceUpdate As Boolean)
         End Sub
 
+        ''' <summary>Shows a block in a cell, fitted to the cell when autoFit.</summary>
+        Public Sub SetBlockTableRecordId(row As Integer, col As Integer, blkId As ObjectId, autoFit As Boolean)
+            EditCel(row, col, Sub(ByRef C As TblCel)
+                                  C.BlkIdn = blkId : C.BlkFit = autoFit
+                              End Sub)
+        End Sub
+
+        ''' <summary>Scale of the block in a cell.</summary>
+        Public Sub SetBlockScale(row As Integer, col As Integer, scale As Double)
+            EditCel(row, col, Sub(ByRef C As TblCel)
+                                  C.BlkScl = scale : C.BlkFit = False
+                              End Sub)
+        End Sub
+
         Friend Function CelAt(RowIdx As Integer, ColIdx As Integer) As TblCel
             If RowIdx < 0 OrElse RowIdx >= RowHgt.Count OrElse ColIdx < 0 OrElse ColIdx >= ColWid.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
             Return CelLst(RowIdx * ColWid.Count + ColIdx)
@@ -366,6 +442,18 @@ Namespace Teigha.DatabaseServices
                 MtxVal = If(value Is Nothing, Nothing, CType(value.Clone(), MText))
             End Set
         End Property
+
+        ''' <summary>Starts the (single) leader line at its arrow head point; returns its index, 0.</summary>
+        Public Function AddLeaderLine(point As Point3d) As Integer
+            TouchMe()
+            VtxLst = New List(Of Point3d) From {point}
+            Return 0
+        End Function
+
+        Public Sub AddLastVertex(leaderLineIndex As Integer, point As Point3d)
+            TouchMe()
+            VtxLst.Add(point)
+        End Sub
 
         Public Function GetVertex(leaderLineIndex As Integer, index As Integer) As Point3d
             If index < 0 OrElse index >= VtxLst.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
@@ -459,6 +547,12 @@ Namespace Teigha.DatabaseServices
                 DimSty = value
             End Set
         End Property
+
+        ''' <summary>Dimension variable overrides of this dimension (plain holders).</summary>
+        Public Property Dimse1 As Boolean
+        Public Property Dimse2 As Boolean
+        Public Property Dimtih As Boolean = True
+        Public Property Dimtoh As Boolean = True
     End Class
 
     ''' <summary>An aligned dimension between two extension line points.</summary>
@@ -521,6 +615,9 @@ Namespace Teigha.DatabaseServices
 
         Friend PosPnt As Point3d
         Friend LblTxt As String = ""
+
+        ''' <summary>Notes shown with the marker (a plain holder).</summary>
+        Public Property Notes As String = ""
 
         Public Property Position As Point3d
             Get

@@ -171,4 +171,42 @@ Namespace Teigha.Colors
         End Function
     End Class
 
+    ''' <summary>How a transparency is given.</summary>
+    Public Enum TransparencyMethod
+        ByLayer = 0
+        ByBlock = 1
+        ByAlpha = 2
+        ErrorValue = 3
+    End Enum
+
+    ''' <summary>Transparency: ByLayer, ByBlock or an alpha value (0 clear to 255 opaque).</summary>
+    Public Structure Transparency
+        Private ReadOnly TrnMtd As TransparencyMethod
+        Private ReadOnly AlpVal As Byte
+
+        Public Sub New(transparencyMethod As TransparencyMethod)
+            TrnMtd = transparencyMethod
+            AlpVal = 255
+        End Sub
+
+        Public Sub New(alpha As Byte)
+            TrnMtd = TransparencyMethod.ByAlpha
+            AlpVal = alpha
+        End Sub
+
+        Public ReadOnly Property IsByAlpha As Boolean
+            Get
+                Return TrnMtd = TransparencyMethod.ByAlpha
+            End Get
+        End Property
+
+        ''' <summary>The alpha value; only an alpha transparency has one.</summary>
+        Public ReadOnly Property Alpha As Byte
+            Get
+                If Not IsByAlpha Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.NotApplicable)
+                Return AlpVal
+            End Get
+        End Property
+    End Structure
+
 End Namespace

@@ -281,6 +281,132 @@ Namespace Teigha.DatabaseServices
             Return GetFirstDerivative(GetParameterAtPoint(point))
         End Function
 
+        ''' <summary>The pieces of the curve between the given points (each taken at its closest point on
+        ''' the curve), in curve order, as new curves with the curve's properties: lines and arcs give
+        ''' pieces of their kind, a light-weight polyline polylines, a circle arcs (none for fewer than
+        ''' two points); a closed polyline is cut open at the first point.</summary>
+        Public Function GetSplitCurves(points As Point3dCollection) As DBObjectCollection
+            Dim SplCol As New DBObjectCollection
+            Dim ParLst As New List(Of Double)
+            For Each PntVal As Point3d In points
+                Dim ParVal As Double = GetParameterAtPoint(PntVal)
+                If Not ParLst.Any(Function(P) Math.Abs(P - ParVal) < 0.000000001) Then ParLst.Add(ParVal)
+            Next
+            ParLst.Sort()
+            Dim RngLst As New List(Of Double())
+            If Closed Then
+                If ParLst.Count = 0 OrElse (TypeOf Me Is Circle AndAlso ParLst.Count < 2) Then Return SplCol
+                For ParIdx As Integer = 0 To ParLst.Count - 2
+                    RngLst.Add({ParLst(ParIdx), ParLst(ParIdx + 1)})
+                Next
+                ' The last piece runs on through the start to the first point.
+                RngLst.Add({ParLst.Last, ParLst(0) + EndParam - StartParam})
+            Else
+                Dim AllPar As New List(Of Double) From {StartParam}
+                AllPar.AddRange(ParLst.Where(Function(P) P > StartParam + 0.000000001 AndAlso P < EndParam - 0.000000001))
+                AllPar.Add(EndParam)
+                For ParIdx As Integer = 0 To AllPar.Count - 2
+                    RngLst.Add({AllPar(ParIdx), AllPar(ParIdx + 1)})
+                Next
+            End If
+            For Each RngVal As Double() In RngLst
+                Dim NewCrv As Curve = SubCurve(RngVal(0), RngVal(1))
+                NewCrv.SetPropertiesFrom(Me)
+                SplCol.Add(NewCrv)
+            Next
+            Return SplCol
+        End Function
+
+        ''' <summary>A new curve of the piece from one parameter to a later one (past EndParam for closed
+        ''' curves runs on from the start).</summary>
+        Private Function SubCurve(ParBeg As Double, ParEnd As Double) As Curve
+            Dim ParSpn As Double = EndParam - StartParam
+            Select Case True
+                Case TypeOf Me Is Line
+                    Return New Line(GetPointAtParameter(ParBeg), GetPointAtParameter(ParEnd))
+                Case TypeOf Me Is CircularCurve
+                    Dim CrvVal As CircularCurve = CType(Me, CircularCurve)
+                    Return New Arc(CrvVal.Center, CrvVal.Normal, CrvVal.Radius, ParBeg Mod (2 * Math.PI), ParEnd Mod (2 * Math.PI))
+                Case TypeOf Me Is Polyline
+                    Dim PlnVal As Polyline = CType(Me, Polyline)
+                    Dim NewPln As New Polyline
+                    NewPln.ElvVal = PlnVal.ElvVal
+                    Dim CurPar As Double = ParBeg
+                    Do While CurPar < ParEnd - 0.000000001
+                        Dim SegIdx As Integer = CInt(Math.Floor(CurPar + 0.000000001))
+                        Dim SegEnd As Double = Math.Min(SegIdx + 1, ParEnd)
+                        ' A part of an arc piece keeps its share of the swept angle: b' = tan(atan(b) f).
+                        Dim SegBlg As Double = PlnVal.VtxLst(SegIdx Mod PlnVal.VtxLst.Count).Blg
+                        Dim NewBlg As Double = Math.Tan(Math.Atan(SegBlg) * (SegEnd - CurPar))
+                        Dim CurPnt As Point3d = GetPointAtParameter(If(CurPar > EndParam, CurPar - ParSpn, CurPar))
+                        NewPln.AddVertexAt(NewPln.NumberOfVertices, New Point2d(CurPnt.X, CurPnt.Y), NewBlg, 0, 0)
+                        CurPar = SegEnd
+                    Loop
+                    Dim EndPnt As Point3d = GetPointAtParameter(If(ParEnd > EndParam, ParEnd - ParSpn, ParEnd))
+                    NewPln.AddVertexAt(NewPln.NumberOfVertices, New Point2d(EndPnt.X, EndPnt.Y), 0, 0, 0)
+                    Return NewPln
+                Case Else
+                    Throw New Teigha.Runtime.Exception(ErrorStatus.NotImplementedYet)
+            End Select
+        End Function
+
+        ''' <summary>Offset copies in plan, positive to the left of the direction of travel: a line
+        ''' moves parallel, an arc or circle changes radius, a polyline moves its straight pieces and
+        ''' meets them at their intersections (arc pieces keep their bulge).</summary>
+        Public Function GetOffsetCurves(offsetDist As Double) As DBObjectCollection
+            Dim OfsCol As New DBObjectCollection
+            If TypeOf Me Is Line Then
+                Dim LinVal As Line = CType(Me, Line)
+                Dim NrmVec As Vector3d = LeftNormal(LinVal.StartPoint, LinVal.EndPoint) * offsetDist
+                Dim NewLin As New Line(LinVal.StartPoint + NrmVec, LinVal.EndPoint + NrmVec)
+                NewLin.SetPropertiesFrom(LinVal)
+                OfsCol.Add(NewLin)
+            ElseIf TypeOf Me Is CircularCurve Then
+                Dim CrvVal As CircularCurve = CType(Me, CircularCurve)
+                ' Left of a counter-clockwise curve is towards its centre.
+                Dim NewRad As Double = CrvVal.Radius - offsetDist
+                If NewRad <= 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
+                Dim NewCrv As CircularCurve = CType(CrvVal.Clone(), CircularCurve)
+                NewCrv.Radius = NewRad
+                OfsCol.Add(NewCrv)
+            ElseIf TypeOf Me Is Polyline Then
+                Dim PlnVal As Polyline = CType(Me, Polyline)
+                Dim VtxCnt As Integer = PlnVal.NumberOfVertices
+                Dim NewPln As Polyline = CType(PlnVal.Clone(), Polyline)
+                For VtxIdx As Integer = 0 To VtxCnt - 1
+                    Dim CurPnt As Point3d = PlnVal.GetPoint3dAt(VtxIdx)
+                    Dim HasPrv As Boolean = VtxIdx > 0 OrElse PlnVal.Closed
+                    Dim HasNxt As Boolean = VtxIdx < VtxCnt - 1 OrElse PlnVal.Closed
+                    Dim PrvPnt As Point3d = PlnVal.GetPoint3dAt((VtxIdx + VtxCnt - 1) Mod VtxCnt)
+                    Dim NxtPnt As Point3d = PlnVal.GetPoint3dAt((VtxIdx + 1) Mod VtxCnt)
+                    Dim NewPnt As Point3d
+                    If HasPrv AndAlso HasNxt Then
+                        ' Meet of the two moved pieces: along the bisector, d / cos(half turn).
+                        Dim NrmOne As Vector3d = LeftNormal(PrvPnt, CurPnt), NrmTwo As Vector3d = LeftNormal(CurPnt, NxtPnt)
+                        Dim BisVec As Vector3d = NrmOne + NrmTwo
+                        If BisVec.Length < 0.000000001 Then BisVec = NrmOne Else BisVec = BisVec.GetNormal()
+                        NewPnt = CurPnt + BisVec * (offsetDist / BisVec.DotProduct(NrmOne))
+                    ElseIf HasNxt Then
+                        NewPnt = CurPnt + LeftNormal(CurPnt, NxtPnt) * offsetDist
+                    Else
+                        NewPnt = CurPnt + LeftNormal(PrvPnt, CurPnt) * offsetDist
+                    End If
+                    NewPln.SetPointAt(VtxIdx, New Point2d(NewPnt.X, NewPnt.Y))
+                Next
+                OfsCol.Add(NewPln)
+            Else
+                Throw New Teigha.Runtime.Exception(ErrorStatus.NotImplementedYet)
+            End If
+            Return OfsCol
+        End Function
+
+        Private Shared Function LeftNormal(PntA As Point3d, PntB As Point3d) As Vector3d
+            Dim DirVec As New Vector3d(PntB.X - PntA.X, PntB.Y - PntA.Y, 0)
+            If DirVec.Length = 0 Then Return New Vector3d(0, 0, 0)
+            DirVec = DirVec.GetNormal()
+            Return New Vector3d(-DirVec.Y, DirVec.X, 0)
+        End Function
+
         Private Sub CheckParam(ParVal As Double)
             Dim TolVal As Double = 0.00000001 * Math.Max(1, Math.Abs(EndParam))
             If ParVal < StartParam - TolVal OrElse ParVal > EndParam + TolVal Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
@@ -536,6 +662,40 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        Friend ThkVal As Double
+
+        ''' <summary>Extrusion along the normal (a cylinder wall); negative runs against the normal.</summary>
+        Public Property Thickness As Double
+            Get
+                Return ThkVal
+            End Get
+            Set(value As Double)
+                TouchMe()
+                ThkVal = value
+            End Set
+        End Property
+
+        ''' <summary>The circle, and with a thickness also its copy moved along the normal.</summary>
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As Extents3d = MyBase.ComputeExtents()
+            If ThkVal <> 0 Then
+                Dim TopExt As Extents3d = ExtVal
+                TopExt.TransformBy(Matrix3d.Displacement(NrmVec.MultiplyBy(ThkVal)))
+                ExtVal.AddExtents(TopExt)
+            End If
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            If ThkVal <> 0 Then Wtr.Add("thickness", ThkVal)
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "thickness" Then ThkVal = PropWriter.ToDouble(Val) : Return True
+            Return MyBase.ReadProp(Key, Val)
+        End Function
+
         Public ReadOnly Property Diameter As Double
             Get
                 Return 2 * RadVal
@@ -682,6 +842,7 @@ Namespace Teigha.DatabaseServices
         Friend ClsFlg As Boolean
         Friend ElvVal As Double
         Friend CstWid As Double
+        Friend ThkVal As Double
 
         Public Sub New()
         End Sub
@@ -722,6 +883,17 @@ Namespace Teigha.DatabaseServices
             Set(value As Double)
                 TouchMe()
                 CstWid = value
+            End Set
+        End Property
+
+        ''' <summary>Extrusion thickness (kept, not drawn).</summary>
+        Public Property Thickness As Double
+            Get
+                Return ThkVal
+            End Get
+            Set(value As Double)
+                TouchMe()
+                ThkVal = value
             End Set
         End Property
 
@@ -1108,6 +1280,62 @@ Namespace Teigha.DatabaseServices
         Public Function AppendVertex(vertexToAppend As PolylineVertex3d) As ObjectId
             Return AddVertex(vertexToAppend)
         End Function
+    End Class
+
+    ''' <summary>An ellipse (or elliptical arc) about a centre with its major axis and a minor/major
+    ''' ratio; parameter = angle from StartAngle to EndAngle, the curve a chain of 128 short lines per
+    ''' full turn.</summary>
+    Public Class Ellipse
+        Inherits Curve
+
+        Friend CenPnt As Point3d, NrmVec As Vector3d = Vector3d.ZAxis, MajAxs As Vector3d = Vector3d.XAxis
+        Friend RadRat As Double = 1, AngBeg As Double, AngEnd As Double = 2 * Math.PI
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(center As Point3d, unitNormal As Vector3d, majorAxis As Vector3d, radiusRatio As Double, startAngle As Double, endAngle As Double)
+            CenPnt = center : NrmVec = unitNormal.GetNormal() : MajAxs = majorAxis : RadRat = radiusRatio
+            AngBeg = startAngle : AngEnd = endAngle
+            If AngEnd <= AngBeg Then AngEnd += 2 * Math.PI
+        End Sub
+
+        Private Function PointAtAngle(AngVal As Double) As Point3d
+            Dim MinAxs As Vector3d = NrmVec.CrossProduct(MajAxs).GetNormal() * (MajAxs.Length * RadRat)
+            Return CenPnt + MajAxs * Math.Cos(AngVal) + MinAxs * Math.Sin(AngVal)
+        End Function
+
+        Private ReadOnly Property PieceCount As Integer
+            Get
+                Return Math.Max(8, CInt(Math.Ceiling((AngEnd - AngBeg) / (2 * Math.PI) * 128)))
+            End Get
+        End Property
+
+        Friend Overrides Function Segments() As List(Of CrvSeg)
+            Dim SegLst As New List(Of CrvSeg)
+            Dim PceCnt As Integer = PieceCount
+            For PceIdx As Integer = 0 To PceCnt - 1
+                SegLst.Add(New LinSeg(PointAtAngle(AngBeg + (AngEnd - AngBeg) * PceIdx / PceCnt), PointAtAngle(AngBeg + (AngEnd - AngBeg) * (PceIdx + 1) / PceCnt)))
+            Next
+            Return SegLst
+        End Function
+
+        Friend Overrides Function SegToParam(Idx As Integer, T As Double) As Double
+            Return AngBeg + (AngEnd - AngBeg) * (Idx + T) / PieceCount
+        End Function
+
+        Friend Overrides Sub ParamToSeg(ParVal As Double, ByRef Idx As Integer, ByRef T As Double)
+            Dim PosVal As Double = (ParVal - AngBeg) / (AngEnd - AngBeg) * PieceCount
+            Idx = Math.Max(0, Math.Min(PieceCount - 1, CInt(Math.Floor(PosVal))))
+            T = PosVal - Idx
+        End Sub
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            Dim MinAxs As Vector3d = Mat.Apply(NrmVec.CrossProduct(MajAxs).GetNormal() * (MajAxs.Length * RadRat))
+            CenPnt = Mat.Apply(CenPnt)
+            MajAxs = Mat.Apply(MajAxs)
+            NrmVec = MajAxs.CrossProduct(MinAxs).GetNormal()
+        End Sub
     End Class
 
 End Namespace

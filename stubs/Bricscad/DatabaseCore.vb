@@ -80,6 +80,12 @@ Namespace Teigha.DatabaseServices
             Me.Hnd = Hnd
         End Sub
 
+        ''' <summary>An id from its raw value; the stand-in's raw value is the handle in the working drawing.</summary>
+        Public Sub New(oldId As IntPtr)
+            Me.Dbs = Bricscad.StandIn.Host.WorkingDatabase
+            Me.Hnd = oldId.ToInt64()
+        End Sub
+
         Public Shared ReadOnly Property Null As ObjectId
             Get
                 Return New ObjectId
@@ -379,6 +385,22 @@ Namespace Teigha.DatabaseServices
         Public ReadOnly Property LayoutDictionaryId As ObjectId
             Get
                 Return NamedEntry("ACAD_LAYOUT")
+            End Get
+        End Property
+
+        Public ReadOnly Property MLStyleDictionaryId As ObjectId
+            Get
+                Return NamedEntry("ACAD_MLINESTYLE")
+            End Get
+        End Property
+
+        ''' <summary>The drawing's geolocation object; a drawing without one throws.</summary>
+        Public ReadOnly Property GeoDataObject As ObjectId
+            Get
+                For Each ObjVal As DBObject In ObjTbl.Values
+                    If TypeOf ObjVal Is GeoLocationData AndAlso Not ObjVal.ErsFlg Then Return ObjVal.ObjectId
+                Next
+                Throw New Teigha.Runtime.Exception(ErrorStatus.NotInDatabase, "The drawing has no geolocation data")
             End Get
         End Property
 
@@ -769,6 +791,12 @@ Namespace Teigha.DatabaseServices
     End Class
 
     ''' <summary>Base of every database object: handle, owner, erase flag, XData, extension dictionary.</summary>
+    Public Enum AnnotativeStates
+        NotApplicable = 0
+        [True] = 1
+        [False] = 2
+    End Enum
+
     Public MustInherit Class DBObject
         Inherits RXObject
         Implements IDisposable
@@ -819,6 +847,9 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>Whether the object is annotative (a plain holder: the stand-in has no annotation scales).</summary>
+        Public Property Annotative As AnnotativeStates = AnnotativeStates.NotApplicable
+
         Public ReadOnly Property IsWriteEnabled As Boolean
             Get
                 Return OpnWrt OrElse Dbs Is Nothing
@@ -837,6 +868,11 @@ Namespace Teigha.DatabaseServices
                 Return False
             End Get
         End Property
+
+        ''' <summary>The field of the object; the stand-in has no fields, so there is none to find.</summary>
+        Public Function GetField() As ObjectId
+            Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound)
+        End Function
 
         Public ReadOnly Property ExtensionDictionary As ObjectId
             Get
@@ -1052,6 +1088,25 @@ Namespace Teigha.DatabaseServices
         ''' <summary>Takes a child object read from a file whose owner is this object.</summary>
         Friend Overridable Sub AdoptChild(ChdIdn As ObjectId, ChdKey As String)
         End Sub
+    End Class
+
+    ''' <summary>Services of the host application: only its registry root.</summary>
+    Public Class HostApplicationServices
+
+        Private Shared ReadOnly CurVal As New HostApplicationServices
+
+        Public Shared ReadOnly Property Current As HostApplicationServices
+            Get
+                Return CurVal
+            End Get
+        End Property
+
+        ''' <summary>HKCU key of the product, e.g. Software\Bricsys\BricsCAD\V24x64\en_US.</summary>
+        Public ReadOnly Property UserRegistryProductRootKey As String
+            Get
+                Return "Software\Bricsys\BricsCAD\V" & Bricscad.ApplicationServices.Application.Version.Major.ToString(Globalization.CultureInfo.InvariantCulture) & "x64\en_US"
+            End Get
+        End Property
     End Class
 
 End Namespace

@@ -7,7 +7,8 @@
 '                      list item by its text, tab page by its text, date
 '   @Grid[row,col]=v   sets a grid cell (col is an index or a column name)
 '   @Name              clicks a button, menu or tool strip item
-'   @file=PATH         answers the next Open/Save/Folder dialog
+'   @file=PATH         answers the next Open/Save/Folder dialog (also at the command prompt, for a
+'                      file dialog the next command opens)
 ' A line without @ closes the topmost dialog as Cancel and is then read as usual; at the end of the
 ' input every open dialog is cancelled, so a run always ends. While a palette is shown, @ lines at
 ' the command prompt act on it. Dialogs need an X display (xvfb-run).
@@ -25,6 +26,9 @@ Namespace Bricscad.StandIn
         Private DrvTmr As Timer
         Private IsBusy As Boolean
         Private ActPnd As Boolean
+        ''' <summary>The form whose scripted action (e.g. a button click) is running: script lines wait
+        ''' for it to finish unless it opened another dialog.</summary>
+        Private RunFrm As Form
         Private CnlFrm As Form, CnlCnt As Integer
         ''' <summary>The answer for the next file or folder dialog.</summary>
         Friend NextFile As String
@@ -60,8 +64,14 @@ Namespace Bricscad.StandIn
             PalLst.Clear()
         End Sub
 
-        ''' <summary>An @ line typed at the command prompt acts on the topmost palette.</summary>
+        ''' <summary>An @ line typed at the command prompt acts on the topmost palette; "@file=PATH" there
+        ''' answers the next file dialog a command opens.</summary>
         Friend Sub ApplyToPalette(LinTxt As String)
+            If LinTxt.StartsWith("@file=", StringComparison.OrdinalIgnoreCase) Then
+                NextFile = LinTxt.Substring(6).Trim.Trim(""""c)
+                EnsureTimer()
+                Exit Sub
+            End If
             Dim PalFrm As Form = PalLst.LastOrDefault(Function(F) F.Visible AndAlso Not F.IsDisposed)
             If PalFrm Is Nothing Then
                 Host.PrintLine("No dialog or palette is open.")
@@ -71,7 +81,9 @@ Namespace Bricscad.StandIn
             Application.DoEvents()
         End Sub
 
-        Private Sub EnsureTimer()
+        ''' <summary>Starts the script driver (once); the host also starts it before a plug-in command runs,
+        ''' so forms and message boxes a command shows itself are driven too.</summary>
+        Friend Sub EnsureTimer()
             If DrvTmr IsNot Nothing Then Exit Sub
             DrvTmr = New Timer With {.Interval = 40}
             AddHandler DrvTmr.Tick, AddressOf DriverTick
@@ -98,6 +110,7 @@ Namespace Bricscad.StandIn
             If IsBusy OrElse ActPnd Then Exit Sub
             Dim TopFrm As Form = TopDialog()
             If TopFrm Is Nothing Then Exit Sub
+            If TopFrm Is RunFrm Then Exit Sub
             IsBusy = True
             Try
                 If IsFileDialog(TopFrm) AndAlso NextFile IsNot Nothing Then
@@ -157,11 +170,15 @@ Namespace Bricscad.StandIn
             ActPnd = True
             FrmVal.BeginInvoke(New MethodInvoker(Sub()
                                                      ActPnd = False
+                                                     Dim OldFrm As Form = RunFrm
+                                                     RunFrm = FrmVal
                                                      Try
                                                          ActVal()
                                                      Catch ExcVal As Exception
                                                          Dim InnExc As Exception = If(TypeOf ExcVal Is TargetInvocationException AndAlso ExcVal.InnerException IsNot Nothing, ExcVal.InnerException, ExcVal)
                                                          Host.PrintLine("Error: " & InnExc.Message)
+                                                     Finally
+                                                         RunFrm = OldFrm
                                                      End Try
                                                  End Sub))
         End Sub

@@ -190,7 +190,7 @@ Namespace Bricscad.StandIn
             {"VIEW", GetType(ViewTableRecord)}, {"BLOCKTABLE", GetType(BlockTable)}, {"LAYERTABLE", GetType(LayerTable)},
             {"LTYPETABLE", GetType(LinetypeTable)}, {"STYLETABLE", GetType(TextStyleTable)}, {"APPIDTABLE", GetType(RegAppTable)},
             {"DIMSTYLETABLE", GetType(DimStyleTable)}, {"VIEWTABLE", GetType(ViewTable)}, {"DICTIONARY", GetType(DBDictionary)},
-            {"XRECORD", GetType(Xrecord)}, {"GROUP", GetType(Group)}, {"LAYOUT", GetType(Layout)},
+            {"XRECORD", GetType(Xrecord)}, {"GROUP", GetType(Group)}, {"LAYOUT", GetType(Layout)}, {"IMAGE", GetType(RasterImage)}, {"IMAGEDEF", GetType(RasterImageDef)},
             {"ACAD_TABLE", GetType(Table)}, {"MULTILEADER", GetType(MLeader)}, {"LEADER", GetType(Leader)},
             {"DIMENSION", GetType(AlignedDimension)}, {"POSITIONMARKER", GetType(GeoPositionMarker)}, {"3DFACE", GetType(Face)}}
 
@@ -240,7 +240,7 @@ Namespace Bricscad.StandIn
             Next
             SbdTxt.AppendLine("HEADER " & HdrWtr.Text())
             For Each ObjVal As DBObject In Dbs.AllObjects()
-                If ObjVal.ErsFlg OrElse TypeOf ObjVal Is Vertex Then Continue For
+                If ObjVal.ErsFlg OrElse TypeOf ObjVal Is Vertex OrElse TypeOf ObjVal Is GeoLocationData Then Continue For
                 SbdTxt.AppendLine(ObjectLine(ObjVal))
             Next
             File.WriteAllText(FilNam, SbdTxt.ToString, New UTF8Encoding(False))

@@ -218,6 +218,18 @@ Namespace Bricscad.EditorInput
         End Property
     End Class
 
+    ''' <summary>Options of an angle prompt: a number in degrees, or a point seen from the base point.</summary>
+    Public Class PromptAngleOptions
+        Inherits PromptDoubleOptions
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property BasePoint As Point3d
+        Public Property UseBasePoint As Boolean
+    End Class
+
     Public Class PromptDistanceOptions
         Inherits PromptDoubleOptions
 
@@ -595,6 +607,26 @@ Namespace Bricscad.EditorInput
         Public Sub Regen()
         End Sub
 
+        ''' <summary>Sets the current view: VIEWCTR takes its centre, VIEWSIZE its height.</summary>
+        Public Sub SetCurrentView(value As ViewTableRecord)
+            Application.SetSystemVariable("VIEWCTR", New Point3d(value.CenterPoint.X, value.CenterPoint.Y, 0))
+            Application.SetSystemVariable("VIEWSIZE", value.Height)
+        End Sub
+
+        ''' <summary>No display: a temporary vector is not drawn.</summary>
+        Public Sub DrawVector(from As Point3d, [to] As Point3d, color As Integer, drawHighlighted As Boolean)
+        End Sub
+
+        ''' <summary>Runs a jig for one input: its sampler reads the next answer, then the entity is updated.</summary>
+        Public Function Drag(jig As Jig) As PromptResult
+            Dim JigPmt As New ScriptJigPrompts(Me)
+            Dim SmpSts As SamplerStatus = jig.RunSampler(JigPmt)
+            If JigPmt.LastStatus <> PromptStatus.OK Then Return New PromptResult(JigPmt.LastStatus, "")
+            If SmpSts = SamplerStatus.Cancel Then Return New PromptResult(PromptStatus.Cancel, "")
+            jig.RunUpdate()
+            Return New PromptResult(PromptStatus.OK, "")
+        End Function
+
         Public Sub UpdateScreen()
         End Sub
 
@@ -648,6 +680,34 @@ Namespace Bricscad.EditorInput
 
         Public Function GetDouble(options As PromptDoubleOptions) As PromptDoubleResult
             Return ReadNumber(options, options.DefaultValue, "Requires numeric value.")
+        End Function
+
+        ''' <summary>An angle in radians, counter-clockwise from east: a number in degrees, or a point
+        ''' whose direction from the base point is taken.</summary>
+        Public Function GetAngle(options As PromptAngleOptions) As PromptDoubleResult
+            Do
+                Dim InpTxt As String = Host.ReadAnswer(options.PromptText())
+                If InpTxt Is Nothing Then Return New PromptDoubleResult(PromptStatus.Cancel, "", 0)
+                If InpTxt.Trim = "" Then
+                    If options.UseDefaultValue Then Return New PromptDoubleResult(PromptStatus.OK, "", options.DefaultValue)
+                    Return New PromptDoubleResult(PromptStatus.None, "", 0)
+                End If
+                Dim NumVal As Double
+                Dim PntVal As Point3d
+                If Double.TryParse(InpTxt.Trim, NumberStyles.Float, CultureInfo.InvariantCulture, NumVal) Then
+                    NumVal = NumVal * Math.PI / 180
+                ElseIf options.UseBasePoint AndAlso Host.TryPoint(InpTxt, PntVal) Then
+                    NumVal = Math.Atan2(PntVal.Y - options.BasePoint.Y, PntVal.X - options.BasePoint.X)
+                Else
+                    Dim KeyTxt As String = options.Keywords.Match(InpTxt)
+                    If KeyTxt IsNot Nothing Then Return New PromptDoubleResult(PromptStatus.Keyword, KeyTxt, 0)
+                    Host.PrintLine("Requires valid numeric angle or second point.")
+                    Continue Do
+                End If
+                NumVal = NumVal Mod (2 * Math.PI)
+                If NumVal < 0 Then NumVal += 2 * Math.PI
+                Return New PromptDoubleResult(PromptStatus.OK, "", NumVal)
+            Loop
         End Function
 
         Public Function GetDistance(message As String) As PromptDoubleResult
@@ -830,14 +890,98 @@ Namespace Bricscad.EditorInput
             Return MakeResult(Host.FilterIds(EdtDoc.Database, Host.WindowSelect(EdtDoc.Database, pt1, pt2, True), filter))
         End Function
 
-        ''' <summary>The stand-in has no pick-first selection.</summary>
+        Private ImpIdn As New List(Of ObjectId)
+
+        ''' <summary>The pick-first selection: what SetImpliedSelection set last (erased objects left out).</summary>
         Public Function SelectImplied() As PromptSelectionResult
-            Return MakeResult(New List(Of ObjectId))
+            Return MakeResult(ImpIdn.Where(Function(I) I.IsValid AndAlso Not I.IsErased).ToList())
         End Function
+
+        Public Sub SetImpliedSelection(selectedObjects As ObjectId())
+            ImpIdn = New List(Of ObjectId)(If(selectedObjects, New ObjectId() {}))
+        End Sub
 
         Private Shared Function MakeResult(IdnLst As List(Of ObjectId)) As PromptSelectionResult
             If IdnLst.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
             Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(IdnLst))
+        End Function
+    End Class
+
+    Public Enum SamplerStatus
+        OK = 0
+        NoChange = 1
+        Cancel = 2
+    End Enum
+
+    <Flags>
+    Public Enum UserInputControls
+        GovernedByUCSDetect = 1
+        GovernedByOrthoMode = 2
+        NullResponseAccepted = 8
+        Accept3dCoordinates = 128
+        InitialBlankTerminatesInput = 1024
+    End Enum
+
+    Public Class JigPromptPointOptions
+        Inherits PromptPointOptions
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property UserInputControls As UserInputControls
+    End Class
+
+    ''' <summary>What a jig's sampler asks for.</summary>
+    Public MustInherit Class JigPrompts
+        Public MustOverride Function AcquirePoint(options As JigPromptPointOptions) As PromptPointResult
+    End Class
+
+    ''' <summary>The stand-in's jig input: the next answer of the script.</summary>
+    Friend Class ScriptJigPrompts
+        Inherits JigPrompts
+
+        Private ReadOnly EdtVal As Editor
+        Friend LastStatus As PromptStatus = PromptStatus.OK
+
+        Friend Sub New(EdtVal As Editor)
+            Me.EdtVal = EdtVal
+        End Sub
+
+        Public Overrides Function AcquirePoint(options As JigPromptPointOptions) As PromptPointResult
+            Dim PntRes As PromptPointResult = EdtVal.GetPoint(options)
+            LastStatus = PntRes.Status
+            Return PntRes
+        End Function
+    End Class
+
+    ''' <summary>A drag sequence; the stand-in samples once per Editor.Drag.</summary>
+    Public MustInherit Class Jig
+        Protected MustOverride Function Sampler(prompts As JigPrompts) As SamplerStatus
+
+        Friend Function RunSampler(prompts As JigPrompts) As SamplerStatus
+            Return Sampler(prompts)
+        End Function
+
+        Friend Overridable Function RunUpdate() As Boolean
+            Return True
+        End Function
+    End Class
+
+    ''' <summary>A jig that drags one entity.</summary>
+    Public MustInherit Class EntityJig
+        Inherits Jig
+
+        Protected Sub New(entity As Entity)
+            Me.Entity = entity
+        End Sub
+
+        Protected ReadOnly Property Entity As Entity
+
+        Protected MustOverride Function Update() As Boolean
+
+        Friend Overrides Function RunUpdate() As Boolean
+            Return Update()
         End Function
     End Class
 

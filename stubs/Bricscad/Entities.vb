@@ -83,6 +83,7 @@ Namespace Teigha.DatabaseServices
         Friend LtpNam As String
         Friend LtpScl As Double = 1.0
         Friend VisFlg As Boolean = True
+        Friend EntTrn As New Teigha.Colors.Transparency(Teigha.Colors.TransparencyMethod.ByLayer)
 
         ''' <summary>Layer name; the layer must exist in the drawing.</summary>
         Public Property Layer As String
@@ -217,12 +218,56 @@ Namespace Teigha.DatabaseServices
             LtpScl = entity.LtpScl : VisFlg = entity.VisFlg
         End Sub
 
+        ''' <summary>The pieces of the entity, as new entities with its properties: a block reference its
+        ''' placed entities, a polyline its lines and arcs. Entities that do not explode throw
+        ''' eNotApplicable.</summary>
+        Public Sub Explode(entitySet As DBObjectCollection)
+            If TypeOf Me Is BlockReference Then
+                CType(Me, BlockReference).Explode(entitySet)
+            ElseIf TypeOf Me Is Polyline OrElse TypeOf Me Is VertexPolyline Then
+                Dim CrvVal As Curve = CType(Me, Curve)
+                For Each SegVal As CrvSeg In CrvVal.Segments()
+                    Dim NewEnt As Entity
+                    Dim ArcVal As ArcSeg = TryCast(SegVal, ArcSeg)
+                    If ArcVal Is Nothing Then
+                        NewEnt = New Line(SegVal.PointAt(0), SegVal.PointAt(1))
+                    Else
+                        ' Arcs run counter-clockwise about the normal of their plane.
+                        Dim NrmVec As Vector3d = ArcVal.AxsX.CrossProduct(ArcVal.AxsY).GetNormal()
+                        Dim NewArc As New Arc(ArcVal.Cen, If(ArcVal.AngSwp >= 0, NrmVec, NrmVec.Negate()), ArcVal.Rad, 0, 1)
+                        NewArc.StartAngle = NewArc.AngleOf(If(ArcVal.AngSwp >= 0, SegVal.PointAt(0), SegVal.PointAt(1)))
+                        NewArc.EndAngle = NewArc.AngleOf(If(ArcVal.AngSwp >= 0, SegVal.PointAt(1), SegVal.PointAt(0)))
+                        NewEnt = NewArc
+                    End If
+                    NewEnt.SetPropertiesFrom(Me)
+                    entitySet.Add(NewEnt)
+                Next
+            Else
+                Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable)
+            End If
+        End Sub
+
         ''' <summary>No display: nothing to highlight.</summary>
         Public Sub Highlight()
         End Sub
 
         Public Sub Unhighlight()
         End Sub
+
+        ''' <summary>No display: there is nothing to redraw.</summary>
+        Public Sub RecordGraphicsModified(setModified As Boolean)
+        End Sub
+
+        ''' <summary>Transparency of the entity (kept, not drawn); ByLayer by default.</summary>
+        Public Property Transparency As Teigha.Colors.Transparency
+            Get
+                Return EntTrn
+            End Get
+            Set(value As Teigha.Colors.Transparency)
+                TouchMe()
+                EntTrn = value
+            End Set
+        End Property
 
         ' ------------------------------------------------------------------ stand-in internals
 
@@ -561,6 +606,18 @@ Namespace Teigha.DatabaseServices
                 TouchMe()
                 TxtStr = value
             End Set
+        End Property
+
+        ''' <summary>Background mask: plain holders (nothing is masked).</summary>
+        Public Property BackgroundFill As Boolean
+        Public Property BackgroundScaleFactor As Double = 1.5
+        Public Property UseBackgroundColor As Boolean
+
+        ''' <summary>Width of the longest line of text (an estimate: 0.6 of the height per character).</summary>
+        Public ReadOnly Property ActualWidth As Double
+            Get
+                Return 0.6 * TxtHgt * Math.Max(1, Text.Split(ChrW(10)).Max(Function(L) L.Length))
+            End Get
         End Property
 
         ''' <summary>The contents without format codes (\P becomes a line break).</summary>
@@ -911,6 +968,26 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The stand-in has no dynamic blocks: always an empty collection.</summary>
+        Public ReadOnly Property DynamicBlockReferencePropertyCollection As DynamicBlockReferencePropertyCollection
+            Get
+                Return New DynamicBlockReferencePropertyCollection
+            End Get
+        End Property
+
+        ''' <summary>Copies of the block's entities placed by the reference's transform (not in a database).</summary>
+        Public Sub Explode(entitySet As DBObjectCollection)
+            Dim BlkRec As BlockTableRecord = CType(BlkIdn.GetObject(OpenMode.ForRead), BlockTableRecord)
+            Dim XfmMat As Matrix3d = BlockTransform
+            For Each EntIdn As ObjectId In BlkRec
+                Dim EntVal As Entity = TryCast(EntIdn.GetObject(OpenMode.ForRead), Entity)
+                If EntVal Is Nothing OrElse EntVal.IsErased OrElse TypeOf EntVal Is AttributeDefinition Then Continue For
+                Dim CpyEnt As Entity = CType(EntVal.Clone(), Entity)
+                CpyEnt.ApplyTransform(XfmMat)
+                entitySet.Add(CpyEnt)
+            Next
+        End Sub
+
         ''' <summary>Name of the block.</summary>
         Public ReadOnly Property Name As String
             Get
@@ -1021,6 +1098,26 @@ Namespace Teigha.DatabaseServices
 
         Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
             CenterPoint = Mat.Apply(CenterPoint)
+        End Sub
+    End Class
+
+    ''' <summary>A property of a dynamic block reference (the stand-in has none).</summary>
+    Public Class DynamicBlockReferenceProperty
+        Public Property PropertyName As String
+        Public Property Value As Object
+        Public Property [ReadOnly] As Boolean
+    End Class
+
+    Public Class DynamicBlockReferencePropertyCollection
+        Inherits List(Of DynamicBlockReferenceProperty)
+    End Class
+
+    ''' <summary>A text field (the stand-in holds none).</summary>
+    Public Class Field
+        Inherits DBObject
+
+        ''' <summary>Nothing to evaluate in the stand-in.</summary>
+        Public Sub Evaluate()
         End Sub
     End Class
 

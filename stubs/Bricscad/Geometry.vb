@@ -583,6 +583,13 @@ Namespace Teigha.Geometry
             Return Apply(Vector3d.XAxis).Length
         End Function
 
+        ''' <summary>The coordinate system the matrix takes the world system to (origin and axes).</summary>
+        Public ReadOnly Property CoordinateSystem3d As CoordinateSystem3d
+            Get
+                Return New CoordinateSystem3d(Apply(Point3d.Origin), Apply(Vector3d.XAxis), Apply(Vector3d.YAxis))
+            End Get
+        End Property
+
         Friend Function Apply(P As Point3d) As Point3d
             Dim V As Double() = Vals
             Return New Point3d(V(0) * P.X + V(1) * P.Y + V(2) * P.Z + V(3),
@@ -640,6 +647,32 @@ Namespace Teigha.Geometry
     End Class
 
     ''' <summary>A list of points.</summary>
+    Public Class Point2dCollection
+        Inherits Teigha.Runtime.DisposableWrapper
+        Implements IEnumerable(Of Point2d)
+
+        Private ReadOnly PntLst As New List(Of Point2d)
+
+        Public Function Add(value As Point2d) As Integer
+            PntLst.Add(value)
+            Return PntLst.Count - 1
+        End Function
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return PntLst.Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of Point2d) Implements IEnumerable(Of Point2d).GetEnumerator
+            Return PntLst.GetEnumerator()
+        End Function
+
+        Private Function GetEnumeratorOld() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return PntLst.GetEnumerator()
+        End Function
+    End Class
+
     Public Class Point3dCollection
         Inherits Teigha.Runtime.DisposableWrapper
         Implements IEnumerable(Of Point3d)
@@ -798,5 +831,30 @@ Namespace Teigha.Geometry
             Return Center + ReferenceVector.GetNormal().MultiplyBy(Radius * Math.Cos(Ang)) + AxsY.MultiplyBy(Radius * Math.Sin(Ang))
         End Function
     End Class
+
+    ''' <summary>A list of integers (viewport numbers of transient graphics).</summary>
+    Public Class IntegerCollection
+        Inherits List(Of Integer)
+    End Class
+
+    ''' <summary>An origin with an X and a Y axis (the Z axis is their cross product).</summary>
+    Public Structure CoordinateSystem3d
+
+        Public Sub New(origin As Point3d, xAxis As Vector3d, yAxis As Vector3d)
+            Me.Origin = origin
+            Me.Xaxis = xAxis
+            Me.Yaxis = yAxis
+        End Sub
+
+        Public ReadOnly Property Origin As Point3d
+        Public ReadOnly Property Xaxis As Vector3d
+        Public ReadOnly Property Yaxis As Vector3d
+
+        Public ReadOnly Property Zaxis As Vector3d
+            Get
+                Return Xaxis.CrossProduct(Yaxis)
+            End Get
+        End Property
+    End Structure
 
 End Namespace

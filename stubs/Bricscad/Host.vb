@@ -11,7 +11,8 @@
 '   line ends the selection.
 ' - (name arg ...) calls a LispFunction: strings in quotes, numbers, points as (x y z), nil, T.
 ' - Host commands: OPEN FILE, SAVEAS FILE, DUMP, NETLOAD FILE, QUIT. Native commands the plug-in
-'   sends: REGEN, REGENALL, REDRAW, ZOOM, ERASE, LINE.
+'   sends: REGEN, REGENALL, REDRAW, ZOOM, ERASE, LINE, ARC (Enter at the first prompt of LINE or ARC
+'   continues from the last line or arc drawn, an ARC tangent to it).
 ' - Lines starting with @ act on an open dialog or palette (see Dialogs.vb).
 ' Everything is written to Console.Out, so tests can capture it with Console.SetOut.
 
@@ -423,6 +424,7 @@ Namespace Bricscad.StandIn
                 If CmdVal IsNot Nothing Then
                     Dim TgtObj As Object = Nothing
                     If Not CmdVal.Method.IsStatic Then TgtObj = Instance(CmdVal.Method.DeclaringType, ActDoc)
+                    Dialogs.EnsureTimer()
                     CmdVal.Method.Invoke(TgtObj, Nothing)
                 Else
                     NatAct()
@@ -462,10 +464,51 @@ Namespace Bricscad.StandIn
                 Case "ZOOM" : NatAct = AddressOf NativeZoom
                 Case "ERASE" : NatAct = AddressOf NativeErase
                 Case "LINE" : NatAct = AddressOf NativeLine
-                Case Else : Return False
+                Case "ARC" : NatAct = AddressOf NativeArc
+                Case "MOVE" : NatAct = AddressOf NativeMove
+                Case "SETVAR" : NatAct = Sub() NativeSetVar(Nothing)
+                Case Else
+                    ' * A system variable's name works as a command that sets it
+                    Try
+                        SysVars.GetVar(CmdNam)
+                    Catch ExcVal As Teigha.Runtime.Exception
+                        Return False
+                    End Try
+                    NatAct = Sub() NativeSetVar(CmdNam)
             End Select
             Return True
         End Function
+
+        ''' <summary>MOVE: a selection, a base point and a second point; the objects move by the difference.</summary>
+        Private Sub NativeMove()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim SelRes As PromptSelectionResult = ActDoc.Editor.GetSelection()
+            If SelRes.Status <> PromptStatus.OK Then Exit Sub
+            Dim BasRes As PromptPointResult = ActDoc.Editor.GetPoint("Base point: ")
+            If BasRes.Status <> PromptStatus.OK Then Exit Sub
+            Dim DstRes As PromptPointResult = ActDoc.Editor.GetPoint("Second point: ")
+            If DstRes.Status <> PromptStatus.OK Then Exit Sub
+            Dim MovMat As Matrix3d = Matrix3d.Displacement(BasRes.Value.GetVectorTo(DstRes.Value))
+            Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                For Each EntIdn As ObjectId In SelRes.Value.GetObjectIds()
+                    CType(ActTrn.GetObject(EntIdn, OpenMode.ForWrite), Entity).TransformBy(MovMat)
+                Next
+                ActTrn.Commit()
+            End Using
+        End Sub
+
+        ''' <summary>SETVAR, or a variable's name typed as a command: shows the value and sets a new one (Enter keeps it).</summary>
+        Private Sub NativeSetVar(VarNam As String)
+            If VarNam Is Nothing Then
+                VarNam = ReadAnswer("Variable name: ")
+                If VarNam Is Nothing OrElse VarNam.Trim = "" Then Exit Sub
+                VarNam = VarNam.Trim
+            End If
+            Dim OldVal As Object = Application.GetSystemVariable(VarNam)
+            Dim NewTxt As String = ReadAnswer("Enter new value for " & VarNam.ToUpperInvariant & " <" & Convert.ToString(OldVal, CultureInfo.InvariantCulture) & ">: ")
+            If NewTxt Is Nothing OrElse NewTxt.Trim = "" Then Exit Sub
+            Application.SetSystemVariable(VarNam, NewTxt.Trim)
+        End Sub
 
         Private Sub NativeZoom()
             Dim OptTxt As String = ReadAnswer("Zoom [All/Center/Extents/Previous/Window/Object] <Extents>: ")
@@ -498,8 +541,14 @@ Namespace Bricscad.StandIn
         Private Sub NativeLine()
             Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim PntRes As PromptPointResult = ActDoc.Editor.GetPoint("Start of line: ")
-            If PntRes.Status <> PromptStatus.OK Then Exit Sub
-            Dim PrvPnt As Point3d = PntRes.Value
+            Dim PrvPnt As Point3d
+            Dim TanDir As Vector3d
+            If PntRes.Status = PromptStatus.OK Then
+                PrvPnt = PntRes.Value
+            ElseIf PntRes.Status <> PromptStatus.None OrElse Not LastLineArcEnd(ActDoc.Database, PrvPnt, TanDir) Then
+                ' * Enter continues from the end of the last line or arc drawn
+                Exit Sub
+            End If
             Do
                 PntRes = ActDoc.Editor.GetPoint("Next point: ")
                 If PntRes.Status <> PromptStatus.OK Then Exit Do
@@ -513,6 +562,71 @@ Namespace Bricscad.StandIn
                 End Using
                 PrvPnt = PntRes.Value
             Loop
+        End Sub
+
+        ''' <summary>End point and end direction of the last line or arc in the current space.</summary>
+        Private Function LastLineArcEnd(Dbs As Database, ByRef EndPnt As Point3d, ByRef EndDir As Vector3d) As Boolean
+            For Each EntVal As Entity In Enumerable.Reverse(Dbs.ModelEntities())
+                If TypeOf EntVal Is Line Then
+                    Dim CurLin As Line = CType(EntVal, Line)
+                    EndPnt = CurLin.EndPoint
+                    EndDir = CurLin.StartPoint.GetVectorTo(CurLin.EndPoint).GetNormal()
+                    Return True
+                ElseIf TypeOf EntVal Is Arc Then
+                    ' * An arc runs counter-clockwise: its end tangent turns left of the radius
+                    Dim CurArc As Arc = CType(EntVal, Arc)
+                    EndPnt = CurArc.EndPoint
+                    EndDir = Vector3d.ZAxis.CrossProduct(CurArc.Center.GetVectorTo(CurArc.EndPoint)).GetNormal()
+                    Return True
+                End If
+            Next
+            Return False
+        End Function
+
+        ''' <summary>ARC: start, second and end point; Enter at the start continues tangent from the last
+        ''' line or arc to an end point.</summary>
+        Private Sub NativeArc()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim PntRes As PromptPointResult = ActDoc.Editor.GetPoint("Start point of arc or [Center]: ")
+            Dim NewArc As Arc = Nothing
+            If PntRes.Status = PromptStatus.OK Then
+                Dim BegPnt As Point3d = PntRes.Value
+                PntRes = ActDoc.Editor.GetPoint("Second point of arc: ")
+                If PntRes.Status <> PromptStatus.OK Then Exit Sub
+                Dim MidPnt As Point3d = PntRes.Value
+                PntRes = ActDoc.Editor.GetPoint("End point of arc: ")
+                If PntRes.Status <> PromptStatus.OK Then Exit Sub
+                Dim CirArc As New CircularArc3d(BegPnt, MidPnt, PntRes.Value)
+                Dim BegAng As Double = Math.Atan2(BegPnt.Y - CirArc.Center.Y, BegPnt.X - CirArc.Center.X)
+                Dim EndAng As Double = Math.Atan2(PntRes.Value.Y - CirArc.Center.Y, PntRes.Value.X - CirArc.Center.X)
+                ' * Entity arcs run counter-clockwise: a clockwise pick order is stored from its end
+                If CirArc.Normal.Z < 0 Then NewArc = New Arc(CirArc.Center, CirArc.Radius, EndAng, BegAng) Else NewArc = New Arc(CirArc.Center, CirArc.Radius, BegAng, EndAng)
+            ElseIf PntRes.Status = PromptStatus.None Then
+                Dim BegPnt As Point3d, TanDir As Vector3d
+                If Not LastLineArcEnd(ActDoc.Database, BegPnt, TanDir) Then Exit Sub
+                PntRes = ActDoc.Editor.GetPoint("End point of arc: ")
+                If PntRes.Status <> PromptStatus.OK Then Exit Sub
+                ' * Centre on the normal of the tangent, equally far from both ends
+                Dim ChdVec As Vector3d = BegPnt.GetVectorTo(PntRes.Value)
+                Dim NrmDir As Vector3d = Vector3d.ZAxis.CrossProduct(TanDir)
+                Dim NrmDot As Double = ChdVec.DotProduct(NrmDir)
+                If Math.Abs(NrmDot) < 0.000000001 Then Exit Sub
+                Dim RadVal As Double = ChdVec.DotProduct(ChdVec) / (2 * NrmDot)
+                Dim CenPnt As Point3d = BegPnt + NrmDir.MultiplyBy(RadVal)
+                Dim BegAng As Double = Math.Atan2(BegPnt.Y - CenPnt.Y, BegPnt.X - CenPnt.X)
+                Dim EndAng As Double = Math.Atan2(PntRes.Value.Y - CenPnt.Y, PntRes.Value.X - CenPnt.X)
+                ' * A centre on the left turns counter-clockwise
+                If RadVal > 0 Then NewArc = New Arc(CenPnt, RadVal, BegAng, EndAng) Else NewArc = New Arc(CenPnt, -RadVal, EndAng, BegAng)
+            Else
+                Exit Sub
+            End If
+            Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                Dim MdlRec As BlockTableRecord = CType(ActTrn.GetObject(ActDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                NewArc.SetDatabaseDefaults(ActDoc.Database)
+                MdlRec.AppendEntity(NewArc)
+                ActTrn.AddNewlyCreatedDBObject(NewArc, True)
+                ActTrn.Commit()
+            End Using
         End Sub
 
         ' ------------------------------------------------------------------ LISP

@@ -164,7 +164,7 @@ Namespace Teigha.Runtime
             {"DimStyleTable", {"AcDbDimStyleTable", "TABLE"}}, {"ViewTable", {"AcDbViewTable", "TABLE"}},
             {"DBDictionary", {"AcDbDictionary", "DICTIONARY"}}, {"Xrecord", {"AcDbXrecord", "XRECORD"}},
             {"Group", {"AcDbGroup", "GROUP"}}, {"Face", {"AcDbFace", "3DFACE"}}, {"Layout", {"AcDbLayout", "LAYOUT"}}, {"Entity", {"AcDbEntity", ""}}, {"Curve", {"AcDbCurve", ""}},
-            {"DBObject", {"AcDbObject", ""}}}
+            {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}}}
 
         Private Shared ReadOnly ClsCch As New Dictionary(Of Type, RXClass)
 
@@ -199,6 +199,11 @@ Namespace Teigha.Runtime
         Public Overrides Function ToString() As String
             Return Name
         End Function
+    End Class
+
+    ''' <summary>Base of the overrules; the stand-in only keeps the objects.</summary>
+    Public MustInherit Class Overrule
+        Inherits RXObject
     End Class
 
 End Namespace

@@ -135,6 +135,16 @@ Namespace Teigha.DatabaseServices
         Friend OrgPnt As Point3d
         Friend CmtTxt As String = ""
 
+        ''' <summary>The draw order of the block's entities, kept in its extension dictionary (ACAD_SORTENTS).</summary>
+        Public ReadOnly Property DrawOrderTableId As ObjectId
+            Get
+                If ExtensionDictionary.IsNull Then CreateExtensionDictionary()
+                Dim ExtDic As DBDictionary = CType(ExtensionDictionary.GetObject(OpenMode.ForRead), DBDictionary)
+                If Not ExtDic.Contains("ACAD_SORTENTS") Then ExtDic.SetAt("ACAD_SORTENTS", New DrawOrderTable With {.BlkRec = Me})
+                Return ExtDic.GetAt("ACAD_SORTENTS")
+            End Get
+        End Property
+
         Public Property Origin As Point3d
             Get
                 Return OrgPnt
@@ -218,6 +228,18 @@ Namespace Teigha.DatabaseServices
         Friend LtpIdn As ObjectId
         Friend FrzFlg As Boolean, OffFlg As Boolean, LckFlg As Boolean
         Friend DscTxt As String = ""
+        Friend LayTrn As New Teigha.Colors.Transparency(CByte(255))
+
+        ''' <summary>Transparency of the layer (kept, not drawn); opaque by default.</summary>
+        Public Property Transparency As Teigha.Colors.Transparency
+            Get
+                Return LayTrn
+            End Get
+            Set(value As Teigha.Colors.Transparency)
+                TouchMe()
+                LayTrn = value
+            End Set
+        End Property
 
         Public Property Color As Color
             Get
@@ -370,6 +392,11 @@ Namespace Teigha.DatabaseServices
 
         Public ReadOnly Property Key As String
         Public ReadOnly Property Value As ObjectId
+
+        ''' <summary>Callers that walk a dictionary with System.Collections.DictionaryEntry get key and id.</summary>
+        Public Shared Widening Operator CType(entry As DBDictionaryEntry) As DictionaryEntry
+            Return New DictionaryEntry(entry.Key, entry.Value)
+        End Operator
     End Structure
 
     ''' <summary>A dictionary of objects by name (keys ignore case, For Each in key order).</summary>
@@ -656,6 +683,41 @@ Namespace Teigha.DatabaseServices
             Dim LayDic As DBDictionary = CType(ActDbs.LayoutDictionaryId.GetObject(OpenMode.ForRead), DBDictionary)
             If Not LayDic.Contains(name) Then Return ObjectId.Null
             Return LayDic.GetAt(name)
+        End Function
+    End Class
+
+    ''' <summary>The draw order of a block's entities: the block's own order with moved entities placed last (on top).</summary>
+    Public Class DrawOrderTable
+        Inherits DBObject
+
+        Friend BlkRec As BlockTableRecord
+        Friend SrtLst As List(Of ObjectId)
+
+        ''' <summary>Entities in the order they are drawn (last on top).</summary>
+        Public Function GetFullDrawOrder(honorSortentsMask As Byte) As ObjectIdCollection
+            Dim OrdLst As List(Of ObjectId) = If(SrtLst, New List(Of ObjectId))
+            Dim NewLst As List(Of ObjectId) = OrdLst.Where(Function(I) BlkRec.EntLst.Contains(I)).ToList()
+            NewLst.AddRange(BlkRec.EntLst.Where(Function(I) Not NewLst.Contains(I)))
+            Return New ObjectIdCollection(NewLst.ToArray())
+        End Function
+
+        Public Sub MoveToTop(objectIds As ObjectIdCollection)
+            TouchMe()
+            Dim NewLst As List(Of ObjectId) = GetFullDrawOrder(0).Cast(Of ObjectId).Where(Function(I) Not objectIds.Contains(I)).ToList()
+            NewLst.AddRange(objectIds.Cast(Of ObjectId))
+            SrtLst = NewLst
+        End Sub
+    End Class
+
+    ''' <summary>Ids of the standard symbol table records.</summary>
+    Public NotInheritable Class SymbolUtilityServices
+
+        Public Shared Function GetLinetypeContinuousId(database As Database) As ObjectId
+            Return database.TableEntry(database.LinetypeTableId, "Continuous")
+        End Function
+
+        Public Shared Function GetBlockModelSpaceId(database As Database) As ObjectId
+            Return database.TableEntry(database.BlockTableId, BlockTableRecord.ModelSpace)
         End Function
     End Class
 

@@ -27,10 +27,11 @@ Namespace Bricscad.StandIn
             {"OSMODE", CShort(4133)}, {"CMDECHO", CShort(1)}, {"AUTOSNAP", CShort(63)}, {"OSNAPZ", CShort(0)},
             {"CVPORT", CShort(2)}, {"MODEMACRO", ""}, {"NOMUTT", CShort(0)}, {"DELOBJ", CShort(1)},
             {"PICKFIRST", CShort(1)}, {"FILEDIA", CShort(1)}, {"CMDDIA", CShort(1)}, {"ORTHOMODE", CShort(0)},
-            {"VIEWCTR", New Point3d(0, 0, 0)}, {"VIEWSIZE", 100.0}, {"USERNAME", Environment.UserName},
+            {"VIEWCTR", New Point3d(0, 0, 0)}, {"VIEWSIZE", 100.0}, {"APERTURE", CShort(10)}, {"SCREENSIZE", New Point2d(1000, 700)}, {"USERNAME", Environment.UserName},
             {"ONLINEUSERID", ""}, {"ROAMABLEROOTPREFIX", IO.Path.GetTempPath()}, {"_PKSER", "STANDIN-0000"},
             {"_VERNUM", "24.2.06"}, {"ACADVER", "24.2 BricsCAD"}, {"PRODUCT", "BricsCAD"}, {"LASTPOINT", New Point3d(0, 0, 0)},
-            {"USERI1", CShort(0)}, {"USERR1", 0.0}, {"USERS1", ""}}
+            {"USERI1", CShort(0)}, {"USERR1", 0.0}, {"USERS1", ""},
+            {"COLORTHEME", CShort(1)}, {"WIPEOUTFRAME", CShort(1)}}
 
         ''' <summary>Computed, read-only variables.</summary>
         Private ReadOnly RdoNam As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"CMDNAMES", "DWGNAME", "DWGPREFIX", "_VERNUM", "ACADVER", "PRODUCT", "_PKSER", "USERNAME"}

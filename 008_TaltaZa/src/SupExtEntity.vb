@@ -1,0 +1,196 @@
+Imports System.Runtime.CompilerServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports DotNetSupp
+
+''' <summary>
+''' Entity helpers: extended data fields, shown colour, regeneration and figure kinds.
+''' </summary>
+Public Module SupExtEntity
+
+    ''' <summary>
+    ''' Return the fields stored as XData under an application: each 1000 string "NAME¦value"
+    ''' gives an entry NAME. Names compare case-insensitively.
+    ''' </summary>
+    <Extension>
+    Public Function GetExtended(CurEnt As Entity, AppNam As String) As Dictionary(Of String, String)
+        Dim XdaDic As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        Using XdaBuf As ResultBuffer = CurEnt.GetXDataForApplication(AppNam)
+            If XdaBuf Is Nothing Then Return XdaDic
+            For Each XdaVal As TypedValue In XdaBuf
+                If XdaVal.TypeCode <> 1000 Then Continue For
+                Dim XdaStr As String = CStr(XdaVal.Value)
+                Dim SepPos As Integer = XdaStr.IndexOf("¦")
+                If SepPos > 0 Then XdaDic(XdaStr.Substring(0, SepPos)) = XdaStr.Substring(SepPos + 1)
+            Next
+        End Using
+        Return XdaDic
+    End Function
+
+    ''' <summary>Store fields as XData under an application, replacing what was stored there</summary>
+    <Extension>
+    Public Sub SetExtended(CurEnt As Entity, XdaDic As Dictionary(Of String, String), AppNam As String)
+        SupExtDatabase.RegAppAdd(CurEnt.Database, AppNam)
+        Using XdaBuf As New ResultBuffer(New TypedValue(1001, AppNam))
+            For Each XdaKvp As KeyValuePair(Of String, String) In XdaDic
+                XdaBuf.Add(New TypedValue(1000, XdaKvp.Key & "¦" & XdaKvp.Value))
+            Next
+            If Not CurEnt.IsWriteEnabled Then CurEnt.UpgradeOpen()
+            CurEnt.XData = XdaBuf
+        End Using
+    End Sub
+
+    ''' <summary>Mark an entity's graphics as changed, e.g. a block reference after its definition changed</summary>
+    <Extension>
+    Public Sub Update(CurEnt As Entity)
+        If Not CurEnt.IsWriteEnabled Then CurEnt.UpgradeOpen()
+        CurEnt.RecordGraphicsModified(True)
+    End Sub
+
+    ''' <summary>Return the colour an entity shows: its layer's colour when ByLayer</summary>
+    <Extension>
+    Public Function TrueColor(CurEnt As Entity) As System.Drawing.Color
+        If CurEnt.ColorIndex = 256 Then
+            Dim CurLay As LayerTableRecord = CurEnt.LayerId.GetObject(OpenMode.ForRead)
+            Return CurLay.Color.ColorValue
+        End If
+        Return CurEnt.Color.ColorValue
+    End Function
+
+    ''' <summary>Return True for figures made of several vertices (polylines), False for lines and arcs</summary>
+    Public Function MultiPoint(CurEnt As Entity) As Boolean
+        Return TypeOf CurEnt Is Polyline OrElse TypeOf CurEnt Is Polyline2d OrElse TypeOf CurEnt Is Polyline3d
+    End Function
+
+    ''' <summary>Put an entity at an elevation: points, texts, inserts, lines, arcs and polylines get that Z, other objects are moved up or down so their lowest point is there</summary>
+    Public Sub SetElevation(CurEnt As Entity, ElvVal As Double)
+        If Not CurEnt.IsWriteEnabled Then CurEnt.UpgradeOpen()
+        Select Case True
+            Case TypeOf CurEnt Is Polyline
+                CType(CurEnt, Polyline).Elevation = ElvVal
+            Case TypeOf CurEnt Is Line
+                Dim CurLin As Line = CurEnt
+                CurLin.StartPoint = SupExtPoint3d.Flattened(CurLin.StartPoint, ElvVal)
+                CurLin.EndPoint = SupExtPoint3d.Flattened(CurLin.EndPoint, ElvVal)
+            Case TypeOf CurEnt Is Circle
+                CType(CurEnt, Circle).Center = SupExtPoint3d.Flattened(CType(CurEnt, Circle).Center, ElvVal)
+            Case TypeOf CurEnt Is Arc
+                CType(CurEnt, Arc).Center = SupExtPoint3d.Flattened(CType(CurEnt, Arc).Center, ElvVal)
+            Case TypeOf CurEnt Is DBPoint
+                CType(CurEnt, DBPoint).Position = SupExtPoint3d.Flattened(CType(CurEnt, DBPoint).Position, ElvVal)
+            Case TypeOf CurEnt Is BlockReference
+                CType(CurEnt, BlockReference).Position = SupExtPoint3d.Flattened(CType(CurEnt, BlockReference).Position, ElvVal)
+            Case TypeOf CurEnt Is DBText
+                CType(CurEnt, DBText).Position = SupExtPoint3d.Flattened(CType(CurEnt, DBText).Position, ElvVal)
+            Case TypeOf CurEnt Is MText
+                CType(CurEnt, MText).Location = SupExtPoint3d.Flattened(CType(CurEnt, MText).Location, ElvVal)
+            Case Else
+                ' * Lowest point to the elevation
+                Dim EntExt As Extents3d = CurEnt.GeometricExtents
+                CurEnt.TransformBy(Teigha.Geometry.Matrix3d.Displacement(New Teigha.Geometry.Vector3d(0, 0, ElvVal - EntExt.MinPoint.Z)))
+        End Select
+    End Sub
+
+    ''' <summary>Return the names of the applications an object holds XData for</summary>
+    Public Function XdataNames(CurObj As DBObject) As List(Of String)
+        Dim AppLst As New List(Of String)
+        Using XdaBuf As ResultBuffer = CurObj.XData
+            If XdaBuf Is Nothing Then Return AppLst
+            For Each XdaVal As TypedValue In XdaBuf
+                If XdaVal.TypeCode = 1001 Then AppLst.Add(CStr(XdaVal.Value))
+            Next
+        End Using
+        Return AppLst
+    End Function
+
+    ''' <summary>
+    ''' Return the points of an entity: the insertion or position point of points, texts and
+    ''' inserts; the vertices of lines and polylines, with points along their arcs as PntPrm
+    ''' asks (a closed figure does not repeat its first point); points around circles and arcs.
+    ''' Other entities give none.
+    ''' </summary>
+    Public Function Points(CurEnt As Entity, PntPrm As PointParms) As List(Of Point3d)
+        Dim PntLst As New List(Of Point3d)
+        Select Case True
+            Case TypeOf CurEnt Is DBPoint : PntLst.Add(CType(CurEnt, DBPoint).Position)
+            Case TypeOf CurEnt Is BlockReference : PntLst.Add(CType(CurEnt, BlockReference).Position)
+            Case TypeOf CurEnt Is DBText : PntLst.Add(CType(CurEnt, DBText).Position)
+            Case TypeOf CurEnt Is MText : PntLst.Add(CType(CurEnt, MText).Location)
+            Case TypeOf CurEnt Is Line
+                PntLst.Add(CType(CurEnt, Line).StartPoint)
+                PntLst.Add(CType(CurEnt, Line).EndPoint)
+            Case TypeOf CurEnt Is Polyline
+                Dim CurPln As Polyline = CurEnt
+                Dim SegCnt As Integer = If(CurPln.Closed, CurPln.NumberOfVertices, CurPln.NumberOfVertices - 1)
+                For VtxIdx As Integer = 0 To CurPln.NumberOfVertices - 1
+                    PntLst.Add(CurPln.GetPoint3dAt(VtxIdx))
+                    ' * Points inside an arc segment
+                    If VtxIdx < SegCnt AndAlso CurPln.GetBulgeAt(VtxIdx) <> 0 AndAlso PntPrm.MaxDist >= 0 Then
+                        Dim BegPar As Double = VtxIdx
+                        Dim BegDst As Double = CurPln.GetDistanceAtParameter(BegPar)
+                        Dim EndDst As Double = CurPln.GetDistanceAtParameter(BegPar + 1)
+                        Dim SwpAng As Double = 4 * Math.Atan(Math.Abs(CurPln.GetBulgeAt(VtxIdx)))
+                        Dim StpCnt As Integer = ArcSteps(EndDst - BegDst, SwpAng, PntPrm.MaxDist)
+                        For StpIdx As Integer = 1 To StpCnt - 1
+                            PntLst.Add(CurPln.GetPointAtDist(BegDst + (EndDst - BegDst) * StpIdx / StpCnt))
+                        Next
+                    End If
+                Next
+            Case TypeOf CurEnt Is Circle, TypeOf CurEnt Is Arc
+                Dim CurCrv As Curve = CurEnt
+                Dim CrvLen As Double = CurCrv.GetDistanceAtParameter(CurCrv.EndParam)
+                Dim StpCnt As Integer = ArcSteps(CrvLen, CurCrv.EndParam - CurCrv.StartParam, Math.Max(PntPrm.MaxDist, 0))
+                Dim LstIdx As Integer = If(TypeOf CurEnt Is Circle, StpCnt - 1, StpCnt)
+                For StpIdx As Integer = 0 To LstIdx
+                    PntLst.Add(CurCrv.GetPointAtDist(CrvLen * StpIdx / StpCnt))
+                Next
+            Case TypeOf CurEnt Is Curve
+                ' * Vertex polylines: the points at each whole parameter
+                Dim CurCrv As Curve = CurEnt
+                Dim LstPar As Integer = CInt(Math.Floor(CurCrv.EndParam))
+                If CurCrv.Closed Then LstPar -= 1
+                For ParIdx As Integer = 0 To LstPar
+                    PntLst.Add(CurCrv.GetPointAtParameter(ParIdx))
+                Next
+        End Select
+        Return PntLst
+    End Function
+
+    ''' <summary>Number of chords along an arc: none longer than MaxDst, or one every 10 degrees for 0</summary>
+    Private Function ArcSteps(ArcLen As Double, SwpAng As Double, MaxDst As Double) As Integer
+        If MaxDst > 0 Then Return Math.Max(1, CInt(Math.Ceiling(ArcLen / MaxDst)))
+        Return Math.Max(1, CInt(Math.Ceiling(SwpAng / (Math.PI / 18))))
+    End Function
+
+    ''' <summary>Return True for entities drawn as lines: curves (lines, arcs, circles, polylines, ...)</summary>
+    Public Function IsLinear(CurEnt As Entity) As Boolean
+        Return TypeOf CurEnt Is Curve
+    End Function
+
+    ''' <summary>
+    ''' Return the points where two entities cross in plan, from their point lists (arcs by chords),
+    ''' with elevations taken along the first entity.
+    ''' </summary>
+    Public Function IntersectPoints(OneEnt As Entity, TwoEnt As Entity) As List(Of Point3d)
+        IntersectPoints = New List(Of Point3d)
+        Dim OneLst As List(Of Point3d) = Points(OneEnt, New PointParms)
+        Dim TwoLst As List(Of Point3d) = Points(TwoEnt, New PointParms)
+        ' * Closed figures do not repeat their first point, so their closing side is added
+        If TypeOf OneEnt Is Curve AndAlso CType(OneEnt, Curve).Closed AndAlso OneLst.Count > 2 Then OneLst.Add(OneLst(0))
+        If TypeOf TwoEnt Is Curve AndAlso CType(TwoEnt, Curve).Closed AndAlso TwoLst.Count > 2 Then TwoLst.Add(TwoLst(0))
+        For OneIdx As Integer = 0 To OneLst.Count - 2
+            Dim OneBeg As Point3d = OneLst(OneIdx), OneEnd As Point3d = OneLst(OneIdx + 1)
+            For TwoIdx As Integer = 0 To TwoLst.Count - 2
+                Dim TwoBeg As Point3d = TwoLst(TwoIdx), TwoEnd As Point3d = TwoLst(TwoIdx + 1)
+                Dim DenVal As Double = (OneEnd.X - OneBeg.X) * (TwoEnd.Y - TwoBeg.Y) - (OneEnd.Y - OneBeg.Y) * (TwoEnd.X - TwoBeg.X)
+                If Math.Abs(DenVal) < 0.000000001 Then Continue For
+                Dim OneFac As Double = ((TwoBeg.X - OneBeg.X) * (TwoEnd.Y - TwoBeg.Y) - (TwoBeg.Y - OneBeg.Y) * (TwoEnd.X - TwoBeg.X)) / DenVal
+                Dim TwoFac As Double = ((TwoBeg.X - OneBeg.X) * (OneEnd.Y - OneBeg.Y) - (TwoBeg.Y - OneBeg.Y) * (OneEnd.X - OneBeg.X)) / DenVal
+                If OneFac < 0 OrElse OneFac > 1 OrElse TwoFac < 0 OrElse TwoFac > 1 Then Continue For
+                Dim CrsPnt As Point3d = OneBeg + (OneEnd - OneBeg) * OneFac
+                If Not IntersectPoints.Any(Function(OldPnt) OldPnt.IsEqualTo(CrsPnt)) Then IntersectPoints.Add(CrsPnt)
+            Next
+        Next
+    End Function
+
+End Module

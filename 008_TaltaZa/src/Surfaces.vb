@@ -1,0 +1,98 @@
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports DotNetSupp
+
+''' <summary>
+''' Surfaces: a surface is a block definition named after it, marked with the comment
+''' AppSupport.AppSurBlk, whose 3D faces are the surface triangles.
+''' </summary>
+Public Module Surfaces
+
+    ''' <summary>Elevation returned for a point off the surface</summary>
+    Public Const OffSur As Double = -9999
+
+    ''' <summary>A surface chosen by the user: its name and whether the choice is valid</summary>
+    Public Structure SurfaceInfo
+        Public SurNam As String
+        Public ValRes As Boolean
+    End Structure
+
+    ''' <summary>Return the triangles of a surface; an unknown surface gives none</summary>
+    Public Function Triangles(SurNam As String) As List(Of Triangle)
+        Triangles = New List(Of Triangle)
+        If GenStrings.IsInvalid(SurNam) Then Exit Function
+        Dim SurBtr As BlockTableRecord = SupExtDatabase.BlockRecByName(SupExtDatabase.ActDbs, SurNam, OpenMode.ForRead)
+        If SurBtr Is Nothing OrElse SurBtr.Comments <> AppSupport.AppSurBlk Then Exit Function
+        For Each EntOid As ObjectId In SurBtr
+            Dim SurFac As Face = TryCast(EntOid.GetObject(OpenMode.ForRead), Face)
+            If SurFac IsNot Nothing Then Triangles.Add(New Triangle(SurFac.GetVertexAt(0), SurFac.GetVertexAt(1), SurFac.GetVertexAt(2)))
+        Next
+    End Function
+
+    ''' <summary>Return the names of the drawing's surfaces, name to name</summary>
+    Public Function GetNameDict() As Dictionary(Of String, String)
+        GetNameDict = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        Dim BlkTbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
+        For Each BlkOid As ObjectId In BlkTbl
+            Dim BlkRec As BlockTableRecord = BlkOid.GetObject(OpenMode.ForRead)
+            If BlkRec.Comments = AppSupport.AppSurBlk Then GetNameDict(BlkRec.Name) = BlkRec.Name
+        Next
+    End Function
+
+    ''' <summary>Return the surface triangle under a point, Nothing off the surface</summary>
+    Public Function GetTriangleAt(ChkPnt As Point3d, SurNam As String) As Triangle
+        For Each CurTri As Triangle In Triangles(SurNam)
+            If CurTri.Encloses(ChkPnt, True) Then Return CurTri
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Return the surface elevation under a point, OffSur (-9999) off the surface</summary>
+    Public Function ElevAtPoint(ChkPnt As Point3d, SurNam As String) As Double
+        Dim CurTri As Triangle = GetTriangleAt(ChkPnt, SurNam)
+        If CurTri Is Nothing Then Return OffSur
+        Return CurTri.ElevationAt(ChkPnt)
+    End Function
+
+    ''' <summary>
+    ''' Return where the line from one point through another first meets the surface, searching
+    ''' up to twice the distance between them; the origin when it does not.
+    ''' </summary>
+    Public Function Intersection(SurNam As String, BegPnt As Point3d, EndPnt As Point3d) As Point3d
+        Const StpCnt As Integer = 200
+        Dim PrvDif As Double = Double.NaN
+        Dim PrvPnt As Point3d = BegPnt
+        For StpIdx As Integer = 0 To StpCnt
+            Dim StpFac As Double = 2.0 * StpIdx / StpCnt
+            Dim CurPnt As Point3d = BegPnt + (EndPnt - BegPnt) * StpFac
+            Dim SurElv As Double = ElevAtPoint(CurPnt, SurNam)
+            If SurElv <= OffSur Then PrvDif = Double.NaN : Continue For
+            Dim CurDif As Double = CurPnt.Z - SurElv
+            If CurDif = 0 Then Return New Point3d(CurPnt.X, CurPnt.Y, SurElv)
+            ' * A change of side brackets the crossing; interpolate inside the step
+            If Not Double.IsNaN(PrvDif) AndAlso Math.Sign(CurDif) <> Math.Sign(PrvDif) Then
+                Dim CrsPnt As Point3d = PrvPnt + (CurPnt - PrvPnt) * (PrvDif / (PrvDif - CurDif))
+                Return New Point3d(CrsPnt.X, CrsPnt.Y, ElevAtPoint(CrsPnt, SurNam))
+            End If
+            PrvDif = CurDif
+            PrvPnt = CurPnt
+        Next
+        Return New Point3d
+    End Function
+
+    ''' <summary>Ask for a surface by name; the answer is valid when the drawing has that surface</summary>
+    Public Function EditorSelect() As SurfaceInfo
+        Dim SurInf As New SurfaceInfo
+        Dim SurDic As Dictionary(Of String, String) = GetNameDict()
+        If SurDic.Count = 0 Then Return SurInf
+        Dim SurOpt As New PromptStringOptions(vbLf & "DS> Surface Name <" & SurDic.Keys.First & ">: ")
+        SurOpt.AllowSpaces = True
+        Dim SurRes As PromptResult = SupExtEditor.ActEdt.GetString(SurOpt)
+        If SurRes.Status <> PromptStatus.OK Then Return SurInf
+        SurInf.SurNam = If(GenStrings.IsValid(SurRes.StringResult), SurRes.StringResult, SurDic.Keys.First)
+        SurInf.ValRes = SurDic.ContainsKey(SurInf.SurNam)
+        Return SurInf
+    End Function
+
+End Module

@@ -1,0 +1,301 @@
+' Stand-in for the BricsCAD .NET API (Teigha.DatabaseServices: regions, 3D solids, wipeouts, multilines and
+' multiline styles), written for the TaltaZa project from its callers and general CAD knowledge.
+' It is not BricsCAD's code. Solids and regions are plain holders: they keep the outline points
+' they were made from (moved along by transformations), which give their extents, and no more.
+
+Imports Teigha.Colors
+Imports Teigha.Geometry
+Imports Teigha.Runtime
+Imports Bricscad.StandIn
+
+Namespace Teigha.DatabaseServices
+
+    ''' <summary>A flat area bounded by a closed curve; holds the outline points of that curve.</summary>
+    Public Class Region
+        Inherits Entity
+
+        Friend OutPts As New List(Of Point3d)
+        Friend NrmVec As Vector3d = Vector3d.ZAxis
+
+        ''' <summary>One region per closed curve of the collection (open curves make none).</summary>
+        Public Shared Function CreateFromCurves(curveSegments As DBObjectCollection) As DBObjectCollection
+            Dim RegCol As New DBObjectCollection
+            For Each CrvObj As DBObject In curveSegments
+                Dim CurCrv As Curve = TryCast(CrvObj, Curve)
+                If CurCrv Is Nothing OrElse Not CurCrv.Closed Then Continue For
+                Dim NewReg As New Region
+                Dim CurCir As Circle = TryCast(CurCrv, Circle)
+                If CurCir IsNot Nothing Then NewReg.NrmVec = CurCir.Normal
+                ' * Outline sampled along the curve parameter
+                For SmpIdx As Integer = 0 To 31
+                    Dim ParVal As Double = CurCrv.StartParam + (CurCrv.EndParam - CurCrv.StartParam) * SmpIdx / 32
+                    NewReg.OutPts.Add(CurCrv.GetPointAtParameter(ParVal))
+                Next
+                RegCol.Add(NewReg)
+            Next
+            Return RegCol
+        End Function
+
+        Public ReadOnly Property Normal As Vector3d
+            Get
+                Return NrmVec
+            End Get
+        End Property
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each OutPnt As Point3d In OutPts
+                ExtVal.AddPoint(OutPnt)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            OutPts = OutPts.Select(Function(P) Mat.Apply(P)).ToList()
+            NrmVec = Mat.Apply(NrmVec).GetNormal()
+        End Sub
+    End Class
+
+    ''' <summary>A 3D solid; holds the points of its bottom and top outlines.</summary>
+    Public Class Solid3d
+        Inherits Entity
+
+        Friend HulPts As New List(Of Point3d)
+
+        ''' <summary>The region swept along its normal by height (taper ignored).</summary>
+        Public Sub Extrude(region As Region, height As Double, taperAngle As Double)
+            TouchMe()
+            Dim SwpVec As Vector3d = region.NrmVec.MultiplyBy(height)
+            HulPts = New List(Of Point3d)(region.OutPts)
+            HulPts.AddRange(region.OutPts.Select(Function(P) P.Add(SwpVec)))
+        End Sub
+
+        ''' <summary>A frustum centred on the origin with its axis on Z: bottom radii xRadius and
+        ''' yRadius, top X radius topXRadius (top Y radius in proportion).</summary>
+        Public Sub CreateFrustum(height As Double, xRadius As Double, yRadius As Double, topXRadius As Double)
+            TouchMe()
+            HulPts = New List(Of Point3d)
+            Dim TopYrd As Double = If(xRadius = 0, topXRadius, yRadius * topXRadius / xRadius)
+            For SmpIdx As Integer = 0 To 31
+                Dim AngVal As Double = 2 * Math.PI * SmpIdx / 32
+                HulPts.Add(New Point3d(xRadius * Math.Cos(AngVal), yRadius * Math.Sin(AngVal), -height / 2))
+                HulPts.Add(New Point3d(topXRadius * Math.Cos(AngVal), TopYrd * Math.Sin(AngVal), height / 2))
+            Next
+        End Sub
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each HulPnt As Point3d In HulPts
+                ExtVal.AddPoint(HulPnt)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            HulPts = HulPts.Select(Function(P) Mat.Apply(P)).ToList()
+        End Sub
+    End Class
+
+    ''' <summary>A wipeout: a closed boundary in a plane (the stand-in masks nothing).</summary>
+    Public Class Wipeout
+        Inherits Entity
+
+        Friend BndPts As New List(Of Point3d)
+
+        ''' <summary>Boundary from plan points (the last point repeats the first).</summary>
+        Public Sub SetFrom(points As Point2dCollection, normal As Vector3d)
+            TouchMe()
+            BndPts = points.Select(Function(P) New Point3d(P.X, P.Y, 0)).ToList()
+        End Sub
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each BndPnt As Point3d In BndPts
+                ExtVal.AddPoint(BndPnt)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            BndPts = BndPts.Select(Function(P) Mat.Apply(P)).ToList()
+        End Sub
+    End Class
+
+    Public Enum MlineJustification
+        Top = 0
+        Zero = 1
+        Bottom = 2
+    End Enum
+
+    ''' <summary>A multiline: vertices drawn with the elements of its style, offsets times Scale.</summary>
+    Public Class Mline
+        Inherits Entity
+
+        Friend VtxLst As New List(Of Point3d)
+        Friend StyIdn As ObjectId
+        Friend SclVal As Double = 1.0
+        Friend NrmVec As Vector3d = Vector3d.ZAxis
+        Friend JusVal As MlineJustification = MlineJustification.Top
+        Friend CloFlg As Boolean
+
+        Public Property Style As ObjectId
+            Get
+                Return StyIdn
+            End Get
+            Set(value As ObjectId)
+                TouchMe()
+                StyIdn = value
+            End Set
+        End Property
+
+        Public Property Scale As Double
+            Get
+                Return SclVal
+            End Get
+            Set(value As Double)
+                TouchMe()
+                SclVal = value
+            End Set
+        End Property
+
+        Public Property Normal As Vector3d
+            Get
+                Return NrmVec
+            End Get
+            Set(value As Vector3d)
+                TouchMe()
+                NrmVec = value.GetNormal()
+            End Set
+        End Property
+
+        Public Property Justification As MlineJustification
+            Get
+                Return JusVal
+            End Get
+            Set(value As MlineJustification)
+                TouchMe()
+                JusVal = value
+            End Set
+        End Property
+
+        Public Property IsClosed As Boolean
+            Get
+                Return CloFlg
+            End Get
+            Set(value As Boolean)
+                TouchMe()
+                CloFlg = value
+            End Set
+        End Property
+
+        Public Sub AppendSegment(newIndexPoint As Point3d)
+            TouchMe()
+            VtxLst.Add(newIndexPoint)
+        End Sub
+
+        Public ReadOnly Property NumberOfVertices As Integer
+            Get
+                Return VtxLst.Count
+            End Get
+        End Property
+
+        Public Function VertexAt(index As Integer) As Point3d
+            If index < 0 OrElse index >= VtxLst.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
+            Return VtxLst(index)
+        End Function
+
+        ''' <summary>The vertices, widened in plan by Scale on every side (unit element offsets).</summary>
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each VtxPnt As Point3d In VtxLst
+                ExtVal.AddPoint(New Point3d(VtxPnt.X - SclVal, VtxPnt.Y - SclVal, VtxPnt.Z))
+                ExtVal.AddPoint(New Point3d(VtxPnt.X + SclVal, VtxPnt.Y + SclVal, VtxPnt.Z))
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            VtxLst = VtxLst.Select(Function(P) Mat.Apply(P)).ToList()
+            NrmVec = Mat.Apply(NrmVec).GetNormal()
+        End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            Wtr.Add("scale", SclVal)
+            For Each VtxPnt As Point3d In VtxLst
+                Wtr.Add("vertex", VtxPnt)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            Select Case Key
+                Case "scale" : SclVal = PropWriter.ToDouble(Val)
+                Case "vertex" : VtxLst.Add(PropWriter.ToPoint(Val))
+                Case Else : Return MyBase.ReadProp(Key, Val)
+            End Select
+            Return True
+        End Function
+    End Class
+
+    ''' <summary>One line of a multiline style: offset from the axis, colour, linetype.</summary>
+    Public Class MlineStyleElement
+        Inherits RXObject
+
+        Public Sub New(offset As Double, color As Color, linetype As ObjectId)
+            Me.Offset = offset
+            Me.Color = color
+            Me.LinetypeId = linetype
+        End Sub
+
+        Public Property Offset As Double
+        Public Property Color As Color
+        Public Property LinetypeId As ObjectId
+    End Class
+
+    ''' <summary>The elements of a multiline style.</summary>
+    Public Class MlineStyleElementCollection
+        Inherits RXObject
+        Implements IEnumerable(Of MlineStyleElement)
+
+        Private ReadOnly ElmLst As New List(Of MlineStyleElement)
+
+        ''' <summary>Adds the element; checkIfReferenced is accepted and has no effect here.</summary>
+        Public Function Add(element As MlineStyleElement, checkIfReferenced As Boolean) As Integer
+            ElmLst.Add(element)
+            Return ElmLst.Count - 1
+        End Function
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return ElmLst.Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of MlineStyleElement) Implements IEnumerable(Of MlineStyleElement).GetEnumerator
+            Return ElmLst.GetEnumerator()
+        End Function
+
+        Private Function GetEnumeratorOld() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return ElmLst.GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>A multiline style (kept in the ACAD_MLINESTYLE dictionary).</summary>
+    Public Class MlineStyle
+        Inherits DBObject
+
+        Public Property Name As String = ""
+        Public Property Description As String = ""
+        Public Property StartAngle As Double = Math.PI / 2
+        Public Property EndAngle As Double = Math.PI / 2
+        Public Property StartInnerArcs As Boolean
+        Public Property EndInnerArcs As Boolean
+        Public Property StartSquareCap As Boolean
+        Public Property EndSquareCap As Boolean
+        Public Property StartRoundCap As Boolean
+        Public Property EndRoundCap As Boolean
+        Public Property Filled As Boolean
+        Public ReadOnly Property Elements As New MlineStyleElementCollection
+    End Class
+
+End Namespace

@@ -1,0 +1,97 @@
+Imports Teigha.Geometry
+Imports TaltaZa
+Imports WebServices
+
+''' <summary>
+''' Coordinate systems, map files and images: transformations between systems, system codes read
+''' from map files, shapefiles, web-map tile numbers and web elevations.
+''' </summary>
+Public Class ProjectionTests
+
+    <Fact>
+    Public Sub PointTransformedToStatePlaneAndBack()
+        Dim GeoPnt As New Point3d(-97.74, 30.27, 150)
+        Dim PrjPnt As Point3d = Project.TransformPoint("LL84", "TX83-CF", GeoPnt)
+        ' * Austin in Texas Central, US feet
+        Assert.InRange(PrjPnt.X, 3114000.0, 3116000.0)
+        Assert.InRange(PrjPnt.Y, 10070000.0, 10073000.0)
+        Assert.Equal(150.0, PrjPnt.Z)
+        Dim BakPnt As Point3d = Project.TransformPoint("TX83-CF", "LL84", PrjPnt)
+        Assert.Equal(GeoPnt.X, BakPnt.X, 6)
+        Assert.Equal(GeoPnt.Y, BakPnt.Y, 6)
+        ' * An unknown system gives the origin, not an exception
+        Assert.Equal(New Point3d, Project.TransformPoint("LL84", "NO-SUCH-SYSTEM", GeoPnt))
+    End Sub
+
+    <Theory>
+    <InlineData("0403", "NAD83", "FEET", "CA-III")>
+    <InlineData("1601", "NAD83", "FEET", "KY83-F")>
+    <InlineData("1601", "NAD27", "METERS", "KY-M")>
+    Public Sub StatePlaneZoneOfArcInfoGrid(FipZon As String, DatNam As String, UniNam As String, SysNam As String)
+        Dim GrdFol As String = Path.Combine(Path.GetTempPath, "taltaza_grid_" & FipZon & DatNam)
+        Directory.CreateDirectory(GrdFol)
+        File.WriteAllText(Path.Combine(GrdFol, "prj.adf"),
+                          "Projection    STATEPLANE" & vbLf & "Fipszone      " & FipZon & vbLf & "Datum         " & DatNam & vbLf &
+                          "Zunits        NO" & vbLf & "Units         " & UniNam & vbLf & "Parameters" & vbLf)
+        Assert.Equal(SysNam, Project.FindProjection(Path.Combine(GrdFol, "w001001.adf")))
+    End Sub
+
+    <Fact>
+    Public Sub ShapefileWrittenThenRead()
+        Dim ShpPth As String = Path.Combine(Path.GetTempPath, "taltaza_lines.shp")
+        Dim FldLst As New List(Of DotNetSupp.GenDataTable.DataField) From {
+            New DotNetSupp.GenDataTable.DataField("Name", "C", 20, 0), New DotNetSupp.GenDataTable.DataField("Depth", "N", 8, 2)}
+        Using ShpFil As New ShapeFile
+            ShpFil.Create(ShpPth, 13)
+            ShpFil.AddFields(FldLst)
+            ShpFil.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(1, 2, 3), New Point3d(4, 6, 5)}})
+            ShpFil.WriteData(New Dictionary(Of String, String) From {{"Name", "Main"}, {"Depth", "2.5"}})
+            ShpFil.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(10, 10, 0), New Point3d(20, 15, 1)}})
+        End Using
+        Using ShpFil As New ShapeFile
+            ShpFil.Open(ShpPth)
+            Assert.Equal(ShapeSupport.ShapeType.PolylineZ, ShpFil.FileType)
+            Assert.Equal(2, ShpFil.Count)
+            Assert.Equal(New Point3d(4, 6, 5), ShpFil.ReadPoints(0)(0)(1))
+            Assert.Equal("Main", ShpFil.ReadData(0)("Name"))
+            Assert.Equal(2.5, Double.Parse(ShpFil.ReadData(0)("Depth"), Globalization.CultureInfo.InvariantCulture))
+            Assert.Equal("", ShpFil.ReadData(1)("Name"))
+            Assert.Equal(20.0, ShpFil.Extents.MaxPoint.X)
+            Assert.Equal(2.0, ShpFil.Extents.MinPoint.Y)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TileNumbersOfPositionAndZoom()
+        ' * London at zoom 10 lies in tile column 511, row 340
+        Dim TilItm As Project.RowColItem = Project.TileNumbers(New Point3d(-0.1276, 51.5072, 0), 10)
+        Assert.Equal(511, TilItm.ColVal)
+        Assert.Equal(340, TilItm.RowVal)
+        Assert.Equal(TilItm.ColVal, Project.TileNumbers(51.5072, -0.1276, 10).ColVal)
+        ' * The tile's corners enclose the position
+        Dim CrnLst As List(Of Point3d) = Project.TileExtents(TilItm, 10)
+        Assert.InRange(-0.1276, CrnLst(0).X, CrnLst(2).X)
+        Assert.InRange(51.5072, CrnLst(0).Y, CrnLst(2).Y)
+        Dim TilWin As Project.RowColWind = Project.TileWindow(New Teigha.DatabaseServices.Extents3d(New Point3d(-0.2, 51.45, 0), New Point3d(-0.05, 51.55, 0)), 10)
+        Assert.Equal(1, TilWin.ColCnt)
+        Assert.Equal(TilWin.RowCnt * TilWin.ColCnt, TilWin.TotCnt)
+        Assert.Equal(340, TilWin.RowMax)
+    End Sub
+
+    <Fact>
+    Public Sub WebElevationsFromTerrainTiles()
+        Using WebSrv As StubServer = StubServer.Start()
+            DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "ComWebElev", "SrvUrl", WebSrv.BaseUrl & "terrarium/[z]/[x]/[y].png")
+            Dim WebDtm As New ComWebElev(ComWebElev.WebProvider.None)
+            Dim GeoExt As New Teigha.DatabaseServices.Extents3d(New Point3d(-97.75, 30.26, 0), New Point3d(-97.74, 30.27, 0))
+            Dim PntLst As List(Of Point3d) = WebDtm.TilePoints(GeoExt, 15)
+            Assert.NotEmpty(PntLst)
+            For Each CurPnt As Point3d In PntLst
+                Assert.InRange(CurPnt.X, -97.75, -97.74)
+                ' * Terrarium keeps elevations to 1/256 m
+                Assert.InRange(CurPnt.Z - StubServer.Elevation(CurPnt.X, CurPnt.Y), -0.01, 0.01)
+            Next
+        End Using
+    End Sub
+
+End Class
