@@ -99,4 +99,13 @@ Public Module ExtMath
         Return If(SqrVal = 0, 1, 2)
     End Function
 
+    ''' <summary>
+    ''' Return True when a point lies inside a polygon in plan: the polygon's extents are tested
+    ''' first, then its sides; a point on a side counts as inside when UseEdg.
+    ''' </summary>
+    Public Function PntInPoly(ChkPnt As Point3d, PolExt As Teigha.DatabaseServices.Extents3d, PolLst As List(Of Point3d), UseEdg As Boolean) As Boolean
+        If ChkPnt.X < PolExt.MinPoint.X OrElse ChkPnt.X > PolExt.MaxPoint.X OrElse ChkPnt.Y < PolExt.MinPoint.Y OrElse ChkPnt.Y > PolExt.MaxPoint.Y Then Return False
+        Return SupExtPoint3d.Encloses(PolLst, ChkPnt, UseEdg)
+    End Function
+
 End Module

@@ -245,7 +245,7 @@ Public Module ImgCmdUtils
                     PrcBmp.SetPropertyItem(ActPrp)
                 Case 2
                     ' ASCII tags carry a trailing null terminator.
-                    ActPrp.Value = Text.Encoding.ASCII.GetBytes(SetVal & vbNullChar)
+                    ActPrp.Value = System.Text.Encoding.ASCII.GetBytes(SetVal & vbNullChar)
                     PrcBmp.SetPropertyItem(ActPrp)
                 Case 5
                     Select Case ActPrp.Id
@@ -295,6 +295,109 @@ Public Module ImgCmdUtils
 
                     End Select
             End Select
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Resamples the files of the selected images by a factor (0.5 halves the width and height in
+    ''' pixels). The images keep their place and size in the drawing; a world file beside an image
+    ''' is written again for the new pixel size. Each file is backed up before it is overwritten.
+    ''' </summary>
+    Public Sub Resolution()
+        SetCommandHelp(ActEdt, "")
+        Dim CmdNam As String = "ImgChgRes"
+        ActEdt.WriteMessage(vbLf & "DS> Select Images ...")
+        Dim ActFlt As New SelectionFilter(New TypedValue() {New TypedValue(0, "IMAGE")})
+        Dim SelSet As PromptSelectionResult = ActEdt.GetSelection(ActFlt)
+        If SelSet.Status = PromptStatus.OK Then
+            Dim PrmDis As New PromptDoubleOptions(vbLf & "DS> Resolution Factor ") : PrmDis.DefaultValue = DotNetSupp.GenRegistry.RegGetValue("TaltaZa", CmdNam, "ResFac", 0.5)
+            PrmDis.AllowNegative = False : PrmDis.AllowZero = False
+            Dim PrmDil As PromptDoubleResult = ActEdt.GetDouble(PrmDis)
+            If PrmDil.Status = PromptStatus.OK Then
+                DotNetSupp.GenRegistry.RegPutValue("TaltaZa", CmdNam, "ResFac", PrmDil.Value)
+                Dim ImgCnt As Integer = 0, DefLst As New List(Of ObjectId)
+                Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
+                    Dim ObjSet As New List(Of ObjectId)(SelSet.Value.GetObjectIds)
+                    ProgressInit(ActEdt, "Processing:", ObjSet.Count)
+                    For Each ObjIdx As ObjectId In ObjSet
+                        Dim RasImg As RasterImage = ActTrn.GetObject(ObjIdx, OpenMode.ForRead)
+                        ' * Several images may show one file: it is resampled once
+                        If Not DefLst.Contains(RasImg.ImageDefId) Then
+                            DefLst.Add(RasImg.ImageDefId)
+                            Dim ImgDef As RasterImageDef = ActTrn.GetObject(RasImg.ImageDefId, OpenMode.ForWrite)
+                            Dim FilNam As String = ImgDef.SourceFileName
+                            If File.Exists(FilNam) Then
+                                Dim WldFil As String = WorldFileName(FilNam), HasWld As Boolean = File.Exists(WldFil)
+                                ' * The file is read from a copy of its bytes so it can be overwritten
+                                Using OldBmp As Bitmap = GenImage.LoadByStream(FilNam)
+                                    Using NewBmp As Bitmap = GenImage.ScalePercent(OldBmp, CSng(PrmDil.Value))
+                                        BackupFile(FilNam)
+                                        NewBmp.Save(FilNam, GenImage.FormatByExt(FilNam))
+                                    End Using
+                                End Using
+                                ImgDef.Load()
+                                If HasWld Then WorldFileWrite(WldFil, WorldFileParms(ObjIdx).Item2)
+                                ImgCnt += 1
+                            Else
+                                EchoString(ActEdt, "DS> (" & FilNam & ") No File Found", True)
+                            End If
+                        End If
+                        ProgressBump(ActEdt)
+                    Next : ProgressStop(ActEdt) : ActTrn.Commit()
+                End Using
+                EchoString(ActEdt, "DS> Total of (" & ImgCnt.ToString & ") Images Resampled.", True)
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' World files of the selected images: Write puts each image's placement into the world file
+    ''' beside its file, Read places each image by the world file (or GeoTIFF tags) of its file.
+    ''' </summary>
+    Public Sub WorldCommand()
+        SetCommandHelp(ActEdt, "")
+        Dim CmdNam As String = "ImgWldCmd"
+        Dim PrmKey As New PromptKeywordOptions(vbLf & "DS> World File:")
+        PrmKey.Keywords.Add("Read") : PrmKey.Keywords.Add("Write") : PrmKey.Keywords.Default = DotNetSupp.GenRegistry.RegGetValue("TaltaZa", CmdNam, "WldOpt", "Write")
+        Dim PrmRes As PromptResult = ActEdt.GetKeywords(PrmKey)
+        If PrmRes.Status = PromptStatus.OK Or PrmRes.Status = PromptStatus.Keyword Then
+            DotNetSupp.GenRegistry.RegPutValue("TaltaZa", CmdNam, "WldOpt", PrmRes.StringResult)
+            ActEdt.WriteMessage(vbLf & "DS> Select Images ...")
+            Dim ActFlt As New SelectionFilter(New TypedValue() {New TypedValue(0, "IMAGE")})
+            Dim SelSet As PromptSelectionResult = ActEdt.GetSelection(ActFlt)
+            If SelSet.Status = PromptStatus.OK Then
+                Dim ImgCnt As Integer = 0
+                Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
+                    For Each ObjIdx As ObjectId In SelSet.Value.GetObjectIds
+                        Dim RasImg As RasterImage = ActTrn.GetObject(ObjIdx, OpenMode.ForRead)
+                        Dim ImgDef As RasterImageDef = ActTrn.GetObject(RasImg.ImageDefId, OpenMode.ForRead)
+                        Dim FilNam As String = ImgDef.SourceFileName
+                        If PrmRes.StringResult = "Write" Then
+                            Dim ParLst As Tuple(Of String, List(Of Double)) = WorldFileParms(ObjIdx)
+                            WorldFileWrite(WorldFileName(ParLst.Item1), ParLst.Item2)
+                            ImgCnt += 1
+                        ElseIf File.Exists(FilNam) Then
+                            Dim WldLst As List(Of Double) = WorldFileRead(FilNam)
+                            If WldLst.Count = 6 AndAlso ImgDef.Size.X > 0 Then
+                                ' * Columns run along (A,D) and rows along (B,E) from the top-left
+                                ' corner (C,F): the inverse of WorldFileParms
+                                Dim ColVec As New Vector3d(WldLst(0), WldLst(1), 0), RowVec As New Vector3d(WldLst(2), WldLst(3), 0)
+                                Dim TopLft As New Point3d(WldLst(4), WldLst(5), 0)
+                                Dim ImgWid As Double = ImgDef.Size.X, ImgHgt As Double = ImgDef.Size.Y
+                                RasImg.UpgradeOpen()
+                                RasImg.Orientation = New CoordinateSystem3d(TopLft + RowVec * ImgHgt, ColVec * ImgWid, RowVec * -ImgHgt)
+                                ImgCnt += 1
+                            Else
+                                EchoString(ActEdt, "DS> (" & FilNam & ") No World File", True)
+                            End If
+                        Else
+                            EchoString(ActEdt, "DS> (" & FilNam & ") No File Found", True)
+                        End If
+                    Next
+                    ActTrn.Commit()
+                End Using
+                EchoString(ActEdt, "DS> Total of (" & ImgCnt.ToString & ") Images " & IIf(PrmRes.StringResult = "Write", "Written.", "Placed."), True)
+            End If
         End If
     End Sub
 

@@ -20,14 +20,14 @@ Public Module MapDefault
         For Each SetPrp In GetType(AppSetClass).GetProperties
             Dim RegVal As Object = RegGetValue("TaltaZa", "Settings", SetPrp.Name, Nothing)
             If RegVal IsNot Nothing Then
-                SetPrp.SetValue(AppSet, Convert.ChangeType(RegVal, SetPrp.PropertyType, CultureInfo.InvariantCulture))
+                SetPrp.SetValue(AppSet, System.Convert.ChangeType(RegVal, SetPrp.PropertyType, CultureInfo.InvariantCulture))
             End If
         Next
         Return AppSet
     End Function
 
     Private Sub Store(SetNam As String, SetVal As Object)
-        RegPutValue("TaltaZa", "Settings", SetNam, Convert.ToString(SetVal, CultureInfo.InvariantCulture))
+        RegPutValue("TaltaZa", "Settings", SetNam, System.Convert.ToString(SetVal, CultureInfo.InvariantCulture))
     End Sub
 
     Public Property AliLeaFmt As String

@@ -56,4 +56,9 @@ Public Module SupExtCurve
         Next
     End Function
 
+    ''' <summary>Return the points of a curve as SupExtEntity.Points gives them</summary>
+    Public Function Points(CurCrv As Curve, PntPrm As PointParms) As List(Of Point3d)
+        Return SupExtEntity.Points(CurCrv, PntPrm)
+    End Function
+
 End Module

@@ -180,4 +180,24 @@ Public Module SupExtDatabase
         Next
     End Sub
 
+    ''' <summary>Purge the block definitions that hold nothing and are inserted nowhere</summary>
+    Public Sub BlockAudit(CurDbs As Database)
+        Dim BlkTbl As BlockTable = CurDbs.BlockTableId.GetObject(OpenMode.ForRead)
+        ' * The definitions some block reference uses, in any block
+        Dim RefSet As New HashSet(Of ObjectId)
+        For Each BlkOid As ObjectId In BlkTbl
+            For Each EntOid As ObjectId In CType(BlkOid.GetObject(OpenMode.ForRead), BlockTableRecord)
+                Dim BlkRef As BlockReference = TryCast(EntOid.GetObject(OpenMode.ForRead), BlockReference)
+                If BlkRef IsNot Nothing Then RefSet.Add(BlkRef.BlockTableRecord)
+            Next
+        Next
+        For Each BlkOid As ObjectId In BlkTbl
+            Dim BlkRec As BlockTableRecord = BlkOid.GetObject(OpenMode.ForRead)
+            If BlkRec.IsLayout OrElse RefSet.Contains(BlkOid) Then Continue For
+            If BlkRec.Cast(Of ObjectId).Any Then Continue For
+            BlkRec.UpgradeOpen()
+            BlkRec.Erase()
+        Next
+    End Sub
+
 End Module

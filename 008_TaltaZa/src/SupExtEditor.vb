@@ -133,6 +133,7 @@ Public Module SupExtEditor
     End Sub
 
     ''' <summary>Start a progress meter with a label and maximum count</summary>
+    <Extension>
     Public Sub ProgressInit(CurEdt As Editor, PrgLab As String, PrgCnt As Long)
         PrgTxt = PrgLab
         PrgMax = PrgCnt
@@ -141,12 +142,14 @@ Public Module SupExtEditor
     End Sub
 
     ''' <summary>Advance the progress meter by one step</summary>
+    <Extension>
     Public Sub ProgressBump(CurEdt As Editor)
         PrgPos += 1
         If PrgMax > 0 Then EchoString(CurEdt, "DS> " & PrgTxt & " " & CInt(Math.Min(PrgPos, PrgMax) * 100 / PrgMax) & "%", False)
     End Sub
 
     ''' <summary>End the progress meter</summary>
+    <Extension>
     Public Sub ProgressStop(CurEdt As Editor)
         PrgMax = 0
         PrgPos = 0
@@ -356,6 +359,7 @@ Public Module SupExtEditor
     End Sub
 
     ''' <summary>Show a text in the status bar (MODEMACRO); "" clears it</summary>
+    <Extension>
     Public Sub SetStatus(CurEdt As Editor, StaTxt As String)
         Application.SetSystemVariable("MODEMACRO", StaTxt)
     End Sub
@@ -473,6 +477,44 @@ Public Module SupExtEditor
         Catch ExcObj As System.Exception
             Return PromptStatus.Error
         End Try
+    End Function
+
+    ''' <summary>Return the folder of the active drawing file, ending in a separator (callers append names to it)</summary>
+    Public Function DwgPath(CurEdt As Editor) As String
+        Dim DwgFil As String = DwgFull(CurEdt)
+        If String.IsNullOrEmpty(DwgFil) Then Return ""
+        Dim DwgFol As String = IO.Path.GetDirectoryName(DwgFil)
+        If String.IsNullOrEmpty(DwgFol) Then Return ""
+        Return DwgFol.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+    End Function
+
+    ''' <summary>
+    ''' Return the full name of a file found by its bare name in the active drawing's folder or
+    ''' the folders below it, or "" when none holds it.
+    ''' </summary>
+    Public Function FindInPath(CurEdt As Editor, FilNam As String) As String
+        Dim DwgFol As String = DwgPath(CurEdt)
+        If String.IsNullOrEmpty(FilNam) OrElse String.IsNullOrEmpty(DwgFol) OrElse Not IO.Directory.Exists(DwgFol) Then Return ""
+        ' * The drawing folder first, then its sub-folders
+        If IO.File.Exists(IO.Path.Combine(DwgFol, FilNam)) Then Return IO.Path.Combine(DwgFol, FilNam)
+        Try
+            For Each FndNam As String In IO.Directory.EnumerateFiles(DwgFol, FilNam, IO.SearchOption.AllDirectories)
+                Return FndNam
+            Next
+        Catch ExcObj As System.Exception
+        End Try
+        Return ""
+    End Function
+
+    ''' <summary>Return True when model space holds raster images</summary>
+    Public Function HasImages(CurEdt As Editor) As Boolean
+        Using ActTrn As Transaction = CurEdt.Document.Database.TransactionManager.StartTransaction
+            Dim MdlSpc As BlockTableRecord = SupExtDatabase.ModelSpace(CurEdt.Document.Database, OpenMode.ForRead)
+            For Each EntOid As ObjectId In MdlSpc
+                If TypeOf EntOid.GetObject(OpenMode.ForRead) Is RasterImage Then Return True
+            Next
+        End Using
+        Return False
     End Function
 
 End Module

@@ -193,4 +193,10 @@ Public Module SupExtEntity
         Next
     End Function
 
+    ''' <summary>Return True for a closed curve (a polyline, circle, closed spline ...)</summary>
+    Public Function IsClosed(CurEnt As Entity) As Boolean
+        Dim CurCrv As Curve = TryCast(CurEnt, Curve)
+        Return CurCrv IsNot Nothing AndAlso CurCrv.Closed
+    End Function
+
 End Module

@@ -7,12 +7,8 @@ Imports Teigha.DatabaseServices
 ''' </summary>
 Public Module SupExtExtents3d
 
-    ''' <summary>Return True for extents that span something: minimum not above maximum and not both at the origin</summary>
-    <Extension>
-    Public Function IsValid(CurExt As Extents3d) As Boolean
-        If CurExt.MinPoint.X > CurExt.MaxPoint.X OrElse CurExt.MinPoint.Y > CurExt.MaxPoint.Y OrElse CurExt.MinPoint.Z > CurExt.MaxPoint.Z Then Return False
-        Return Not (CurExt.MinPoint.IsEqualTo(Point3d.Origin) AndAlso CurExt.MaxPoint.IsEqualTo(Point3d.Origin))
-    End Function
+    ' IsValid(Extents3d) is kept in SupExtPoint3d with the other IsValid overloads: one module per
+    ' name keeps unqualified IsValid calls unambiguous.
 
     ''' <summary>Return the size along X</summary>
     <Extension>
@@ -83,6 +79,14 @@ Public Module SupExtExtents3d
                                                  New Point3d(MaxPnt.X, MaxPnt.Y, 0), New Point3d(MinPnt.X, MaxPnt.Y, 0)}
         If IncClo Then CrnLst.Add(CrnLst(0))
         Return CrnLst
+    End Function
+
+    ''' <summary>Return True when two extents share any area (in plan when Use2d), touching counts</summary>
+    Public Function Overlaps(OneExt As Extents3d, TwoExt As Extents3d, Use2d As Boolean) As Boolean
+        If OneExt.MinPoint.X > TwoExt.MaxPoint.X OrElse TwoExt.MinPoint.X > OneExt.MaxPoint.X Then Return False
+        If OneExt.MinPoint.Y > TwoExt.MaxPoint.Y OrElse TwoExt.MinPoint.Y > OneExt.MaxPoint.Y Then Return False
+        If Use2d Then Return True
+        Return Not (OneExt.MinPoint.Z > TwoExt.MaxPoint.Z OrElse TwoExt.MinPoint.Z > OneExt.MaxPoint.Z)
     End Function
 
 End Module

@@ -17,6 +17,18 @@ Public Module SupExtPoint3d
         Return Not (ChkPnt.X = 0 AndAlso ChkPnt.Y = 0 AndAlso ChkPnt.Z = 0)
     End Function
 
+    ''' <summary>Return True for extents that span something: minimum not above maximum and not both at the origin</summary>
+    <Extension>
+    Public Function IsValid(CurExt As Extents3d) As Boolean
+        If CurExt.MinPoint.X > CurExt.MaxPoint.X OrElse CurExt.MinPoint.Y > CurExt.MaxPoint.Y OrElse CurExt.MinPoint.Z > CurExt.MaxPoint.Z Then Return False
+        Return Not (CurExt.MinPoint.IsEqualTo(Point3d.Origin) AndAlso CurExt.MaxPoint.IsEqualTo(Point3d.Origin))
+    End Function
+
+    ''' <summary>Return True for a string with content (DotNetSupp's GenStrings.IsValid); here so unqualified IsValid calls find all overloads in one module</summary>
+    Public Function IsValid(InpStr As String) As Boolean
+        Return GenStrings.IsValid(InpStr)
+    End Function
+
     ''' <summary>Return the point's X and Y as a Point2d</summary>
     <Extension>
     Public Function To2D(CurPnt As Point3d) As Point2d

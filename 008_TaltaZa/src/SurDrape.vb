@@ -44,11 +44,11 @@ Partial Public Class SurDrape
                     CurPntCnt = CurPntLst.Count
                 ElseIf IntSpc.Checked Then
                     Dim CurCrv As Curve = CurEnt
-                    CurCrv = Flattened(CurCrv)
+                    CurCrv = SupExtCurve.Flattened(CurCrv)
                     ' Point count with default parameters, compared below against the resampled
                     ' count to decide between in-place edit and replacement.
-                    CurPntCnt = Points(CurCrv, New PointParms).Count
-                    CurPntLst = Points(CurCrv, New PointParms(ToDouble(Me.IntVal.Text)))
+                    CurPntCnt = SupExtCurve.Points(CurCrv, New PointParms).Count
+                    CurPntLst = SupExtCurve.Points(CurCrv, New PointParms(ToDouble(Me.IntVal.Text)))
                 End If
                 Dim OutPntLst As New List(Of Point3d)(CurPntLst.Count)
                 For Each CurPnt As Point3d In CurPntLst
@@ -88,7 +88,7 @@ Partial Public Class SurDrape
                     SetPoints(CurEnt.ObjectId, OutPntLst, 1)
                 Else
                     Dim NewBtr As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForWrite)
-                    Using RepPly As New Polyline3d(Poly3dType.SimplePoly, ToCollection(OutPntLst), IsClosed(CurEnt))
+                    Using RepPly As New Polyline3d(Poly3dType.SimplePoly, SupExtPntCollection.ToCollection(OutPntLst), SupExtEntity.IsClosed(CurEnt))
                         RepPly.SetDatabaseDefaults()
                         ' The replacement takes its properties from the original before the
                         ' original is erased.

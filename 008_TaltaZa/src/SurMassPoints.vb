@@ -672,6 +672,213 @@ Partial Public Class SurMassPoints
 
 #Region "Process Routines"
 
+    ''' <summary>
+    ''' Runs the listed files through the checked filters and writes the kept points to the
+    ''' chosen outputs. The points of every file (for LAS files only the classes checked in the
+    ''' class grid; points of other files count as class 2) go to one work file of records
+    ''' (class byte, X, Y, Z), moved into the drawing's system when the file's system differs.
+    ''' The filters then rewrite that file in turn: boundary, elevation, factor, throw out,
+    ''' distance. A click on Stop (PrcAct False) ends the run after the current step.
+    ''' </summary>
+    Private Sub DoProcess()
+
+        Dim WrkFil As String = IO.Path.GetTempFileName
+        Dim WrkCnt As UInt32 = 0
+        Dim BegTim As Date = Now
+        Dim ClaChk(255) As Boolean
+
+        ' * The classes to keep, as checked in the class grid
+        For ClaInd As Integer = 0 To 255
+            ClaChk(ClaInd) = CBool(ClaGrd(0, ClaInd).Value)
+        Next
+        OvrPro.Maximum = PrcGrd.RowCount
+        Using WriteBin As BinaryWriter = New BinaryWriter(IO.File.Open(WrkFil, FileMode.Create))
+            For WrkRow As Integer = 0 To PrcGrd.RowCount - 1
+                If Not PrcAct Then Exit For
+                Dim SrcFil As String = IO.Path.Combine(PrcGrd.Item("PthNam", WrkRow).Value.ToString, PrcGrd.Item("FilNam", WrkRow).Value.ToString)
+                Dim SrcCrd As String = CStr(PrcGrd.Item("CrdSys", WrkRow).Value)
+                Dim FilCnt As UInt32 = 0
+                Dim SrcLst As New List(Of KeyValuePair(Of Byte, Point3d))
+                StaLab.Text = "Reading " & IO.Path.GetFileName(SrcFil)
+                LstPer = 0 : CurPro.SetValue(0)
+                GenSystem.DoEvents()
+                Select Case ComSupport.ImportType(SrcFil)
+                    Case "CLD"
+                        If IO.Path.GetExtension(SrcFil).ToUpper = ".XYZ" Then
+                            Using CldFil As New CloudFile
+                                CldFil.Import(SrcFil, False)
+                                For Each CurPnt As Point3d In CldFil.Points
+                                    SrcLst.Add(New KeyValuePair(Of Byte, Point3d)(2, CurPnt))
+                                Next
+                            End Using
+                        Else
+                            Using LasRdr As New LidarReader
+                                If LasRdr.Open(SrcFil) Then
+                                    For PntIdx As UInteger = 1 To LasRdr.PointCount
+                                        LasRdr.GetPoint()
+                                        If ClaChk(LasRdr.Classification) Then SrcLst.Add(New KeyValuePair(Of Byte, Point3d)(LasRdr.Classification, New Point3d(LasRdr.Easting, LasRdr.Northing, LasRdr.Elevation)))
+                                        UpdatePerc(CShort(PntIdx * 100L \ LasRdr.PointCount))
+                                        If Not PrcAct Then Exit For
+                                    Next
+                                End If
+                            End Using
+                        End If
+                    Case "GRD"
+                        Dim GrdFil As New GridFile
+                        GrdFil.Import(SrcFil, False)
+                        For Each CurPnt As Point3d In GrdFil(1)
+                            SrcLst.Add(New KeyValuePair(Of Byte, Point3d)(2, CurPnt))
+                        Next
+                    Case "TIN"
+                        Dim TinFil As New TinFile
+                        TinFil.Import(SrcFil, False)
+                        For Each CurPnt As Point3d In TinFil.Points
+                            SrcLst.Add(New KeyValuePair(Of Byte, Point3d)(2, CurPnt))
+                        Next
+                End Select
+                ' * Points of another system are moved into the drawing's
+                Dim PrjPnt As Boolean = DwgCod.IsValid AndAlso SrcCrd.IsValid AndAlso Not DwgCod.ToUpper.Equals(SrcCrd.ToUpper)
+                For Each SrcPnt As KeyValuePair(Of Byte, Point3d) In SrcLst
+                    Dim WrkPnt As Point3d = If(PrjPnt, Project.TransformPoint(SrcCrd, DwgCod, SrcPnt.Value), SrcPnt.Value)
+                    GenBinary.WriteByte(WriteBin, SrcPnt.Key, 1)
+                    GenBinary.WriteDouble(WriteBin, WrkPnt.X, 1)
+                    GenBinary.WriteDouble(WriteBin, WrkPnt.Y, 1)
+                    GenBinary.WriteDouble(WriteBin, WrkPnt.Z, 1)
+                    FilCnt = CUInt(FilCnt + 1)
+                Next
+                WrkCnt = CUInt(WrkCnt + FilCnt)
+                PrcGrd.Item("TotPts", WrkRow).Value = FilCnt.ToString
+                OvrPro.SetValue(WrkRow + 1)
+            Next
+            WriteBin.Close()
+        End Using
+
+        ' * The filters, each rewriting the work file
+        StaLab.Text = "Filtering" : GenSystem.DoEvents()
+        If PrcAct AndAlso BndApp.Checked Then FilterBoundary(WrkFil, WrkCnt)
+        If PrcAct AndAlso ElvApp.Checked Then FilterElevations(WrkFil, WrkCnt)
+        If PrcAct AndAlso FacApp.Checked Then FilterFactor(WrkFil, WrkCnt)
+        If PrcAct AndAlso IntApp.Checked Then FilterThrowout(WrkFil, WrkCnt)
+        If PrcAct AndAlso DisApp.Checked Then FilterDistance(WrkFil, WrkCnt)
+
+        If PrcAct Then
+            Dim PntLst As New List(Of Point3d)
+            Dim ClsLst As New List(Of Byte)
+            Using ReadBin As BinaryReader = New BinaryReader(IO.File.Open(WrkFil, FileMode.Open, FileAccess.Read))
+                For WrkInd As Long = 1 To WrkCnt
+                    ClsLst.Add(ReadBin.ReadByte())
+                    PntLst.Add(New Point3d(ReadBin.ReadDouble, ReadBin.ReadDouble, ReadBin.ReadDouble))
+                Next
+            End Using
+            OutPro.Maximum = 4
+            If OutPts.Checked Then OutputPoints(PntLst, ClsLst)
+            OutPro.SetValue(1)
+            If OutTin.Checked Or OutGrd.Checked Or (OutFil.Checked AndAlso OutFmt <> "CLD") Then
+                Dim TinSur As New TinSurface
+                StaLab.Text = "Triangulating " & PntLst.Count & " Points" : GenSystem.DoEvents()
+                TinSur.ShowPrompt(False)
+                TinSur.Name = TinNam.Text
+                TinSur.SetPoints(PntLst)
+                ' * Break lines only shape the surface that is drawn or written
+                If OutTin.Checked Or OutFmt = "TIN" Then
+                    Using Trans1 As Transaction = ActDbs.TransactionManager.StartTransaction
+                        For Each BrkOid As ObjectId In BrkLst
+                            TinSur.BreakLines.Add(SupExtEntity.Points(BrkOid.GetObject(OpenMode.ForRead), New PointParms(-1.0#)))
+                        Next
+                        Trans1.Commit()
+                    End Using
+                End If
+                TinSur.Build(OutTin.Checked)
+                OutPro.SetValue(2)
+                Dim GrdSur As GridSurface = Nothing
+                If OutGrd.Checked Or (OutFil.Checked AndAlso OutFmt = "GRD") Then
+                    GrdSur = New GridSurface(GrdNam.Text, SupExtPoint3d.Extents(PntLst), CDbl(GrdSiz.Value))
+                    GrdSur.ApplyTriangulation(TinSur)
+                    If OutGrd.Checked Then
+                        Dim GrdTin As New TinSurface
+                        GrdTin.ShowPrompt(False)
+                        GrdTin.Name = GrdNam.Text
+                        GrdTin.SetPoints(GrdSur.Points)
+                        GrdTin.Build(True)
+                    End If
+                End If
+                OutPro.SetValue(3)
+                If OutFil.Checked Then
+                    If OutFmt = "GRD" Then
+                        GridFile.Export(ExtFil.Text, GrdSur)
+                    ElseIf OutFmt = "TIN" Then
+                        OutputTinFile(TinSur)
+                    End If
+                End If
+            End If
+            If OutFil.Checked AndAlso OutFmt = "CLD" Then
+                If IO.Path.GetExtension(ExtFil.Text).ToUpper = ".XYZ" Then
+                    Using CldFil As New CloudFile
+                        CldFil.AddList(PntLst)
+                        CldFil.Export(ExtFil.Text)
+                    End Using
+                Else
+                    Using LasWtr As New LidarWriter
+                        LasWtr.CommandEcho = False
+                        For PntIdx As Integer = 0 To PntLst.Count - 1
+                            LasWtr.SetPoint(PntLst(PntIdx).X, PntLst(PntIdx).Y, PntLst(PntIdx).Z)
+                            LasWtr.SetClass(ClsLst(PntIdx))
+                            LasWtr.AddPoint()
+                        Next
+                        LasWtr.SaveAs(ExtFil.Text)
+                    End Using
+                End If
+            End If
+            OutPro.SetValue(4)
+            StaLab.Text = "Done: " & WrkCnt & " Points, " & Now.Subtract(BegTim).TotalSeconds.ToString("0.00") & " Seconds"
+            EchoString(ActEdt, "DS> Mass Points: " & WrkCnt & " Points Kept", True)
+        Else
+            StaLab.Text = "Stopped"
+        End If
+        IO.File.Delete(WrkFil)
+        PrcAct = False
+        PrcTog.Text = "Start"
+
+    End Sub
+
+    ''' <summary>Draw the kept points as nodes on their class's layer and colour (PntLay where the class has none)</summary>
+    Private Sub OutputPoints(PntLst As List(Of Point3d), ClsLst As List(Of Byte))
+        Using Trans1 As Transaction = ActDbs.TransactionManager.StartTransaction
+            Dim MdlSpc As BlockTableRecord = SupExtDatabase.ModelSpace(ActDbs, OpenMode.ForWrite)
+            For PntIdx As Integer = 0 To PntLst.Count - 1
+                Dim ClaLay As String = CStr(ClaGrd(2, ClsLst(PntIdx)).Value)
+                If Not ClaLay.IsValid OrElse ClaLay.ToUpper = "DEFPOINTS" Then ClaLay = PntLay.Text
+                SupExtDatabase.LayerAdd(ActDbs, ClaLay, 7)
+                Dim NewPnt As New DBPoint(PntLst(PntIdx))
+                NewPnt.SetDatabaseDefaults()
+                NewPnt.Layer = ClaLay
+                NewPnt.ColorIndex = GenStrings.ToInteger(CStr(ClaGrd(3, ClsLst(PntIdx)).Value))
+                MdlSpc.AppendEntity(NewPnt)
+                Trans1.AddNewlyCreatedDBObject(NewPnt, True)
+            Next
+            Trans1.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>Write a surface's points and triangles to the output file in its format</summary>
+    Private Sub OutputTinFile(TinSur As TinSurface)
+        Dim TinFil As New TinFile
+        Dim PntIdx As New Dictionary(Of Point3d, Integer)
+        Dim TriLst As New List(Of TinSupport.TinTriangle)
+        For Each CurTri As Triangle In TinSur.Triangles(0.0)
+            Dim CrnIdx(2) As Integer
+            For CrnNum As Integer = 0 To 2
+                If Not PntIdx.ContainsKey(CurTri(CrnNum)) Then PntIdx.Add(CurTri(CrnNum), PntIdx.Count)
+                CrnIdx(CrnNum) = PntIdx(CurTri(CrnNum))
+            Next
+            TriLst.Add(New TinSupport.TinTriangle With {.Id1 = CrnIdx(0), .Id2 = CrnIdx(1), .Id3 = CrnIdx(2)})
+        Next
+        TinFil.Points = PntIdx.Keys.ToList
+        TinFil.Triangles = TriLst
+        TinFil.Extents = SupExtPoint3d.Extents(TinFil.Points)
+        TinFil.Export(ExtFil.Text, FilOpt)
+    End Sub
+
     Private Sub FilterBoundary(ByRef WrkFil As String, ByRef WrkCnt As UInt32)
 
         Dim WrkPnt As Point3d

@@ -426,7 +426,34 @@ Namespace Teigha.DatabaseServices
         End Function
     End Class
 
-    ''' <summary>A multileader: leader vertices and its MText content.</summary>
+    Public Enum ContentType
+        NoneContent = 0
+        BlockContent = 1
+        MTextContent = 2
+        ToleranceContent = 3
+    End Enum
+
+    Public Enum TextAttachmentType
+        AttachmentTopOfTop = 0
+        AttachmentMiddleOfTop = 1
+        AttachmentBottomOfTop = 2
+        AttachmentBottomOfTopLine = 3
+        AttachmentMiddle = 4
+        AttachmentMiddleOfBottom = 5
+        AttachmentBottomOfBottom = 6
+        AttachmentBottomLine = 7
+        AttachmentAllLine = 8
+    End Enum
+
+    Public Enum LeaderDirectionType
+        UnknownLeader = 0
+        LeftLeader = 1
+        RightLeader = 2
+        TopLeader = 3
+        BottomLeader = 4
+    End Enum
+
+    ''' <summary>A multileader: leader vertices and its MText or block content.</summary>
     Public Class MLeader
         Inherits Entity
 
@@ -454,6 +481,83 @@ Namespace Teigha.DatabaseServices
             TouchMe()
             VtxLst.Add(point)
         End Sub
+
+        Friend CntTyp As ContentType = ContentType.MTextContent
+        Friend BlkIdn As ObjectId
+        Friend BlkScl As New Scale3d(1)
+        Friend LndGap As Double
+        Friend DglVec As Vector3d = Vector3d.XAxis
+        Friend TxtAtt As TextAttachmentType = TextAttachmentType.AttachmentMiddle
+
+        ''' <summary>Starts the (single) leader cluster; returns its index, 0.</summary>
+        Public Function AddLeader() As Integer
+            TouchMe()
+            Return 0
+        End Function
+
+        ''' <summary>Starts the (single) leader line of a leader, without vertices; returns its index, 0.</summary>
+        Public Function AddLeaderLine(leaderIndex As Integer) As Integer
+            TouchMe()
+            VtxLst = New List(Of Point3d)
+            Return 0
+        End Function
+
+        ''' <summary>Puts a vertex before the others: the arrow head end.</summary>
+        Public Sub AddFirstVertex(leaderLineIndex As Integer, point As Point3d)
+            TouchMe()
+            VtxLst.Insert(0, point)
+        End Sub
+
+        Public Sub SetDogleg(leaderIndex As Integer, dogleg As Vector3d)
+            TouchMe()
+            DglVec = dogleg
+        End Sub
+
+        Public Sub SetTextAttachmentType(type As TextAttachmentType, leaderDirection As LeaderDirectionType)
+            TouchMe()
+            TxtAtt = type
+        End Sub
+
+        Public Property ContentType As ContentType
+            Get
+                Return CntTyp
+            End Get
+            Set(value As ContentType)
+                TouchMe()
+                CntTyp = value
+            End Set
+        End Property
+
+        ''' <summary>The block shown at the landing when the content is a block.</summary>
+        Public Property BlockContentId As ObjectId
+            Get
+                Return BlkIdn
+            End Get
+            Set(value As ObjectId)
+                TouchMe()
+                BlkIdn = value
+            End Set
+        End Property
+
+        Public Property BlockScale As Scale3d
+            Get
+                Return BlkScl
+            End Get
+            Set(value As Scale3d)
+                TouchMe()
+                BlkScl = value
+            End Set
+        End Property
+
+        Public Property LandingGap As Double
+            Get
+                Return LndGap
+            End Get
+            Set(value As Double)
+                TouchMe()
+                LndGap = value
+            End Set
+        End Property
 
         Public Function GetVertex(leaderLineIndex As Integer, index As Integer) As Point3d
             If index < 0 OrElse index >= VtxLst.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)

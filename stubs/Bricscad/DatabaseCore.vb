@@ -444,6 +444,17 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>Current colour (CECOLOR: BYLAYER, BYBLOCK or a colour index).</summary>
+        Public ReadOnly Property Cecolor As Teigha.Colors.Color
+            Get
+                Dim ClrTxt As String = CStr(HdrVar("CECOLOR")).Trim.ToUpperInvariant
+                If ClrTxt = "BYBLOCK" Then Return Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByBlock, 0)
+                Dim ClrIdx As Short
+                If Short.TryParse(ClrTxt, ClrIdx) Then Return Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, ClrIdx)
+                Return Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByLayer, 256)
+            End Get
+        End Property
+
         Public Property Insbase As Point3d
             Get
                 Return CType(HdrVar("INSBASE"), Point3d)

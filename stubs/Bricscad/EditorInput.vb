@@ -659,6 +659,21 @@ Namespace Bricscad.EditorInput
             Loop
         End Function
 
+        ''' <summary>The other corner of a window: read like a point.</summary>
+        Public Function GetCorner(options As PromptCornerOptions) As PromptPointResult
+            Do
+                Dim InpTxt As String = Host.ReadAnswer(options.PromptText())
+                If InpTxt Is Nothing Then Return New PromptPointResult(PromptStatus.Cancel, "", Point3d.Origin)
+                If InpTxt.Trim = "" Then Return New PromptPointResult(PromptStatus.None, "", Point3d.Origin)
+                Dim PntVal As Point3d
+                If Host.TryPoint(InpTxt, PntVal) Then
+                    Host.LastPoint = PntVal
+                    Return New PromptPointResult(PromptStatus.OK, "", PntVal)
+                End If
+                Host.PrintLine("Point required.")
+            Loop
+        End Function
+
         Private Sub RaisePointMonitor(PntVal As Point3d)
             Dim PthLst As FullSubentityPath() = Host.EntitiesNear(EdtDoc.Database, PntVal).Select(Function(I) New FullSubentityPath(New ObjectId() {I})).ToArray()
             Dim EvtArg As New PointMonitorEventArgs(New InputPointContext(PntVal, PthLst))

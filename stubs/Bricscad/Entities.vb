@@ -84,6 +84,14 @@ Namespace Teigha.DatabaseServices
         Friend LtpScl As Double = 1.0
         Friend VisFlg As Boolean = True
         Friend EntTrn As New Teigha.Colors.Transparency(Teigha.Colors.TransparencyMethod.ByLayer)
+        Friend HplLst As New List(Of HyperLink)
+
+        ''' <summary>The entity's hyperlinks (kept with it; in the drawing file as hyperlink=name|description|sublocation).</summary>
+        Public ReadOnly Property Hyperlinks As HyperLinkCollection
+            Get
+                Return New HyperLinkCollection(Me)
+            End Get
+        End Property
 
         ''' <summary>Layer name; the layer must exist in the drawing.</summary>
         Public Property Layer As String
@@ -310,6 +318,9 @@ Namespace Teigha.DatabaseServices
             If LtpNam IsNot Nothing AndAlso Not String.Equals(LtpNam, "ByLayer", StringComparison.OrdinalIgnoreCase) Then Wtr.Add("linetype", LtpNam)
             If LtpScl <> 1.0 Then Wtr.Add("ltscale", LtpScl)
             If Not VisFlg Then Wtr.Add("visible", "0")
+            For Each HplVal As HyperLink In HplLst
+                Wtr.Add("hyperlink", HplVal.Name & "|" & HplVal.Description & "|" & HplVal.SubLocation)
+            Next
         End Sub
 
         Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
@@ -319,6 +330,9 @@ Namespace Teigha.DatabaseServices
                 Case "linetype" : LtpNam = Val
                 Case "ltscale" : LtpScl = PropWriter.ToDouble(Val)
                 Case "visible" : VisFlg = (Val <> "0")
+                Case "hyperlink"
+                    Dim HplPrt As String() = Val.Split("|"c)
+                    HplLst.Add(New HyperLink With {.Name = HplPrt(0), .Description = If(HplPrt.Length > 1, HplPrt(1), ""), .SubLocation = If(HplPrt.Length > 2, HplPrt(2), "")})
                 Case Else : Return False
             End Select
             Return True
@@ -1118,6 +1132,60 @@ Namespace Teigha.DatabaseServices
 
         ''' <summary>Nothing to evaluate in the stand-in.</summary>
         Public Sub Evaluate()
+        End Sub
+    End Class
+
+    ''' <summary>A hyperlink of an entity: the linked file or address, its description and a place inside it.</summary>
+    Public Class HyperLink
+        Implements IDisposable
+
+        Public Property Name As String = ""
+        Public Property Description As String = ""
+        Public Property SubLocation As String = ""
+
+        ''' <summary>The description, or the name when there is none.</summary>
+        Public ReadOnly Property DisplayString As String
+            Get
+                Return If(String.IsNullOrEmpty(Description), Name, Description)
+            End Get
+        End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    ''' <summary>The hyperlinks of one entity; adding changes the entity.</summary>
+    Public Class HyperLinkCollection
+        Implements IEnumerable, IDisposable
+
+        Private ReadOnly OwnEnt As Entity
+
+        Friend Sub New(Owner As Entity)
+            OwnEnt = Owner
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return OwnEnt.HplLst.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Integer) As HyperLink
+            Get
+                Return OwnEnt.HplLst(index)
+            End Get
+        End Property
+
+        Public Sub Add(value As HyperLink)
+            OwnEnt.TouchMe()
+            OwnEnt.HplLst.Add(value)
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return OwnEnt.HplLst.GetEnumerator()
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
