@@ -297,6 +297,7 @@ Public Module GenDataGrid
     ''' <summary>
     ''' Sorts the grid on a column by index, "A" ascending and "D" descending.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub Sort(GrdObj As DataGridView, ColIdx As Integer, SrtDir As String)
         If GrdObj Is Nothing OrElse ColIdx < 0 OrElse ColIdx >= GrdObj.Columns.Count Then Exit Sub
         Dim DirVal As System.ComponentModel.ListSortDirection = System.ComponentModel.ListSortDirection.Ascending

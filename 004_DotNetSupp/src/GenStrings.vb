@@ -511,6 +511,15 @@ Public Module GenStrings
     End Function
 
     ''' <summary>
+    ''' True when the list holds the string, case ignored when IgnCas.
+    ''' </summary>
+    <Extension>
+    Public Function Contains(StrLst As List(Of String), FndStr As String, IgnCas As Boolean) As Boolean
+        If StrLst Is Nothing Then Return False
+        Return StrLst.Exists(Function(LstStr) String.Equals(LstStr, FndStr, If(IgnCas, StringComparison.OrdinalIgnoreCase, StringComparison.Ordinal)))
+    End Function
+
+    ''' <summary>
     ''' Adds the item unless the list already holds it.
     ''' </summary>
     Public Sub CheckAdd(StrLst As List(Of String), AddStr As String)

@@ -246,7 +246,7 @@ Module ProCmdUtils
                                                                 ' (500,120) give four lines: (0,100) to (0,120),
                                                                 ' then (500,120), then (500,100), and back to
                                                                 ' (0,100), all at Z = 0.
-                                                                If SupExtExtents3d.IsValid(pCurLnkExt) Then
+                                                                If SupExtPoint3d.IsValid(pCurLnkExt) Then
                                                                     ' Draw Extent Box
                                                                     Dim pLin0 As New Line(New Point3d(pCurLnkExt.MinPoint.X, pCurLnkExt.MinPoint.Y, 0), New Point3d(pCurLnkExt.MinPoint.X, pCurLnkExt.MaxPoint.Y, 0)) : pBtr.AppendEntity(pLin0) : pTransaction.AddNewlyCreatedDBObject(pLin0, True)
                                                                     Dim pLin1 As New Line(New Point3d(pCurLnkExt.MinPoint.X, pCurLnkExt.MaxPoint.Y, 0), New Point3d(pCurLnkExt.MaxPoint.X, pCurLnkExt.MaxPoint.Y, 0)) : pBtr.AppendEntity(pLin1) : pTransaction.AddNewlyCreatedDBObject(pLin1, True)

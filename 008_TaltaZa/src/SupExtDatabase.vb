@@ -200,4 +200,9 @@ Public Module SupExtDatabase
         Next
     End Sub
 
+    ''' <summary>Set the drawing's extents from its model space entities, so a saved drawing opens on them</summary>
+    Public Sub ZoomExtents(CurDbs As Database)
+        CurDbs.UpdateExt(True)
+    End Sub
+
 End Module

@@ -171,6 +171,7 @@ Public Module SupExtEditor
     End Function
 
     ''' <summary>Zoom the current view to a window, enlarged by a fraction of its size on each side</summary>
+    <Extension>
     Public Sub ZoomWindow(CurEdt As Editor, MinPnt As Point3d, MaxPnt As Point3d, ExpFac As Double)
         Dim VueWid As Double = Math.Abs(MaxPnt.X - MinPnt.X)
         Dim VueHgt As Double = Math.Abs(MaxPnt.Y - MinPnt.Y)

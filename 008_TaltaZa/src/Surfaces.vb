@@ -95,4 +95,53 @@ Public Module Surfaces
         Return SurInf
     End Function
 
+    ''' <summary>Return the points of surface source files: point clouds, grids (every cell) and TIN files</summary>
+    Public Function QuickCollect(FilLst As List(Of String)) As List(Of Point3d)
+        QuickCollect = New List(Of Point3d)
+        For Each SrcFil As String In FilLst
+            Select Case ComSupport.ImportType(SrcFil)
+                Case "CLD"
+                    Using CldFil As New CloudFile
+                        CldFil.Import(SrcFil, False)
+                        QuickCollect.AddRange(CldFil.Points)
+                    End Using
+                Case "GRD"
+                    Dim GrdFil As New GridFile
+                    GrdFil.Import(SrcFil, False)
+                    QuickCollect.AddRange(GrdFil(1))
+                Case "TIN"
+                    Dim TinFil As New TinFile
+                    TinFil.EchoOutput = False
+                    TinFil.Import(SrcFil, False)
+                    QuickCollect.AddRange(TinFil.Points)
+            End Select
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Triangulate points into a new surface of the drawing, named by the date and time; SurTyp
+    ''' names the TIN method (Delaunay or Dwyer, both give the Delaunay triangulation). True when
+    ''' the surface has triangles.
+    ''' </summary>
+    Public Function QuickMakeTin(PntLst As List(Of Point3d), SurTyp As String) As Boolean
+        Dim TinSur As New TinSurface
+        TinSur.Name = GenDateTime.DateTimeKey(Nothing)
+        TinSur.SetPoints(PntLst)
+        TinSur.Build(True)
+        Return TinSur.Triangles(0.0).Count > 0
+    End Function
+
+    ''' <summary>Set the points' elevations to a surface's; points off the surface keep theirs</summary>
+    Public Sub ElevatePoints(PntLst As List(Of Point3d), SurNam As String)
+        Dim TriLst As List(Of Triangle) = Triangles(SurNam)
+        For PntIdx As Integer = 0 To PntLst.Count - 1
+            For Each CurTri As Triangle In TriLst
+                If CurTri.Encloses(PntLst(PntIdx), True) Then
+                    PntLst(PntIdx) = New Point3d(PntLst(PntIdx).X, PntLst(PntIdx).Y, CurTri.ElevationAt(PntLst(PntIdx)))
+                    Exit For
+                End If
+            Next
+        Next
+    End Sub
+
 End Module

@@ -1338,4 +1338,90 @@ Namespace Teigha.DatabaseServices
         End Sub
     End Class
 
+    ''' <summary>A spline through fit points: each span between two fit points is a Catmull-Rom
+    ''' curve drawn as 8 short lines (the stand-in keeps fit points only, no control points);
+    ''' parameter = span index + t.</summary>
+    Public Class Spline
+        Inherits Curve
+
+        Friend FitPts As New List(Of Point3d)
+        Friend SplOrd As Integer = 4
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(fitPoints As Point3dCollection, order As Integer, fitTolerance As Double)
+            For Each PntVal As Point3d In fitPoints
+                FitPts.Add(PntVal)
+            Next
+            SplOrd = order
+        End Sub
+
+        Public Sub New(point As Point3dCollection, startTangent As Vector3d, endTangent As Vector3d, order As Integer, fitTolerance As Double)
+            Me.New(point, order, fitTolerance)
+        End Sub
+
+        Public ReadOnly Property NumFitPoints As Integer
+            Get
+                Return FitPts.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property NumControlPoints As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public Function GetFitPointAt(index As Integer) As Point3d
+            Return FitPts(index)
+        End Function
+
+        Public Function GetControlPointAt(index As Integer) As Point3d
+            Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
+        End Function
+
+        Public Sub SetFitPointAt(index As Integer, point As Point3d)
+            TouchMe()
+            FitPts(index) = point
+        End Sub
+
+        Private Function SpanPoint(SpnIdx As Integer, T As Double) As Point3d
+            Dim PntOne As Point3d = FitPts(SpnIdx), PntTwo As Point3d = FitPts(SpnIdx + 1)
+            Dim PntPrv As Point3d = If(SpnIdx > 0, FitPts(SpnIdx - 1), PntOne + (PntOne - PntTwo))
+            Dim PntNxt As Point3d = If(SpnIdx + 2 < FitPts.Count, FitPts(SpnIdx + 2), PntTwo + (PntTwo - PntOne))
+            Dim TwoT As Double = T * T, ThrT As Double = TwoT * T
+            Dim VecVal As Vector3d = (PntOne.GetAsVector() * 2 + (PntTwo - PntPrv) * T +
+                (PntPrv.GetAsVector() * 2 - PntOne.GetAsVector() * 5 + PntTwo.GetAsVector() * 4 - PntNxt.GetAsVector()) * TwoT +
+                (PntOne.GetAsVector() * 3 - PntPrv.GetAsVector() - PntTwo.GetAsVector() * 3 + PntNxt.GetAsVector()) * ThrT) * 0.5
+            Return Point3d.Origin + VecVal
+        End Function
+
+        Friend Overrides Function Segments() As List(Of CrvSeg)
+            Dim SegLst As New List(Of CrvSeg)
+            For SpnIdx As Integer = 0 To FitPts.Count - 2
+                For PceIdx As Integer = 0 To 7
+                    SegLst.Add(New LinSeg(SpanPoint(SpnIdx, PceIdx / 8.0), SpanPoint(SpnIdx, (PceIdx + 1) / 8.0)))
+                Next
+            Next
+            Return SegLst
+        End Function
+
+        Friend Overrides Function SegToParam(Idx As Integer, T As Double) As Double
+            Return (Idx + T) / 8.0
+        End Function
+
+        Friend Overrides Sub ParamToSeg(ParVal As Double, ByRef Idx As Integer, ByRef T As Double)
+            Dim PosVal As Double = ParVal * 8.0
+            Idx = Math.Max(0, Math.Min(Segments().Count - 1, CInt(Math.Floor(PosVal))))
+            T = PosVal - Idx
+        End Sub
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            For PntIdx As Integer = 0 To FitPts.Count - 1
+                FitPts(PntIdx) = Mat.Apply(FitPts(PntIdx))
+            Next
+        End Sub
+    End Class
+
 End Namespace

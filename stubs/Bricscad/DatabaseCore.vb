@@ -539,6 +539,28 @@ Namespace Teigha.DatabaseServices
             FilNam = fileName
         End Sub
 
+        ''' <summary>Writes the database as a stand-in drawing file (the stand-in has one file format for DWG and DXF).</summary>
+        Public Sub DxfOut(fileName As String, precision As Integer, dwgVersion As DwgVersion)
+            Bricscad.StandIn.DrawingFile.Save(Me, fileName)
+        End Sub
+
+        ''' <summary>Lower-left corner of model space's extents, as UpdateExt left it.</summary>
+        Public Property Extmin As Point3d = New Point3d(1.0E+20, 1.0E+20, 1.0E+20)
+
+        ''' <summary>Upper-right corner of model space's extents, as UpdateExt left it.</summary>
+        Public Property Extmax As Point3d = New Point3d(-1.0E+20, -1.0E+20, -1.0E+20)
+
+        ''' <summary>Computes Extmin/Extmax from the model space entities.</summary>
+        Public Sub UpdateExt(findExtentsFromScratch As Boolean)
+            Dim ExtVal As New Extents3d
+            For Each EntVal As Entity In ModelEntities()
+                ExtVal.AddExtents(EntVal.ComputeExtents())
+            Next
+            If ExtVal.IsEmpty Then Exit Sub
+            Extmin = ExtVal.MinPoint
+            Extmax = ExtVal.MaxPoint
+        End Sub
+
         ' ------------------------------------------------------------------ stand-in internals
 
         ''' <summary>Handles that something refers to: layers, linetypes, styles and blocks in use, apps with xdata.</summary>

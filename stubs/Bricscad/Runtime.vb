@@ -164,7 +164,8 @@ Namespace Teigha.Runtime
             {"DimStyleTable", {"AcDbDimStyleTable", "TABLE"}}, {"ViewTable", {"AcDbViewTable", "TABLE"}},
             {"DBDictionary", {"AcDbDictionary", "DICTIONARY"}}, {"Xrecord", {"AcDbXrecord", "XRECORD"}},
             {"Group", {"AcDbGroup", "GROUP"}}, {"Face", {"AcDbFace", "3DFACE"}}, {"Layout", {"AcDbLayout", "LAYOUT"}}, {"Entity", {"AcDbEntity", ""}}, {"Curve", {"AcDbCurve", ""}},
-            {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}}}
+            {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}},
+            {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}}}
 
         Private Shared ReadOnly ClsCch As New Dictionary(Of Type, RXClass)
 

@@ -1,6 +1,27 @@
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
+Imports Teigha.Runtime
 Imports TaltaZa
 Imports WebServices
+
+''' <summary>
+''' The IMG, MAP, PRJ and GEN commands as AppCommand.3-6 call them (those files are not built
+''' yet), so the host can run them with their prompts.
+''' </summary>
+Public Class ImgMapCommands
+
+    <CommandMethod("TzImgChgRes")>
+    Public Shared Sub ImgChgRes()
+        ImgCmdUtils.Resolution()
+    End Sub
+
+    <CommandMethod("TzImgWldCmd")>
+    Public Shared Sub ImgWldCmd()
+        ImgCmdUtils.WorldCommand()
+    End Sub
+
+End Class
 
 ''' <summary>
 ''' Coordinate systems, map files and images: transformations between systems, system codes read
@@ -92,6 +113,64 @@ Public Class ProjectionTests
                 Assert.InRange(CurPnt.Z - StubServer.Elevation(CurPnt.X, CurPnt.Y), -0.01, 0.01)
             Next
         End Using
+    End Sub
+
+    ''' <summary>Loads the commands and opens a drawing holding an 8x4 pixel image (handle A3) at 100,200, 16 by 8 units.</summary>
+    Private Shared Function OpenImageDrawing(FolNam As String) As String
+        Dim LodOut As String = ""
+        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
+        Dim ImgFol As String = Path.Combine(Path.GetTempPath, FolNam)
+        If Directory.Exists(ImgFol) Then Directory.Delete(ImgFol, True)
+        Directory.CreateDirectory(ImgFol)
+        Dim ImgFil As String = Path.Combine(ImgFol, "photo.png")
+        Using ImgBmp As New System.Drawing.Bitmap(8, 4)
+            ImgBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Dim DwgFil As String = Path.Combine(ImgFol, "image.dwg")
+        File.WriteAllText(DwgFil, "DICTIONARY handle=A0 root=1" & vbLf & "DICTIONARY handle=A1 owner=A0 key=ACAD_IMAGE_DICT" & vbLf &
+                          "IMAGEDEF handle=A2 owner=A1 key=photo source=" & ImgFil & " width=8 height=4" & vbLf &
+                          "IMAGE handle=A3 imagedef=A2 origin=100,200,0 u=16,0,0 v=0,8,0" & vbLf)
+        Run("OPEN " & DwgFil)
+        Return ImgFil
+    End Function
+
+    Private Shared Function Image() As RasterImage
+        Dim ActDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Return ActDbs.GetObjectId(False, New Handle(&HA3), 0).GetObject(OpenMode.ForRead)
+    End Function
+
+    <Fact>
+    Public Sub ImageWorldFileWrittenAndRead()
+        Dim ImgFil As String = OpenImageDrawing("taltaza_world")
+        Dim WldFil As String = Path.ChangeExtension(ImgFil, ".pgw")
+        ' * Write: 2 units a pixel, rows downwards from the top-left corner
+        Assert.Contains("(1) Images Written", Run("TzImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf))
+        Dim WldVal As Double() = File.ReadAllLines(WldFil).Select(Function(L) Double.Parse(L, Globalization.CultureInfo.InvariantCulture)).ToArray
+        Assert.Equal({2.0, 0, 0, -2.0, 100.0, 208.0}, WldVal)
+        ' * Read: a world file of half a unit a pixel, turned a quarter, places the image by it
+        File.WriteAllText(WldFil, "0" & vbCrLf & "0.5" & vbCrLf & "0.5" & vbCrLf & "0" & vbCrLf & "1000" & vbCrLf & "2000" & vbCrLf)
+        Assert.Contains("(1) Images Placed", Run("TzImgWldCmd" & vbLf & "Read" & vbLf & "#A3" & vbLf & vbLf))
+        Dim ImgOri As CoordinateSystem3d = Image.Orientation
+        Assert.True(ImgOri.Origin.IsEqualTo(New Point3d(1002, 2000, 0)), ImgOri.Origin.ToString)
+        Assert.True(ImgOri.Xaxis.IsEqualTo(New Vector3d(0, 4, 0)), ImgOri.Xaxis.ToString)
+        Assert.True(ImgOri.Yaxis.IsEqualTo(New Vector3d(-2, 0, 0)), ImgOri.Yaxis.ToString)
+        ' * No world file: the image stays
+        File.Delete(WldFil)
+        Assert.Contains("No World File", Run("TzImgWldCmd" & vbLf & "Read" & vbLf & "#A3" & vbLf & vbLf))
+    End Sub
+
+    <Fact>
+    Public Sub ImageResampledKeepsPlaceAndWorldFile()
+        Dim ImgFil As String = OpenImageDrawing("taltaza_resample")
+        Run("TzImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf)
+        Assert.Contains("(1) Images Resampled", Run("TzImgChgRes" & vbLf & "#A3" & vbLf & vbLf & "0.5"))
+        Using ImgBmp As System.Drawing.Image = System.Drawing.Image.FromFile(ImgFil)
+            Assert.Equal(New System.Drawing.Size(4, 2), ImgBmp.Size)
+        End Using
+        Assert.True(Image.Orientation.Xaxis.IsEqualTo(New Vector3d(16, 0, 0)))
+        ' * Pixels twice the size, the corner unchanged
+        Dim WldVal As Double() = File.ReadAllLines(Path.ChangeExtension(ImgFil, ".pgw")).Select(Function(L) Double.Parse(L, Globalization.CultureInfo.InvariantCulture)).ToArray
+        Assert.Equal({4.0, 0, 0, -4.0, 100.0, 208.0}, WldVal)
     End Sub
 
 End Class
