@@ -151,7 +151,7 @@ Public Module Project
         End If
 
         Dim BoxExt3 As Extents3d = SupExtPoint3d.Extents(CrnLst)
-        Dim UseCnt As Point3d = Center(BoxExt3)
+        Dim UseCnt As Point3d = SupExtExtents3d.Center(BoxExt3)
         Dim TxtSze As Double = ActDbs.Textsize
         ' Scales the label to one fiftieth of the box width when the current text size is out of
         ' proportion. For example, a width of 12000 with a text size of 2.5 gives a size of 240,
@@ -164,7 +164,7 @@ Public Module Project
         BoxPly.SetDatabaseDefaults()
 
         For RowIdx As Integer = 0 To 3
-            BoxPly.AddVertexAt(RowIdx, To2D(CrnLst(RowIdx)), 0, 0, 0)
+            BoxPly.AddVertexAt(RowIdx, SupExtPoint3d.To2D(CrnLst(RowIdx)), 0, 0, 0)
         Next
         BoxPly.Elevation = BoxExt3.MinPoint.Z
         BoxPly.Thickness = -BoxExt3.Thickness

@@ -23,7 +23,7 @@ Partial Public Class MapPublish
                     Dim RtnStr = PrpDic.Item(PrpKey)
                     ' The stored value must be "A,R,G,B" in FromArgb order, each 0 to 255. A
                     ' non-numeric part makes CInt throw.
-                    Dim RtnLst As New List(Of String)(RtnStr.Split(",", StringSplitOptions.None))
+                    Dim RtnLst As New List(Of String)(RtnStr.Split({","}, StringSplitOptions.None))
                     If RtnLst.Count = 4 Then RtnCol = System.Drawing.Color.FromArgb(CInt(RtnLst.Item(0)),
                           CInt(RtnLst.Item(1)), CInt(RtnLst.Item(2)),
                           CInt(RtnLst.Item(3)))

@@ -23,6 +23,7 @@ Public Module SupExtObjectId
     End Sub
   End Structure
 
+  <Extension>
   Public Function AsString(PrcOid As ObjectId) As String
     ' ObjectId text is its number in parentheses; they are stripped to leave digits only.
     Return PrcOid.ToString.Replace("(", "").Replace(")", "")
@@ -58,7 +59,7 @@ Public Module SupExtObjectId
   End Function
 
   Public Function ToInteger(PrcOid As ObjectId) As Integer
-    Return Convert.ToInt32(PrcOid)
+    Return System.Convert.ToInt32(PrcOid)
   End Function
 
   Public Function ObjHnd2ID(HndVal As Long) As Long

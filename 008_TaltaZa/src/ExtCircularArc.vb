@@ -12,6 +12,11 @@ Public Module ExtCircularArc
         CounterClockWise = 1
     End Enum
 
+    ''' <summary>Return the direction of a turn keyword: "Left" (or "L") turns counter-clockwise, anything else clockwise</summary>
+    Public Function TurnFromString(TrnStr As String) As ArcDirection
+        Return If(TrnStr.Trim.ToUpper.StartsWith("L"), ArcDirection.CounterClockWise, ArcDirection.ClockWise)
+    End Function
+
     ''' <summary>Return the direction a polyline bulge turns: negative bulges turn clockwise</summary>
     Public Function ArcDirFromBulge(BulVal As Double) As ArcDirection
         Return If(BulVal < 0, ArcDirection.ClockWise, ArcDirection.CounterClockWise)
@@ -24,6 +29,11 @@ Public Module ExtCircularArc
 
     ''' <summary>Return the plan length of an arc: radius times included angle</summary>
     Public Function ArcLength2D(CurArc As CircularArc3d) As Double
+        Return CurArc.Radius * InteriorAngle(CurArc)
+    End Function
+
+    ''' <summary>Return the length along an arc in its own plane (which may be tilted): radius times included angle</summary>
+    Public Function ArcLength3D(CurArc As CircularArc3d) As Double
         Return CurArc.Radius * InteriorAngle(CurArc)
     End Function
 
@@ -131,5 +141,11 @@ Public Module ExtCircularArc
         CurArc.StartAngle = 0
         CurArc.EndAngle = BegVec.GetAngleTo(EndVec, CurArc.Normal)
     End Sub
+
+    ''' <summary>Return the polyline bulge of an arc: the tangent of a quarter of its included angle, negative when it turns clockwise</summary>
+    Public Function BulgeFactor(CurArc As CircularArc3d) As Double
+        Dim BulVal As Double = Math.Tan(InteriorAngle(CurArc) / 4)
+        Return If(Clockwise(CurArc), -BulVal, BulVal)
+    End Function
 
 End Module

@@ -50,6 +50,17 @@ Public Module ExtMath
         Return New Point3d(BasPnt.X + DstVal * Math.Sin(AziRad), BasPnt.Y + DstVal * Math.Cos(AziRad), NewZ)
     End Function
 
+    ''' <summary>
+    ''' Return the foot of the perpendicular from a point onto the line through two points, found in
+    ''' plan, with its Z taken along the line; beyond the two points when the foot lies there
+    ''' </summary>
+    Public Function PntPerpendicular(BegPnt As Point3d, EndPnt As Point3d, OffPnt As Point3d) As Point3d
+        Dim LinLen As Double = (EndPnt.X - BegPnt.X) ^ 2 + (EndPnt.Y - BegPnt.Y) ^ 2
+        If LinLen = 0 Then Return BegPnt
+        Dim LinPrm As Double = ((OffPnt.X - BegPnt.X) * (EndPnt.X - BegPnt.X) + (OffPnt.Y - BegPnt.Y) * (EndPnt.Y - BegPnt.Y)) / LinLen
+        Return BegPnt + (EndPnt - BegPnt) * LinPrm
+    End Function
+
     ''' <summary>Return the grade in percent from one point to another: rise over horizontal run</summary>
     Public Function GradePerc(BegPnt As Point3d, EndPnt As Point3d) As Double
         Dim HorDis As Double = Distance(BegPnt, EndPnt, False)
@@ -64,7 +75,9 @@ Public Module ExtMath
 
     ''' <summary>
     ''' Intersect the line through two points with the line through two others (both unbounded, in
-    ''' plan). Return 1 and the point (Z from the first line) when they cross, 0 when parallel.
+    ''' plan) and give the point (Z from the first line). Return 0 when parallel, 1 when the point
+    ''' lies inside both segments, 3 when it is an end of the first segment and on the second,
+    ''' 4 when it is an end of the second segment and inside the first, 2 when it lies off either.
     ''' </summary>
     Public Function PntIntDirDir(OneBeg As Point3d, OneEnd As Point3d, TwoBeg As Point3d, TwoEnd As Point3d, ByRef IntPnt As Point3d) As Integer
         Dim OneX As Double = OneEnd.X - OneBeg.X, OneY As Double = OneEnd.Y - OneBeg.Y
@@ -74,7 +87,17 @@ Public Module ExtMath
         If Math.Abs(DenVal) < 0.000000000001 Then Return 0
         Dim OnePrm As Double = ((TwoBeg.X - OneBeg.X) * TwoY - (TwoBeg.Y - OneBeg.Y) * TwoX) / DenVal
         IntPnt = New Point3d(OneBeg.X + OnePrm * OneX, OneBeg.Y + OnePrm * OneY, OneBeg.Z + OnePrm * (OneEnd.Z - OneBeg.Z))
-        Return 1
+        Dim TwoPrm As Double = ((TwoBeg.X - OneBeg.X) * OneY - (TwoBeg.Y - OneBeg.Y) * OneX) / DenVal
+        ' * Where the point lies on the segments (ends within a relative tolerance)
+        Const TolPrm As Double = 0.000000001
+        Dim OneEnd0 As Boolean = Math.Abs(OnePrm) <= TolPrm OrElse Math.Abs(OnePrm - 1) <= TolPrm
+        Dim TwoEnd0 As Boolean = Math.Abs(TwoPrm) <= TolPrm OrElse Math.Abs(TwoPrm - 1) <= TolPrm
+        Dim OneIns As Boolean = OnePrm > TolPrm AndAlso OnePrm < 1 - TolPrm
+        Dim TwoIns As Boolean = TwoPrm > TolPrm AndAlso TwoPrm < 1 - TolPrm
+        If OneIns AndAlso TwoIns Then Return 1
+        If OneEnd0 AndAlso (TwoIns OrElse TwoEnd0) Then Return 3
+        If TwoEnd0 AndAlso OneIns Then Return 4
+        Return 2
     End Function
 
     ''' <summary>
@@ -106,6 +129,27 @@ Public Module ExtMath
     Public Function PntInPoly(ChkPnt As Point3d, PolExt As Teigha.DatabaseServices.Extents3d, PolLst As List(Of Point3d), UseEdg As Boolean) As Boolean
         If ChkPnt.X < PolExt.MinPoint.X OrElse ChkPnt.X > PolExt.MaxPoint.X OrElse ChkPnt.Y < PolExt.MinPoint.Y OrElse ChkPnt.Y > PolExt.MaxPoint.Y Then Return False
         Return SupExtPoint3d.Encloses(PolLst, ChkPnt, UseEdg)
+    End Function
+
+    ''' <summary>Return the point at a horizontal distance from BegPnt towards EndPnt, its elevation on the grade between them</summary>
+    Public Function PntOnLine(BegPnt As Point3d, EndPnt As Point3d, DstVal As Double) As Point3d
+        Dim HorDis As Double = Distance(BegPnt, EndPnt, False)
+        If HorDis = 0 Then Return BegPnt
+        Return BegPnt + BegPnt.GetVectorTo(EndPnt) * (DstVal / HorDis)
+    End Function
+
+    ''' <summary>
+    ''' Intersect the line through OneRay and TwoRay with the plane through three points; IntPnt
+    ''' gets the point. Return False (IntPnt unchanged) when the line runs along the plane.
+    ''' </summary>
+    Public Function RayPlaneIntersect(OneRay As Point3d, TwoRay As Point3d, OnePln As Point3d, TwoPln As Point3d, ThrPln As Point3d, ByRef IntPnt As Point3d) As Boolean
+        Dim NrmVec As Vector3d = OnePln.GetVectorTo(TwoPln).CrossProduct(OnePln.GetVectorTo(ThrPln))
+        Dim RayVec As Vector3d = OneRay.GetVectorTo(TwoRay)
+        Dim DenVal As Double = NrmVec.DotProduct(RayVec)
+        If Math.Abs(DenVal) < 0.000000000001 Then Return False
+        Dim RayPrm As Double = NrmVec.DotProduct(OneRay.GetVectorTo(OnePln)) / DenVal
+        IntPnt = OneRay + RayVec * RayPrm
+        Return True
     End Function
 
 End Module

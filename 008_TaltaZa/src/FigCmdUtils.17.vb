@@ -65,7 +65,7 @@ Partial Module FigCmdUtils
                 ' applies them all.
                 For Each oELd As ObjectId In oSelSet.Value.GetObjectIds
                     Dim oEnt As Entity = oTrans.GetObject(oELd, OpenMode.ForWrite)
-                    Dim oVtxLst As List(Of Point3d) = Vertex3dList.Points(GetData(oEnt))
+                    Dim oVtxLst As List(Of Point3d) = Vertex3dList.Points(GenFigures.GetData(oEnt))
                     nCntOld += oVtxLst.Count
                     If MultiPoint(oEnt) Then
                         Dim oPlyVtxLst As New List(Of Vertex3d)

@@ -77,10 +77,10 @@ Partial Module FigCmdUtils
                                     ' enclosed by the boundary points.
                                     Dim Test As Boolean = False
                                     For Each XY2 As Point3d In XY0
-                                        If Encloses(XY1, XY2) Then Test = True : Exit For
+                                        If SupExtPoint3d.Encloses(XY1, XY2) Then Test = True : Exit For
                                     Next
                                     If Test Then
-                                        Dim P0 As Bcdb.Polyline = CType(AddPolyline(MSR, XY0, Nothing), Bcdb.Polyline)
+                                        Dim P0 As Bcdb.Polyline = CType(SupExtBlockRec.AddPolyline(MSR, XY0, Nothing), Bcdb.Polyline)
                                         ' Names are padded to four digits, for example 7 becomes
                                         ' "0007", while 12345 stays "12345".
                                         SetNameDesc(P0, New StringPair(Number.ToString("0000"), ""))

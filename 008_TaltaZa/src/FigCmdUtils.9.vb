@@ -89,7 +89,7 @@ Partial Module FigCmdUtils
             Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using CurTrs As Transaction = CurDbs.TransactionManager.StartTransaction
                 Dim CurEnt As Entity = EntRes.ObjectId.GetObject(OpenMode.ForWrite)
-                If IsClosed(CurEnt) Then
+                If SupExtEntity.IsClosed(CurEnt) Then
                     ' OSMODE is saved so that it can be put back after forcing EndPoint snap for
                     ' the pick.
                     Dim OldOsm As Short = Application.GetSystemVariable("OSMODE")
@@ -141,7 +141,7 @@ Partial Module FigCmdUtils
                     DrvCst.Columns.Add("COL005", "Radius")
                     For Each CurObj As ObjectId In SlcEnts.Value.GetObjectIds
                         Dim CurEnt As Entity = CurTrs.GetObject(CurObj, OpenMode.ForRead)
-                        Dim VtxLst As List(Of Vertex3d) = GetData(CurEnt)
+                        Dim VtxLst As List(Of Vertex3d) = GenFigures.GetData(CurEnt)
                         Dim TagNam As String = GetNameDesc(CurEnt).Item1
                         Dim CurCrv As Curve = CurEnt
                         ' Each figure starts with a row that holds only its name, followed by its

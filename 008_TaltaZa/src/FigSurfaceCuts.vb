@@ -121,7 +121,7 @@ Public Class FigSurfaceCuts
         ' Report size is 1-based while the combo index is 0-based. Item "1 (8 pt)" sits at index
         ' 0.
         HtmSiz.SelectedIndex = GenBrowser.ReportSize(WebWin) - 1
-        HtmPad.SelectedIndex = GenBrowser.ReportPadding(WebWin) - 1
+        HtmPad.SelectedIndex = GenBrowser.ReportPadding(WebWin)
         ' NumDec items start at "0", so the index equals the number of decimals.
         NumDec.SelectedIndex = GenBrowser.ReportDecimals(WebWin)
         UseCom.Checked = GenBrowser.ReportCommas(WebWin)

@@ -81,4 +81,191 @@ Public Module GenFigures
         Return New GenStrings.StringPair(FigNam, FigDes)
     End Function
 
+    ''' <summary>
+    ''' Set the elevations of a figure's vertices, one per vertex in GetData order (a light-weight
+    ''' polyline, which has one elevation, takes the first; an arc its start's).
+    ''' </summary>
+    Public Sub SetElevList(FigEnt As Entity, ElvLst As List(Of Double))
+        Dim VtxLst As List(Of Vertex3d) = GetData(FigEnt)
+        If VtxLst.Count = 0 OrElse ElvLst.Count = 0 Then Exit Sub
+        If Not FigEnt.IsWriteEnabled Then FigEnt.UpgradeOpen()
+        If TypeOf FigEnt Is Polyline Then
+            CType(FigEnt, Polyline).Elevation = ElvLst(0)
+        ElseIf TypeOf FigEnt Is Arc Then
+            CType(FigEnt, Arc).Center = SupExtPoint3d.Flattened(CType(FigEnt, Arc).Center, ElvLst(0))
+        Else
+            For VtxIdx As Integer = 0 To Math.Min(VtxLst.Count, ElvLst.Count) - 1
+                VtxLst(VtxIdx).Point = SupExtPoint3d.Flattened(VtxLst(VtxIdx).Point, ElvLst(VtxIdx))
+            Next
+            SetData(FigEnt, VtxLst)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Close a figure. A last vertex repeating the first is dropped. For a building (BldCls) the
+    ''' closing corner is added square to the last and the first side: where the line from the
+    ''' last vertex, square to the last side, meets the line from the first vertex, square to the
+    ''' first side (no corner when these run parallel).
+    ''' </summary>
+    Public Sub FigClose(FigOid As ObjectId, BldCls As Boolean)
+        Dim FigEnt As Entity = FigOid.GetObject(OpenMode.ForWrite)
+        Dim VtxLst As List(Of Vertex3d) = GetData(FigEnt)
+        If VtxLst.Count < 3 Then Exit Sub
+        If Vertex3dList.ClosesBad(VtxLst) Then VtxLst.RemoveAt(VtxLst.Count - 1)
+        If BldCls AndAlso VtxLst.Count >= 3 Then
+            Dim FstPnt As Point3d = VtxLst(0).Point, SecPnt As Point3d = VtxLst(1).Point
+            Dim LstPnt As Point3d = VtxLst(VtxLst.Count - 1).Point, PrvPnt As Point3d = VtxLst(VtxLst.Count - 2).Point
+            ' * A point square off each end side: its direction turned a quarter
+            Dim LstSqr As New Point3d(LstPnt.X - (LstPnt.Y - PrvPnt.Y), LstPnt.Y + (LstPnt.X - PrvPnt.X), LstPnt.Z)
+            Dim FstSqr As New Point3d(FstPnt.X - (SecPnt.Y - FstPnt.Y), FstPnt.Y + (SecPnt.X - FstPnt.X), FstPnt.Z)
+            Dim CorPnt As Point3d
+            If ExtMath.PntIntDirDir(LstPnt, LstSqr, FstPnt, FstSqr, CorPnt) <> 0 Then
+                If Not SupExtPoint3d.FuzzEquals(CorPnt, LstPnt, True) AndAlso Not SupExtPoint3d.FuzzEquals(CorPnt, FstPnt, True) Then
+                    VtxLst.Add(New Vertex3d(New Point3d(CorPnt.X, CorPnt.Y, LstPnt.Z)))
+                End If
+            End If
+        End If
+        SetData(FigEnt, VtxLst)
+        If TypeOf FigEnt Is Polyline Then
+            CType(FigEnt, Polyline).Closed = True
+        ElseIf TypeOf FigEnt Is Polyline3d Then
+            CType(FigEnt, Polyline3d).Closed = True
+        ElseIf TypeOf FigEnt Is Polyline2d Then
+            CType(FigEnt, Polyline2d).Closed = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Join open figures whose ends lie within MaxSep of each other in plan into single figures,
+    ''' and return the figures made. The ends meet by JoiMth: "A" at their average point, "I" at
+    ''' the crossing of the two end sides (average when parallel), "C" by a connecting side. The
+    ''' first figure of each chain takes the vertices; the others are erased.
+    ''' </summary>
+    Public Function FigJoinSegs(FigLst As List(Of ObjectId), MaxSep As Double, JoiMth As String) As List(Of ObjectId)
+        FigJoinSegs = New List(Of ObjectId)
+        Dim ChnOid As New List(Of ObjectId), ChnVtx As New List(Of List(Of Vertex3d)), ChnErs As New List(Of List(Of ObjectId))
+        For Each FigOid As ObjectId In FigLst
+            If FigOid.IsErased Then Continue For
+            Dim FigEnt As Entity = FigOid.GetObject(OpenMode.ForRead)
+            Dim VtxLst As List(Of Vertex3d) = GetData(FigEnt)
+            ' * Closed figures and those that are no vertex figures stay out
+            If VtxLst.Count < 2 OrElse SupExtEntity.IsClosed(FigEnt) OrElse TypeOf FigEnt Is Arc Then Continue For
+            ChnOid.Add(FigOid) : ChnVtx.Add(VtxLst) : ChnErs.Add(New List(Of ObjectId))
+        Next
+        Dim JoiFnd As Boolean = True
+        Do While JoiFnd
+            JoiFnd = False
+            For OneIdx As Integer = 0 To ChnVtx.Count - 1
+                For TwoIdx As Integer = OneIdx + 1 To ChnVtx.Count - 1
+                    Dim OneLst As List(Of Vertex3d) = ChnVtx(OneIdx), TwoLst As List(Of Vertex3d) = ChnVtx(TwoIdx)
+                    ' * Turn the chains so the end of the first meets the start of the second
+                    Dim EndEnd As Double = ExtMath.Distance(OneLst.Last.Point, TwoLst.Last.Point, False)
+                    Dim EndBeg As Double = ExtMath.Distance(OneLst.Last.Point, TwoLst(0).Point, False)
+                    Dim BegBeg As Double = ExtMath.Distance(OneLst(0).Point, TwoLst(0).Point, False)
+                    Dim BegEnd As Double = ExtMath.Distance(OneLst(0).Point, TwoLst.Last.Point, False)
+                    Dim MinSep As Double = Math.Min(Math.Min(EndEnd, EndBeg), Math.Min(BegBeg, BegEnd))
+                    If MinSep > MaxSep Then Continue For
+                    If MinSep = BegBeg OrElse MinSep = BegEnd Then OneLst = Reversed(OneLst)
+                    If MinSep = EndEnd OrElse MinSep = BegBeg Then TwoLst = Reversed(TwoLst)
+                    ChnVtx(OneIdx) = JoinEnds(OneLst, TwoLst, JoiMth)
+                    ChnErs(OneIdx).Add(ChnOid(TwoIdx))
+                    ChnErs(OneIdx).AddRange(ChnErs(TwoIdx))
+                    ChnOid.RemoveAt(TwoIdx) : ChnVtx.RemoveAt(TwoIdx) : ChnErs.RemoveAt(TwoIdx)
+                    JoiFnd = True
+                    Exit For
+                Next
+                If JoiFnd Then Exit For
+            Next
+        Loop
+        ' * Write the chains back
+        For ChnIdx As Integer = 0 To ChnOid.Count - 1
+            If ChnErs(ChnIdx).Count > 0 Then
+                Dim FigEnt As Entity = ChnOid(ChnIdx).GetObject(OpenMode.ForWrite)
+                ' * A line cannot hold more vertices: a 3D polyline with its properties takes its place
+                If TypeOf FigEnt Is Line Then
+                    Dim NewPl3 As New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection, False)
+                    NewPl3.SetPropertiesFrom(FigEnt)
+                    Dim OwnBtr As BlockTableRecord = FigEnt.OwnerId.GetObject(OpenMode.ForWrite)
+                    OwnBtr.AppendEntity(NewPl3)
+                    FigEnt.Database.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(NewPl3, True)
+                    If FigEnt.XData IsNot Nothing Then NewPl3.XData = FigEnt.XData
+                    FigEnt.Erase()
+                    FigEnt = NewPl3
+                    ChnOid(ChnIdx) = NewPl3.ObjectId
+                End If
+                SetData(FigEnt, ChnVtx(ChnIdx))
+                For Each ErsOid As ObjectId In ChnErs(ChnIdx)
+                    ErsOid.GetObject(OpenMode.ForWrite).Erase()
+                Next
+            End If
+            FigJoinSegs.Add(ChnOid(ChnIdx))
+        Next
+    End Function
+
+    ''' <summary>The vertices in the other direction, each arc keeping its shape (bulges move to the other end and turn sign)</summary>
+    Private Function Reversed(VtxLst As List(Of Vertex3d)) As List(Of Vertex3d)
+        Reversed = New List(Of Vertex3d)
+        For VtxIdx As Integer = VtxLst.Count - 1 To 0 Step -1
+            Dim BulVal As Double = If(VtxIdx > 0, -VtxLst(VtxIdx - 1).Bulge, 0)
+            Reversed.Add(New Vertex3d(VtxLst(VtxIdx).Point, BulVal))
+        Next
+    End Function
+
+    ''' <summary>The vertices of two chains joined where the end of the first meets the start of the second</summary>
+    Private Function JoinEnds(OneLst As List(Of Vertex3d), TwoLst As List(Of Vertex3d), JoiMth As String) As List(Of Vertex3d)
+        Dim JoiLst As New List(Of Vertex3d)(OneLst)
+        Dim OneEnd As Point3d = OneLst.Last.Point, TwoBeg As Point3d = TwoLst(0).Point
+        Dim RstLst As List(Of Vertex3d) = TwoLst.Skip(1).ToList
+        If JoiMth = "C" AndAlso Not SupExtPoint3d.FuzzEquals(OneEnd, TwoBeg, False) Then
+            ' * Both ends stay; the gap becomes a side
+            JoiLst.Last.Bulge = 0
+            JoiLst.Add(TwoLst(0))
+        Else
+            Dim MeePnt As Point3d = SupExtPoint3d.HalfWayTo(OneEnd, TwoBeg)
+            If JoiMth = "I" AndAlso OneLst.Count > 1 AndAlso TwoLst.Count > 1 Then
+                Dim IntPnt As Point3d
+                If ExtMath.PntIntDirDir(OneLst(OneLst.Count - 2).Point, OneEnd, TwoBeg, TwoLst(1).Point, IntPnt) <> 0 Then
+                    MeePnt = New Point3d(IntPnt.X, IntPnt.Y, MeePnt.Z)
+                End If
+            End If
+            JoiLst(JoiLst.Count - 1) = New Vertex3d(MeePnt, TwoLst(0).Bulge)
+        End If
+        JoiLst.AddRange(RstLst)
+        Return JoiLst
+    End Function
+
+    ''' <summary>
+    ''' Run a figure the other way: its vertices in reverse order, each arc keeping its shape. A
+    ''' closed figure's closing arc becomes the bulge of its new last vertex.
+    ''' </summary>
+    Public Sub FigReverse(FigOid As ObjectId)
+        Dim FigEnt As Entity = FigOid.GetObject(OpenMode.ForWrite)
+        Dim VtxLst As List(Of Vertex3d) = GetData(FigEnt)
+        If VtxLst.Count < 2 Then Exit Sub
+        Dim RevLst As List(Of Vertex3d) = Reversed(VtxLst)
+        If SupExtEntity.IsClosed(FigEnt) Then RevLst.Last.Bulge = -VtxLst.Last.Bulge
+        SetData(FigEnt, RevLst)
+    End Sub
+
+    ''' <summary>
+    ''' Let a closed figure start at the vertex at a plan position: the vertices are turned round
+    ''' the loop, each keeping its bulge. Nothing changes when no vertex lies there.
+    ''' </summary>
+    Public Sub FigOrigin(FigOid As ObjectId, OrgPnt As Point3d)
+        Dim FigEnt As Entity = FigOid.GetObject(OpenMode.ForWrite)
+        Dim VtxLst As List(Of Vertex3d) = GetData(FigEnt)
+        Dim OrgIdx As Integer = Vertex3dList.IndexOf(VtxLst, OrgPnt)
+        If OrgIdx <= 0 Then Exit Sub
+        Dim NewLst As List(Of Vertex3d) = VtxLst.Skip(OrgIdx).Concat(VtxLst.Take(OrgIdx)).ToList
+        SetData(FigEnt, NewLst)
+    End Sub
+
+    ''' <summary>Set the figure's name (Item1) and description (Item2), keeping its other fields</summary>
+    Public Sub SetNameDesc(FigEnt As Entity, NamDes As GenStrings.StringPair)
+        Dim XdaDic As Dictionary(Of String, String) = SupExtEntity.GetExtended(FigEnt, "DSMW_XDATA")
+        XdaDic("NAME") = NamDes.Item1
+        XdaDic("DESC") = NamDes.Item2
+        SupExtEntity.SetExtended(FigEnt, XdaDic, "DSMW_XDATA")
+    End Sub
+
 End Module

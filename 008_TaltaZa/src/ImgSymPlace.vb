@@ -491,7 +491,7 @@ Public Class ImgSymPlace
                     '
                     '-------------------------------------------------------------------------------------------------------------------------
                     '
-                    LimPts = Points(LimEnt, New PointParms(-1.0))
+                    LimPts = SupExtEntity.Points(LimEnt, New PointParms(-1.0))
                     '
                     '-------------------------------------------------------------------------------------------------------------------------
                     '
@@ -560,7 +560,7 @@ Public Class ImgSymPlace
                     '
                     '-------------------------------------------------------------------------------------------------------------------------
                     '
-                    PrcGrd.Item("PrcTog", LstIdx).Value = Encloses(LimPts, PntTmp)
+                    PrcGrd.Item("PrcTog", LstIdx).Value = SupExtPoint3d.Encloses(LimPts, PntTmp)
                     '
                 Next
                 '

@@ -441,7 +441,7 @@ Public Class ImgTmsTiles
     End Sub
 
     Private Sub TileDrawGrid()
-        Dim GrdCor As Color = Color.FromName(GrdCol.Text)
+        Dim GrdCor As System.Drawing.Color = System.Drawing.Color.FromName(GrdCol.Text)
         Using GrdGrp As Graphics = Graphics.FromImage(VuePic.Image)
             Using GrdPen As New Pen(GrdCor, GenStrings.ToInteger(GrdWgt.Text))
                 Dim RowPos, RowMin As Integer
@@ -483,7 +483,7 @@ Public Class ImgTmsTiles
                 Dim BmpOut As New Bitmap(TilWin.ColCnt * 256, TilWin.RowCnt * 256)
                 Using BmpGrp As Graphics = Graphics.FromImage(BmpOut)
                     'setup the new image
-                    BmpGrp.Clear(Color.Transparent)
+                    BmpGrp.Clear(System.Drawing.Color.Transparent)
                     Dim RowPos As Integer = 0
                     ProgressInit(ActEdt, "Assembling: ", TilWin.TotCnt)
                     ' Rows are placed top to bottom from RowMin, and columns left to right from

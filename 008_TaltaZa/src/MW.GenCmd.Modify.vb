@@ -3,6 +3,7 @@ Imports Bricscad.EditorInput
 Imports DotNetSupp
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
+Imports Teigha.Runtime
 Imports TDDb = Teigha.DatabaseServices
 Imports TDApp = Bricscad.ApplicationServices.Application
 

@@ -381,4 +381,7 @@ Public Module MapDefault
         End Set
     End Property
 
+    ''' <summary>The application name under which the plug-in's registry values are kept</summary>
+    Public Const KeyApp As String = "TaltaZa"
+
 End Module

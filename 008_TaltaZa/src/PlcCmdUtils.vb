@@ -251,7 +251,7 @@ Public Module PlcCmdUtils
                           Dim oEntx As Entity = osel.ObjectId.GetObject(OpenMode.ForWrite)
                           ' Same major/minor rule as the picked-line path.
                           oEntx.LayerId = LayerAdd(ActDbs, IIf(delv Mod minv = 0.0, slmaj, slmin), -1)
-                          SetElevation(oEntx, delv)
+                          SupExtEntity.SetElevation(oEntx, delv)
                         Next
                       End If
                     End If

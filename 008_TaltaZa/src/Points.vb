@@ -275,4 +275,34 @@ Public Module Points
         Return True
     End Function
 
+    ''' <summary>Return the survey points of model space lying inside extents (in plan)</summary>
+    Public Function GetCrossing(ExtVal As Extents3d) As List(Of SurveyPoint)
+        Return GetAll().Where(Function(SurPnt) SurPnt.Location.X >= ExtVal.MinPoint.X AndAlso SurPnt.Location.X <= ExtVal.MaxPoint.X AndAlso
+                                               SurPnt.Location.Y >= ExtVal.MinPoint.Y AndAlso SurPnt.Location.Y <= ExtVal.MaxPoint.Y).ToList
+    End Function
+
+    ''' <summary>
+    ''' Return point numbers as ranges, e.g. "1-3,7,10-11" for 1, 2, 3, 7, 10, 11 (sorted; names
+    ''' that are no whole numbers follow, separated by commas).
+    ''' </summary>
+    Public Function RangeString(PntNam As List(Of String)) As String
+        Dim NumLst As New List(Of Long), TxtLst As New List(Of String)
+        For Each CurNam As String In PntNam
+            Dim CurNum As Long
+            If Long.TryParse(CurNam, CurNum) Then NumLst.Add(CurNum) Else TxtLst.Add(CurNam)
+        Next
+        NumLst = NumLst.Distinct.OrderBy(Function(N) N).ToList
+        Dim RngLst As New List(Of String)
+        Dim BegIdx As Integer = 0
+        For NumIdx As Integer = 0 To NumLst.Count - 1
+            ' * A range ends where the next number does not follow on
+            If NumIdx = NumLst.Count - 1 OrElse NumLst(NumIdx + 1) <> NumLst(NumIdx) + 1 Then
+                RngLst.Add(If(NumIdx = BegIdx, NumLst(NumIdx).ToString, NumLst(BegIdx) & "-" & NumLst(NumIdx)))
+                BegIdx = NumIdx + 1
+            End If
+        Next
+        RngLst.AddRange(TxtLst)
+        Return String.Join(",", RngLst)
+    End Function
+
 End Module

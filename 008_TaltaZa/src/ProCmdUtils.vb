@@ -110,7 +110,7 @@ Module ProCmdUtils
                         pKeyOpts2.Keywords.Add("Csv")
                         pKeyOpts2.Keywords.Add("dXf")
                         pKeyOpts2.Keywords.Add("dWg")
-                        pKeyOpts2.Keywords.Default = RegGetValue("TaltaZa", strSysCmd, "OutOpt", "dXf")
+                        pKeyOpts2.Keywords.Default = RegGetValue("TaltaZa", strSysCmd, "FilTyp", "dXf")
                         Dim pKeyRes2 As PromptResult = SupExtEditor.ActEdt.GetKeywords(pKeyOpts2)
 
                         If pKeyRes2.Status = PromptStatus.OK Or pKeyRes2.Status = PromptStatus.Keyword Then
@@ -136,7 +136,7 @@ Module ProCmdUtils
                         pKeyOpts3.Keywords.Add("2010")
                         pKeyOpts3.Keywords.Add("2013")
                         pKeyOpts3.Keywords.Add("2018")
-                        pKeyOpts3.Keywords.Default = RegGetValue("TaltaZa", strSysCmd, "VerOpt", strVerOpt)
+                        pKeyOpts3.Keywords.Default = RegGetValue("TaltaZa", strSysCmd, "DwgVer", strVerOpt)
                         Dim pKeyRes3 As PromptResult = SupExtEditor.ActEdt.GetKeywords(pKeyOpts3)
 
                         If pKeyRes3.Status = PromptStatus.OK Or pKeyRes3.Status = PromptStatus.Keyword Then

@@ -70,7 +70,7 @@ Public Class ShapeFile
                 ShpLst.Add(ShpRdr.Geometry)
                 Dim RecDic As New Dictionary(Of String, String)
                 For Each DbfFld As DbfField In ShpRdr.Fields
-                    RecDic(DbfFld.Name) = If(DbfFld.Value Is Nothing, "", Convert.ToString(DbfFld.Value, Globalization.CultureInfo.InvariantCulture))
+                    RecDic(DbfFld.Name) = If(DbfFld.Value Is Nothing, "", System.Convert.ToString(DbfFld.Value, Globalization.CultureInfo.InvariantCulture))
                 Next
                 DatLst.Add(RecDic)
                 RecIdx += 1

@@ -210,11 +210,20 @@ Public Module SupExtBlockRec
         Return NewImg
     End Function
 
-    ''' <summary>Add an arc entity along a circular arc (a clockwise arc is stored from its end, as entity arcs run counter-clockwise)</summary>
+    ''' <summary>
+    ''' Add an arc entity along a circular arc, running the same way: a clockwise arc gets the
+    ''' downward normal (entity arcs run counter-clockwise about their normal), so its start and
+    ''' end stay the arc's
+    ''' </summary>
     Public Function AddArc(CurBtr As BlockTableRecord, CurArc As CircularArc3d) As Arc
         Dim BegAng As Double = ExtMath.AngleMath(CurArc.Center, CurArc.StartPoint)
         Dim EndAng As Double = ExtMath.AngleMath(CurArc.Center, CurArc.EndPoint)
-        If ExtCircularArc.Clockwise(CurArc) Then Return AddArc(CurBtr, CurArc.Center, CurArc.Radius, EndAng, BegAng)
+        If ExtCircularArc.Clockwise(CurArc) Then
+            ' * Seen from below, the plane's X axis points to -X, so an angle a becomes pi - a
+            Dim NewArc As New Arc(CurArc.Center, -Vector3d.ZAxis, CurArc.Radius, (3 * Math.PI - BegAng) Mod (2 * Math.PI), (3 * Math.PI - EndAng) Mod (2 * Math.PI))
+            Append(CurBtr, NewArc)
+            Return NewArc
+        End If
         Return AddArc(CurBtr, CurArc.Center, CurArc.Radius, BegAng, EndAng)
     End Function
 
@@ -229,6 +238,43 @@ Public Module SupExtBlockRec
         Dim NewDim As New AlignedDimension(OnePnt, TwoPnt, TwoPnt, DimTxt, ObjectId.Null)
         Append(CurBtr, NewDim)
         Return NewDim
+    End Function
+
+    ''' <summary>Draw an entity before all others of the block record (at the bottom)</summary>
+    <Extension>
+    Public Sub MoveToBottom(CurBtr As BlockTableRecord, EntOid As ObjectId)
+        Dim DrwOrd As DrawOrderTable = CurBtr.DrawOrderTableId.GetObject(OpenMode.ForWrite)
+        DrwOrd.MoveToBottom(New ObjectIdCollection({EntOid}))
+    End Sub
+
+    ''' <summary>
+    ''' Make sure the active drawing holds a block definition: when it lacks one, take it from the
+    ''' drawing file of the block's name in a folder. False when the file is missing.
+    ''' </summary>
+    Public Function LoadFromPath(path As String, blkNam As String) As Boolean
+        Dim CurDbs As Database = SupExtDatabase.ActDbs
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Dim BlkTbl As BlockTable = CurDbs.BlockTableId.GetObject(OpenMode.ForRead)
+            If BlkTbl.Has(blkNam) Then Return True
+        End Using
+        Dim BlkFil As String = System.IO.Path.Combine(path, blkNam & ".dwg")
+        If Not System.IO.File.Exists(BlkFil) Then
+            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Block File (" & BlkFil & ") Not Found !!!", True)
+            Return False
+        End If
+        Using SrcDbs As New Database(False, True)
+            SrcDbs.ReadDwgFile(BlkFil, System.IO.FileShare.Read, True, "")
+            Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+                CurDbs.Insert(blkNam, SrcDbs, True)
+                ActTrn.Commit()
+            End Using
+        End Using
+        Return True
+    End Function
+
+    ''' <summary>Add a light-weight polyline through points, with bulges when given (Nothing: straight)</summary>
+    Public Function AddPolyline(CurBtr As BlockTableRecord, PntLst As List(Of Point3d), BulLst As List(Of Double)) As Polyline
+        Return AddLwPolyline(CurBtr, PntLst, BulLst)
     End Function
 
 End Module

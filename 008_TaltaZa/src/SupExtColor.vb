@@ -15,4 +15,9 @@ Public Module SupExtColor
         Return Color.FromColorIndex(ColorMethod.ByLayer, 256)
     End Function
 
+    ''' <summary>Return the System.Drawing colour of an AutoCAD colour index given as text</summary>
+    Public Function ACI2System(AciTxt As String) As System.Drawing.Color
+        Return Color.FromColorIndex(ColorMethod.ByAci, CShort(AciTxt)).ColorValue
+    End Function
+
 End Module

@@ -61,4 +61,86 @@ Public Module SupExtCurve
         Return SupExtEntity.Points(CurCrv, PntPrm)
     End Function
 
+    ''' <summary>
+    ''' Return four vertex indices around the segment nearest a point, for sliding that side: the
+    ''' vertex before it, its two ends, and the vertex after it (wrapping round a closed figure).
+    ''' The sides 0-1 and 3-2 are the rails the picked side 1-2 slides along.
+    ''' </summary>
+    Public Function SegmentKeys(CurCrv As Curve, PicPnt As Point3d) As List(Of Integer)
+        Dim VtxCnt As Integer = GenFigures.GetData(CurCrv).Count
+        Dim SegIdx As Integer = CInt(Math.Floor(Segment(CurCrv, PicPnt)))
+        If SegIdx >= VtxCnt Then SegIdx = VtxCnt - 1
+        SegmentKeys = New List(Of Integer)
+        For KeyOfs As Integer = -1 To 2
+            SegmentKeys.Add(((SegIdx + KeyOfs) Mod VtxCnt + VtxCnt) Mod VtxCnt)
+        Next
+    End Function
+
+    ''' <summary>Return the length of a curve in plan (as if it lay at Z 0)</summary>
+    Public Function Length2D(CurCrv As Curve) As Double
+        Using FltCrv As Curve = Flattened(CurCrv)
+            Return FltCrv.GetDistanceAtParameter(FltCrv.EndParam)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Return the vertices of a curve with points added between them along the curve, so no two
+    ''' neighbours lie farther apart along it than MaxDst.
+    ''' </summary>
+    Public Function Densified(CurCrv As Curve, MaxDst As Double) As List(Of Point3d)
+        Densified = New List(Of Point3d)
+        Dim VtxLst As List(Of Point3d) = SupExtEntity.Points(CurCrv, New PointParms(-1))
+        If TypeOf CurCrv Is Arc OrElse TypeOf CurCrv Is Circle Then VtxLst = New List(Of Point3d) From {CurCrv.StartPoint, CurCrv.EndPoint}
+        Dim SegCnt As Integer = CInt(Math.Round(CurCrv.EndParam - CurCrv.StartParam))
+        If TypeOf CurCrv Is Arc OrElse TypeOf CurCrv Is Circle Then SegCnt = 1
+        For SegIdx As Integer = 0 To SegCnt - 1
+            Densified.Add(VtxLst(SegIdx Mod VtxLst.Count))
+            ' * Points inside the segment, evenly spaced along it
+            Dim BegDst As Double = If(SegCnt = 1, 0, CurCrv.GetDistanceAtParameter(CurCrv.StartParam + SegIdx))
+            Dim EndDst As Double = If(SegCnt = 1, CurCrv.GetDistanceAtParameter(CurCrv.EndParam), CurCrv.GetDistanceAtParameter(CurCrv.StartParam + SegIdx + 1))
+            Dim StpCnt As Integer = If(MaxDst > 0, CInt(Math.Ceiling((EndDst - BegDst) / MaxDst - 0.000000001)), 1)
+            For StpIdx As Integer = 1 To StpCnt - 1
+                Densified.Add(CurCrv.GetPointAtDist(BegDst + (EndDst - BegDst) * StpIdx / StpCnt))
+            Next
+        Next
+        ' * The last vertex of an open curve (a closed one ends on its first)
+        If Not CurCrv.Closed Then Densified.Add(VtxLst(VtxLst.Count - 1))
+    End Function
+
+    ''' <summary>
+    ''' Give the station (distance along the curve to the point nearest PntVal) and the offset of
+    ''' PntVal from the curve in plan: positive to the right of the curve's direction, negative to
+    ''' the left.
+    ''' </summary>
+    Public Sub PointDistOffset(CurCrv As Curve, PntVal As Point3d, ByRef StaDst As Double, ByRef OfsDst As Double)
+        Dim ClsPnt As Point3d = CurCrv.GetClosestPointTo(PntVal, False)
+        StaDst = CurCrv.GetDistAtPoint(ClsPnt)
+        Dim DirVec As Vector3d = CurCrv.GetFirstDerivative(ClsPnt)
+        Dim CrsVal As Double = DirVec.X * (PntVal.Y - ClsPnt.Y) - DirVec.Y * (PntVal.X - ClsPnt.X)
+        OfsDst = ExtMath.Distance(ClsPnt, PntVal, False) * If(CrsVal > 0, -1, 1)
+    End Sub
+
+    ''' <summary>Return the points of a curve with its arcs replaced by chords (one every 10 degrees)</summary>
+    Public Function DeCurved(CurCrv As Curve) As List(Of Point3d)
+        Return Points(CurCrv, New PointParms())
+    End Function
+
+    ''' <summary>Return the points of a curve at distances along it measured in plan (as Length2D), each keeping the curve's elevation there</summary>
+    Public Function PointsAtDist(CurCrv As Curve, DstLst As List(Of Double)) As List(Of Point3d)
+        PointsAtDist = New List(Of Point3d)
+        Using FltCrv As Curve = Flattened(CurCrv)
+            Dim FltLen As Double = FltCrv.GetDistanceAtParameter(FltCrv.EndParam)
+            For Each CurDst As Double In DstLst
+                ' * The flat copy has the same parameters, so its parameter finds the point on the curve
+                Dim ParVal As Double = FltCrv.GetParameterAtDistance(Math.Max(0, Math.Min(FltLen, CurDst)))
+                PointsAtDist.Add(CurCrv.GetPointAtParameter(ParVal))
+            Next
+        End Using
+    End Function
+
+    ''' <summary>Return the plan area a curve encloses, as SupExtEntity.Area2D gives it</summary>
+    Public Function Area2D(CurCrv As Curve) As Double
+        Return SupExtEntity.Area2D(CurCrv)
+    End Function
+
 End Module

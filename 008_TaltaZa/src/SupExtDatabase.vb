@@ -205,4 +205,87 @@ Public Module SupExtDatabase
         CurDbs.UpdateExt(True)
     End Sub
 
+    ''' <summary>Return the names of the dimension styles of the active drawing, or of every open drawing when bAllDbs</summary>
+    Public Function DimStyleList(bAllDbs As Boolean) As List(Of String)
+        Dim DimLst As New List(Of String)
+        Dim DbsLst As New List(Of Database) From {ActDbs()}
+        If bAllDbs Then DbsLst = Application.DocumentManager.Cast(Of Document).Select(Function(CurDoc) CurDoc.Database).ToList
+        For Each CurDbs As Database In DbsLst
+            Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+                Dim DimTbl As DimStyleTable = CurDbs.DimStyleTableId.GetObject(OpenMode.ForRead)
+                For Each DimOid As ObjectId In DimTbl
+                    Dim DimNam As String = CType(DimOid.GetObject(OpenMode.ForRead), DimStyleTableRecord).Name
+                    If Not DimLst.Contains(DimNam) Then DimLst.Add(DimNam)
+                Next
+                ActTrn.Commit()
+            End Using
+        Next
+        Return DimLst
+    End Function
+
+    ''' <summary>Return the id of the object made last (highest handle), Null in an empty drawing</summary>
+    Public Function LastObjectId(CurDbs As Database) As ObjectId
+        Dim CurOid As ObjectId = ObjectId.Null
+        For HndVal As Long = CurDbs.Handseed.Value - 1 To 1 Step -1
+            If CurDbs.TryGetObjectId(New Handle(HndVal), CurOid) Then Return CurOid
+        Next
+        Return ObjectId.Null
+    End Function
+
+    ''' <summary>
+    ''' Return the ids of the objects made after an object (see LastObjectId) that are not erased,
+    ''' in the order made; with a DXF name ("ACAD_TABLE") only objects of that kind
+    ''' </summary>
+    Public Function NewObjectIds(CurDbs As Database, PreOid As ObjectId, DxfNam As String) As List(Of ObjectId)
+        Dim NewLst As New List(Of ObjectId)
+        Dim BegHnd As Long = If(PreOid.IsNull, 1, PreOid.Handle.Value + 1)
+        For HndVal As Long = BegHnd To CurDbs.Handseed.Value - 1
+            Dim CurOid As ObjectId
+            If Not CurDbs.TryGetObjectId(New Handle(HndVal), CurOid) OrElse CurOid.IsErased Then Continue For
+            If GenStrings.IsValid(DxfNam) AndAlso Not String.Equals(CurOid.ObjectClass.DxfName, DxfNam, StringComparison.OrdinalIgnoreCase) Then Continue For
+            NewLst.Add(CurOid)
+        Next
+        Return NewLst
+    End Function
+
+    ''' <summary>Return the names of the drawing's named views</summary>
+    Public Function ViewList(CurDbs As Database) As List(Of String)
+        Dim VueLst As New List(Of String)
+        Dim VueTbl As ViewTable = CurDbs.ViewTableId.GetObject(OpenMode.ForRead)
+        For Each VueOid As ObjectId In VueTbl
+            VueLst.Add(CType(VueOid.GetObject(OpenMode.ForRead), ViewTableRecord).Name)
+        Next
+        Return VueLst
+    End Function
+
+    ''' <summary>Return each layer's name with whether it is shown (neither off nor frozen), sorted by name when SrtNam</summary>
+    Public Function LayerVisDictionary(CurDbs As Database, SrtNam As Boolean) As Dictionary(Of String, Boolean)
+        Dim LayDic As New Dictionary(Of String, Boolean)
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Dim LayTbl As LayerTable = ActTrn.GetObject(CurDbs.LayerTableId, OpenMode.ForRead)
+            For Each LayOid As ObjectId In LayTbl
+                Dim LayRec As LayerTableRecord = ActTrn.GetObject(LayOid, OpenMode.ForRead)
+                LayDic(LayRec.Name) = Not (LayRec.IsOff Or LayRec.IsFrozen)
+            Next
+            ActTrn.Commit()
+        End Using
+        If SrtNam Then Return LayDic.OrderBy(Function(K) K.Key, StringComparer.OrdinalIgnoreCase).ToDictionary(Function(K) K.Key, Function(K) K.Value)
+        Return LayDic
+    End Function
+
+    ''' <summary>Remove an application name from the registered applications (kept while something still uses it)</summary>
+    Public Sub RegAppDel(CurDbs As Database, AppNam As String)
+        Using CurTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Dim RegTbl As RegAppTable = CurTrn.GetObject(CurDbs.RegAppTableId, OpenMode.ForRead)
+            If RegTbl.Has(AppNam) Then
+                Dim RegOid As ObjectId = RegTbl(AppNam)
+                Dim IdsCol As New ObjectIdCollection({RegOid})
+                ' * Purge leaves the ids of names that are in use out
+                CurDbs.Purge(IdsCol)
+                If IdsCol.Contains(RegOid) Then CurTrn.GetObject(RegOid, OpenMode.ForWrite).Erase()
+            End If
+            CurTrn.Commit()
+        End Using
+    End Sub
+
 End Module

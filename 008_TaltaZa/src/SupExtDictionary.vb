@@ -19,4 +19,9 @@ Public Module SupExtDictionary
         Return New List(Of ObjectId)(OidDic.Values)
     End Function
 
+    ''' <summary>Return True when the drawing dictionary holds an entry under the key</summary>
+    Public Function Includes(CurDic As DBDictionary, KeyNam As String) As Boolean
+        Return CurDic.Contains(KeyNam)
+    End Function
+
 End Module

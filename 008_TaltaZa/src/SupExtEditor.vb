@@ -183,6 +183,70 @@ Public Module SupExtEditor
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Return the points where the line from BegPnt to EndPnt first crosses each entity of the
+    ''' types (a DXF start list such as "LWPOLYLINE"), keyed by point and ordered from BegPnt on.
+    ''' </summary>
+    <Extension>
+    Public Function FencePoints(CurEdt As Editor, BegPnt As Point3d, EndPnt As Point3d, EntTyp As String) As Dictionary(Of Point3d, ObjectId)
+        Dim FncDic As New Dictionary(Of Point3d, ObjectId)
+        Dim SelFil As New SelectionFilter(New TypedValue() {New TypedValue(DxfCode.Start, EntTyp)})
+        Dim SelRes As PromptSelectionResult = CurEdt.SelectFence(New List(Of Point3d) From {BegPnt, EndPnt}.ToCollection, SelFil)
+        If SelRes.Status <> PromptStatus.OK Then Return FncDic
+        Dim CrsLst As New List(Of KeyValuePair(Of Point3d, ObjectId))
+        Using FncLin As New Line(BegPnt, EndPnt)
+            For Each EntOid As ObjectId In SelRes.Value.GetObjectIds
+                Dim CrsPnt As List(Of Point3d) = SupExtEntity.IntersectPoints(FncLin, EntOid.GetObject(OpenMode.ForRead))
+                If CrsPnt.Count = 0 Then Continue For
+                ' * The crossing nearest the fence's start stands for the entity
+                CrsLst.Add(New KeyValuePair(Of Point3d, ObjectId)(CrsPnt.OrderBy(Function(CurPnt) BegPnt.DistanceTo(CurPnt)).First, EntOid))
+            Next
+        End Using
+        For Each CrsKvp As KeyValuePair(Of Point3d, ObjectId) In CrsLst.OrderBy(Function(CurKvp) BegPnt.DistanceTo(CurKvp.Key))
+            If Not FncDic.ContainsKey(CrsKvp.Key) Then FncDic.Add(CrsKvp.Key, CrsKvp.Value)
+        Next
+        Return FncDic
+    End Function
+
+    ''' <summary>A label: the point it stands at, its text and its object</summary>
+    Public Structure PntLabType
+        Dim PntLoc As Point3d
+        Dim LabStr As String
+        Dim LabOid As ObjectId
+    End Structure
+
+    ''' <summary>Return the shown texts and mtexts among the objects as labels at the centre of their extents</summary>
+    Public Function VisibleLabels(OidLst As List(Of ObjectId)) As List(Of PntLabType)
+        Dim LabLst As New List(Of PntLabType)
+        For Each EntOid As ObjectId In OidLst
+            Dim CurEnt As Entity = TryCast(EntOid.GetObject(OpenMode.ForRead), Entity)
+            If CurEnt Is Nothing OrElse Not CurEnt.Visible Then Continue For
+            If Not TypeOf CurEnt Is DBText AndAlso Not TypeOf CurEnt Is MText Then Continue For
+            LabLst.Add(New PntLabType With {.PntLoc = SupExtExtents3d.Center(CurEnt.GeometricExtents), .LabStr = SupExtEntity.GetText(CurEnt, False), .LabOid = EntOid})
+        Next
+        Return LabLst
+    End Function
+
+    ''' <summary>Mark a point with a temporary cross one text height across, in a colour (see DrawClear)</summary>
+    Public Sub GrMarker(MrkPnt As Point3d, ColIdx As Integer)
+        Dim HlfSze As Double = TextSize(ActEdt) / 2
+        DrawLine(ActEdt, MrkPnt + New Vector3d(-HlfSze, -HlfSze, 0), MrkPnt + New Vector3d(HlfSze, HlfSze, 0), ColIdx)
+        DrawLine(ActEdt, MrkPnt + New Vector3d(-HlfSze, HlfSze, 0), MrkPnt + New Vector3d(HlfSze, -HlfSze, 0), ColIdx)
+    End Sub
+
+    ''' <summary>Show the text window with the command history</summary>
+    Public Sub ShowTextScreen(CurEdt As Editor)
+        Application.DisplayTextScreen = True
+    End Sub
+
+    ''' <summary>Zoom the current view to the drawing's extents</summary>
+    Public Sub ZoomExtents(CurEdt As Editor)
+        Dim CurDbs As Database = CurEdt.Document.Database
+        CurDbs.UpdateExt(True)
+        If CurDbs.Extmin.X > CurDbs.Extmax.X Then Exit Sub
+        ZoomWindow(CurEdt, CurDbs.Extmin, CurDbs.Extmax, 0)
+    End Sub
+
     ''' <summary>Remove every transient marker drawn by the Draw* helpers</summary>
     Public Sub DrawClear(CurEdt As Editor)
         If DrwLst.Count = 0 Then Exit Sub
@@ -517,5 +581,72 @@ Public Module SupExtEditor
         End Using
         Return False
     End Function
+
+    ''' <summary>CAD programs the plug-in is built for</summary>
+    Public Enum ProductEnum
+        AutoCAD
+        BricsCAD
+        IntelliCAD
+    End Enum
+
+    ''' <summary>Return the CAD program this build runs in (the DCADCore build constant)</summary>
+    Public Function ProductType(CurEdt As Editor) As ProductEnum
+#If DCADCore = "BCAD" Then
+        Return ProductEnum.BricsCAD
+#ElseIf DCADCore = "ICAD" Then
+        Return ProductEnum.IntelliCAD
+#Else
+        Return ProductEnum.AutoCAD
+#End If
+    End Function
+
+    ''' <summary>Return the title of the host's main window, for AppActivate</summary>
+    Public Function Caption(CurEdt As Editor) As String
+        Return Process.GetCurrentProcess.MainWindowTitle
+    End Function
+
+    ''' <summary>
+    ''' Queue a command line for the active document, run once the current command ends (vbCr or a
+    ''' space ends each input)
+    ''' </summary>
+    Public Sub SendCommand(CurEdt As Editor, CmdStr As String, ActDoc As Boolean, WrpUpd As Boolean, EchCmd As Boolean)
+        CurEdt.Document.SendStringToExecute(CmdStr, ActDoc, WrpUpd, EchCmd)
+    End Sub
+
+    ''' <summary>Zoom the current view to a centre point; a height of 0 keeps the current view height</summary>
+    Public Sub ZoomCenter(CurEdt As Editor, CenPnt As Point3d, VueHgt As Double)
+        Using CurVue As ViewTableRecord = CurEdt.GetCurrentView
+            If VueHgt > 0 Then
+                CurVue.Width = CurVue.Width * VueHgt / CurVue.Height
+                CurVue.Height = VueHgt
+            End If
+            CurVue.CenterPoint = New Point2d(CenPnt.X, CenPnt.Y)
+            CurEdt.SetCurrentView(CurVue)
+        End Using
+    End Sub
+
+    ''' <summary>Return the centre of the current view</summary>
+    Public Function Center(CurEdt As Editor) As Point3d
+        Using CurVue As ViewTableRecord = CurEdt.GetCurrentView
+            Return New Point3d(CurVue.CenterPoint.X, CurVue.CenterPoint.Y, 0)
+        End Using
+    End Function
+
+    ''' <summary>Show the command prompt again after the drawing changed</summary>
+    Public Sub ShowPrompt(CurEdt As Editor)
+        CurEdt.PostCommandPrompt()
+    End Sub
+
+    ''' <summary>Move a selection from a base point to a second point the user picks (a rubber band shows the move); inside the caller's transaction</summary>
+    Public Sub DragMove(CurEdt As Editor, SelSet As SelectionSet, BasPnt As Point3d)
+        Dim PnoEnd As New PromptPointOptions(vbCrLf & "DS> Second Point:") : PnoEnd.UseBasePoint = True : PnoEnd.BasePoint = BasPnt
+        Dim PnrEnd As PromptPointResult = CurEdt.GetPoint(PnoEnd)
+        If PnrEnd.Status <> PromptStatus.OK Then Exit Sub
+        Dim MovMat As Matrix3d = Matrix3d.Displacement(BasPnt.GetVectorTo(PnrEnd.Value))
+        For Each SelOid As ObjectId In SelSet.GetObjectIds
+            Dim SelEnt As Entity = SelOid.GetObject(OpenMode.ForWrite)
+            SelEnt.TransformBy(MovMat)
+        Next
+    End Sub
 
 End Module

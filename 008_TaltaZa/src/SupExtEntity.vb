@@ -199,4 +199,179 @@ Public Module SupExtEntity
         Return CurCrv IsNot Nothing AndAlso CurCrv.Closed
     End Function
 
+    ''' <summary>
+    ''' Return the text an entity shows: text, attribute, mtext, dimension override, leader or
+    ''' multileader note, or a block's first attribute; with RawTxt the mtext format codes stay.
+    ''' Empty for other entities.
+    ''' </summary>
+    <Extension>
+    Public Function GetText(CurEnt As Entity, RawTxt As Boolean) As String
+        Select Case True
+            Case TypeOf CurEnt Is DBText
+                Return CType(CurEnt, DBText).TextString
+            Case TypeOf CurEnt Is MText
+                Return If(RawTxt, CType(CurEnt, MText).Contents, CType(CurEnt, MText).Text)
+            Case TypeOf CurEnt Is Dimension
+                Return CType(CurEnt, Dimension).DimensionText
+            Case TypeOf CurEnt Is MLeader
+                Dim LdrTxt As MText = CType(CurEnt, MLeader).MText
+                If LdrTxt IsNot Nothing Then Return GetText(LdrTxt, RawTxt)
+            Case TypeOf CurEnt Is Leader
+                Dim AnoOid As ObjectId = CType(CurEnt, Leader).Annotation
+                If Not AnoOid.IsNull Then Return GetText(CType(AnoOid.GetObject(OpenMode.ForRead), Entity), RawTxt)
+            Case TypeOf CurEnt Is BlockReference
+                For Each AtrOid As ObjectId In CType(CurEnt, BlockReference).AttributeCollection
+                    Return GetText(CType(AtrOid.GetObject(OpenMode.ForRead), Entity), RawTxt)
+                Next
+        End Select
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Break the curves (lines, arcs, polylines) where they cross or touch one another: a curve
+    ''' met inside its length is replaced by its pieces, kept as well when KepOrg. Returns the ids
+    ''' of the curves there are afterwards.
+    ''' </summary>
+    Public Function BreakupAll(OidLst As List(Of ObjectId), KepOrg As Boolean) As List(Of ObjectId)
+        Dim NewLst As New List(Of ObjectId)
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Dim CrvLst As List(Of Curve) = OidLst.Select(Function(CurOid) TryCast(CurOid.GetObject(OpenMode.ForRead), Curve)).Where(Function(CurCrv) CurCrv IsNot Nothing).ToList
+            For Each CurCrv As Curve In CrvLst
+                Dim CrsCol As New Point3dCollection
+                For Each OthCrv As Curve In CrvLst
+                    If OthCrv IsNot CurCrv Then CurCrv.IntersectWith(OthCrv, Intersect.OnBothOperands, CrsCol, IntPtr.Zero, IntPtr.Zero)
+                Next
+                ' * A crossing at the curve's own end does not break it
+                Dim BrkCol As New Point3dCollection
+                For Each CrsPnt As Point3d In CrsCol
+                    If Not CurCrv.Closed AndAlso (CrsPnt.DistanceTo(CurCrv.StartPoint) < 0.000001 OrElse CrsPnt.DistanceTo(CurCrv.EndPoint) < 0.000001) Then Continue For
+                    BrkCol.Add(CurCrv.GetClosestPointTo(CrsPnt, False))
+                Next
+                If BrkCol.Count = 0 Then
+                    NewLst.Add(CurCrv.ObjectId)
+                    Continue For
+                End If
+                Dim OwnBtr As BlockTableRecord = CurCrv.OwnerId.GetObject(OpenMode.ForWrite)
+                For Each PceCrv As Curve In CurCrv.GetSplitCurves(BrkCol)
+                    NewLst.Add(OwnBtr.AppendEntity(PceCrv))
+                    ActTrn.AddNewlyCreatedDBObject(PceCrv, True)
+                Next
+                If KepOrg Then
+                    NewLst.Add(CurCrv.ObjectId)
+                Else
+                    CurCrv.UpgradeOpen()
+                    CurCrv.Erase()
+                End If
+            Next
+            ActTrn.Commit()
+        End Using
+        Return NewLst
+    End Function
+
+    ''' <summary>Read an application's extended data as type codes and values (the application name first); False when it has none</summary>
+    <Extension>
+    Public Function XdataGet(CurEnt As Entity, AppNam As String, ByRef TypCod As Short(), ByRef TypVal As Object()) As Boolean
+        Using XdaBuf As ResultBuffer = CurEnt.GetXDataForApplication(AppNam)
+            If XdaBuf Is Nothing Then Return False
+            Dim TypArr() As TypedValue = XdaBuf.AsArray
+            TypCod = TypArr.Select(Function(CurTyp) CurTyp.TypeCode).ToArray
+            TypVal = TypArr.Select(Function(CurTyp) CurTyp.Value).ToArray
+            Return True
+        End Using
+    End Function
+
+    ''' <summary>Return True when the entity shows some text (see GetText)</summary>
+    Public Function HasText(CurEnt As Entity) As Boolean
+        Return GetText(CurEnt, False).Trim <> ""
+    End Function
+
+    ''' <summary>Return the plan area a figure encloses (bulges counted), or a circle's or other curve's area; 0 for other entities</summary>
+    Public Function Area2D(CurEnt As Entity) As Double
+        Dim VtxLst As List(Of Vertex3d) = GenFigures.GetData(CurEnt)
+        If VtxLst.Count > 2 Then Return Vertex3dList.Area(VtxLst)
+        If TypeOf CurEnt Is Curve AndAlso VtxLst.Count = 0 Then Return CType(CurEnt, Curve).Area
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Break a curve at points (each taken at its nearest point on the curve; its ends are no
+    ''' break): the pieces are added to the curve's space with its properties and extended data,
+    ''' and the curve itself is erased when EraOrg. A curve with no break point inside stays as it is.
+    ''' </summary>
+    Public Sub Break(CurEnt As Entity, BrkLst As List(Of Point3d), EraOrg As Boolean)
+        Dim CurCrv As Curve = TryCast(CurEnt, Curve)
+        If CurCrv Is Nothing OrElse BrkLst.Count = 0 Then Exit Sub
+        Dim PntCol As New Point3dCollection
+        For Each BrkPnt As Point3d In BrkLst
+            ' * Points are matched to the curve in plan, so a break elevation or surface point
+            ' * finds its place on a sloping figure
+            PntCol.Add(CurCrv.GetClosestPointTo(BrkPnt, Vector3d.ZAxis, False))
+        Next
+        Dim PceCol As DBObjectCollection = CurCrv.GetSplitCurves(PntCol)
+        If PceCol.Count < 2 AndAlso Not CurCrv.Closed Then
+            For Each PceObj As DBObject In PceCol
+                PceObj.Dispose()
+            Next
+            Exit Sub
+        End If
+        Dim OwnBtr As BlockTableRecord = CurCrv.OwnerId.GetObject(OpenMode.ForWrite)
+        Dim ActTrn As Transaction = CurCrv.Database.TransactionManager.TopTransaction
+        For Each PceObj As DBObject In PceCol
+            Dim PceEnt As Entity = PceObj
+            OwnBtr.AppendEntity(PceEnt)
+            ActTrn.AddNewlyCreatedDBObject(PceEnt, True)
+            If CurEnt.XData IsNot Nothing Then PceEnt.XData = CurEnt.XData
+        Next
+        If EraOrg Then
+            If Not CurEnt.IsWriteEnabled Then CurEnt.UpgradeOpen()
+            CurEnt.Erase()
+        End If
+    End Sub
+
+    ''' <summary>Return the colour index an entity is shown in: its layer's when ByLayer</summary>
+    Public Function ColorShown(CurEnt As Entity) As Short
+        If CurEnt.ColorIndex <> 256 Then Return CurEnt.ColorIndex
+        Dim LayRec As LayerTableRecord = CurEnt.LayerId.GetObject(OpenMode.ForRead)
+        Return LayRec.Color.ColorIndex
+    End Function
+
+    ''' <summary>Write an application's extended data from type codes and values (the application name first), replacing what it had</summary>
+    Public Sub XdataSet(CurEnt As Entity, TypCod As Short(), TypVal As Object())
+        Dim TypArr(TypCod.Length - 1) As TypedValue
+        For TypIdx As Integer = 0 To TypCod.Length - 1
+            TypArr(TypIdx) = New TypedValue(TypCod(TypIdx), TypVal(TypIdx))
+        Next
+        If Not CurEnt.IsWriteEnabled Then CurEnt.UpgradeOpen()
+        Using XdaBuf As New ResultBuffer(TypArr)
+            CurEnt.XData = XdaBuf
+        End Using
+    End Sub
+
+    ''' <summary>Return the outlines of a region as closed light-weight polylines at its elevation, one per loop of its pieces</summary>
+    <Extension>
+    Public Function ToPolylines(CurReg As Region) As DBObjectCollection
+        ToPolylines = New DBObjectCollection
+        Dim PceCol As New DBObjectCollection
+        CurReg.Explode(PceCol)
+        Dim PceLst As List(Of Curve) = PceCol.Cast(Of Curve).ToList
+        Do While PceLst.Count > 0
+            ' * Chain the pieces end to start into one loop
+            Dim CurPce As Curve = PceLst(0) : PceLst.RemoveAt(0)
+            Dim NewPln As New Polyline
+            NewPln.AddVertexAt(0, SupExtPoint3d.To2D(CurPce.StartPoint), 0, 0, 0)
+            NewPln.Elevation = CurPce.StartPoint.Z
+            Dim EndPnt As Point3d = CurPce.EndPoint
+            Do
+                Dim NxtIdx As Integer = PceLst.FindIndex(Function(ChkPce) ChkPce.StartPoint.IsEqualTo(EndPnt) OrElse ChkPce.EndPoint.IsEqualTo(EndPnt))
+                If NxtIdx < 0 Then Exit Do
+                Dim NxtPce As Curve = PceLst(NxtIdx) : PceLst.RemoveAt(NxtIdx)
+                NewPln.AddVertexAt(NewPln.NumberOfVertices, SupExtPoint3d.To2D(EndPnt), 0, 0, 0)
+                EndPnt = If(NxtPce.StartPoint.IsEqualTo(EndPnt), NxtPce.EndPoint, NxtPce.StartPoint)
+            Loop
+            NewPln.Closed = True
+            NewPln.SetPropertiesFrom(CurReg)
+            ToPolylines.Add(NewPln)
+        Loop
+    End Function
+
 End Module

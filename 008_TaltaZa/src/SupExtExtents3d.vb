@@ -81,12 +81,30 @@ Public Module SupExtExtents3d
         Return CrnLst
     End Function
 
+    ''' <summary>Return the corners at the minimum Z, counter-clockwise from the lower left, then the same at the maximum Z</summary>
+    <Extension>
+    Public Function Points3D(CurExt As Extents3d) As List(Of Point3d)
+        Dim MinPnt As Point3d = CurExt.MinPoint, MaxPnt As Point3d = CurExt.MaxPoint
+        Dim CrnLst As New List(Of Point3d)
+        For Each CrnZva As Double In {MinPnt.Z, MaxPnt.Z}
+            CrnLst.Add(New Point3d(MinPnt.X, MinPnt.Y, CrnZva)) : CrnLst.Add(New Point3d(MaxPnt.X, MinPnt.Y, CrnZva))
+            CrnLst.Add(New Point3d(MaxPnt.X, MaxPnt.Y, CrnZva)) : CrnLst.Add(New Point3d(MinPnt.X, MaxPnt.Y, CrnZva))
+        Next
+        Return CrnLst
+    End Function
+
     ''' <summary>Return True when two extents share any area (in plan when Use2d), touching counts</summary>
     Public Function Overlaps(OneExt As Extents3d, TwoExt As Extents3d, Use2d As Boolean) As Boolean
         If OneExt.MinPoint.X > TwoExt.MaxPoint.X OrElse TwoExt.MinPoint.X > OneExt.MaxPoint.X Then Return False
         If OneExt.MinPoint.Y > TwoExt.MaxPoint.Y OrElse TwoExt.MinPoint.Y > OneExt.MaxPoint.Y Then Return False
         If Use2d Then Return True
         Return Not (OneExt.MinPoint.Z > TwoExt.MaxPoint.Z OrElse TwoExt.MinPoint.Z > OneExt.MaxPoint.Z)
+    End Function
+
+    ''' <summary>Return the extents in plan (X and Y)</summary>
+    <Extension>
+    Public Function To2D(CurExt As Extents3d) As Extents2d
+        Return New Extents2d(CurExt.MinPoint.X, CurExt.MinPoint.Y, CurExt.MaxPoint.X, CurExt.MaxPoint.Y)
     End Function
 
 End Module

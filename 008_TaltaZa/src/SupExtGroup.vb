@@ -99,6 +99,16 @@ Public Module SupExtGroup
         Return GrpOid
     End Function
 
+    ''' <summary>Return the names of the named groups an object belongs to</summary>
+    Public Function GroupOwners(EntOid As ObjectId) As List(Of String)
+        Dim GrpLst As New List(Of String)
+        For Each GrpKvp As KeyValuePair(Of String, ObjectId) In GroupDictionary(EntOid.Database)
+            Dim CurGrp As Group = GrpKvp.Value.GetObject(OpenMode.ForRead)
+            If CurGrp.Has(EntOid.GetObject(OpenMode.ForRead)) Then GrpLst.Add(GrpKvp.Key)
+        Next
+        Return GrpLst
+    End Function
+
     ''' <summary>Return the members of a group whose DXF name matches a pattern ("*" all, or a comma list like "LINE,LWPOLYLINE")</summary>
     Public Function ObjectIds(CurGrp As Group, DxfPat As String) As List(Of ObjectId)
         Dim OidLst As New List(Of ObjectId)

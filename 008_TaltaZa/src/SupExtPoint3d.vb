@@ -285,6 +285,36 @@ Public Module SupExtPoint3d
         PntLst.AddRange(KepLst)
     End Sub
 
+    ''' <summary>Return the elevations (Z) of the points, in order</summary>
+    Public Function Elevations(PntLst As List(Of Point3d)) As List(Of Double)
+        Return PntLst.Select(Function(CurPnt) CurPnt.Z).ToList
+    End Function
+
+    ''' <summary>Two points, e.g. the ends of a piece</summary>
+    Public Structure Point3dPair
+        Dim Item1 As Point3d
+        Dim Item2 As Point3d
+        Public Sub New(ValOne As Point3d, ValTwo As Point3d)
+            Me.Item1 = ValOne
+            Me.Item2 = ValTwo
+        End Sub
+    End Structure
+
+    ''' <summary>Return the point of a list nearest to a point in plan; RnkIdx 1 gives the second nearest and so on</summary>
+    Public Function ClosestTo(PntLst As List(Of Point3d), RefPnt As Point3d, RnkIdx As Integer) As Point3d
+        Return PntLst.OrderBy(Function(CurPnt) ExtMath.Distance(CurPnt, RefPnt, False)).ElementAt(Math.Min(RnkIdx, PntLst.Count - 1))
+    End Function
+
+    ''' <summary>Return the point scaled about a base point, each axis by its own factor</summary>
+    Public Function ScaleBy(CurPnt As Point3d, BasPnt As Point3d, SclFac As Scale3d) As Point3d
+        Return New Point3d(BasPnt.X + (CurPnt.X - BasPnt.X) * SclFac.X, BasPnt.Y + (CurPnt.Y - BasPnt.Y) * SclFac.Y, BasPnt.Z + (CurPnt.Z - BasPnt.Z) * SclFac.Z)
+    End Function
+
+    ''' <summary>Set a point from "X,Y,Z" text (see ToStringXYZ); a missing Z is 0</summary>
+    Public Sub SetByString(ByRef CurPnt As Point3d, PntStr As String)
+        CurPnt = Str2P3D(PntStr, "XYZ")
+    End Sub
+
     ''' <summary>Remove the points that are no point (the origin, see IsValid)</summary>
     Public Sub PurgeZero(PntLst As List(Of Point3d))
         PntLst.RemoveAll(Function(CurPnt) Not IsValid(CurPnt))
@@ -294,6 +324,135 @@ Public Module SupExtPoint3d
     Public Function InteriorPts(PntLst As List(Of Point3d), LimExt As Extents3d) As List(Of Point3d)
         Return PntLst.Where(Function(CurPnt) CurPnt.X >= LimExt.MinPoint.X AndAlso CurPnt.X <= LimExt.MaxPoint.X AndAlso
                                              CurPnt.Y >= LimExt.MinPoint.Y AndAlso CurPnt.Y <= LimExt.MaxPoint.Y).ToList
+    End Function
+
+    ''' <summary>Return the side of the line from BegPnt to EndPnt a point lies on in plan: 1 left, -1 right, 0 on it</summary>
+    Public Function WhichSide(ChkPnt As Point3d, BegPnt As Point3d, EndPnt As Point3d) As Integer
+        Dim CrsVal As Double = (EndPnt.X - BegPnt.X) * (ChkPnt.Y - BegPnt.Y) - (EndPnt.Y - BegPnt.Y) * (ChkPnt.X - BegPnt.X)
+        If Math.Abs(CrsVal) <= Tolerance.Global.EqualPoint Then Return 0
+        Return Math.Sign(CrsVal)
+    End Function
+
+    ''' <summary>
+    ''' Return the horizontal distance from BegPnt to where the grade from BegPnt to EndPnt reaches
+    ''' an elevation, e.g. 25 for elevation 105 between Z 100 and Z 120 over 100 units. A level
+    ''' line gives 0.
+    ''' </summary>
+    Public Function DistOnLine(BegPnt As Point3d, EndPnt As Point3d, ElvVal As Double) As Double
+        If EndPnt.Z = BegPnt.Z Then Return 0
+        Return ExtMath.Distance(BegPnt, EndPnt, False) * (ElvVal - BegPnt.Z) / (EndPnt.Z - BegPnt.Z)
+    End Function
+
+    ''' <summary>Return a point with its coordinates rounded to a number of decimals</summary>
+    Public Function Rounded(CurPnt As Point3d, DecNum As Integer) As Point3d
+        Return New Point3d(Math.Round(CurPnt.X, DecNum), Math.Round(CurPnt.Y, DecNum), Math.Round(CurPnt.Z, DecNum))
+    End Function
+
+    ''' <summary>Return a point moved east (along X) by a distance</summary>
+    Public Function East(CurPnt As Point3d, DstVal As Double) As Point3d
+        Return New Point3d(CurPnt.X + DstVal, CurPnt.Y, CurPnt.Z)
+    End Function
+
+    ''' <summary>Return a point moved north (along Y) by a distance</summary>
+    Public Function North(CurPnt As Point3d, DstVal As Double) As Point3d
+        Return New Point3d(CurPnt.X, CurPnt.Y + DstVal, CurPnt.Z)
+    End Function
+
+    ''' <summary>Compare two points by X, then by Y (for List.Sort)</summary>
+    Public Function Point3dByXY(OnePnt As Point3d, TwoPnt As Point3d) As Integer
+        Dim CmpVal As Integer = OnePnt.X.CompareTo(TwoPnt.X)
+        If CmpVal <> 0 Then Return CmpVal
+        Return OnePnt.Y.CompareTo(TwoPnt.Y)
+    End Function
+
+    ''' <summary>Sort points by their plan distance from a base point, nearest first</summary>
+    Public Sub SortByDist(PntLst As List(Of Point3d), BasPnt As Point3d)
+        Dim SrtLst As List(Of Point3d) = PntLst.OrderBy(Function(CurPnt) ExtMath.Distance(BasPnt, CurPnt, False)).ToList
+        PntLst.Clear()
+        PntLst.AddRange(SrtLst)
+    End Sub
+
+    ''' <summary>
+    ''' Return one segment per point of a line of points, from the point out to one side: along the
+    ''' bisector of the angle between the segments meeting there (square to the first or last
+    ''' segment at the ends), a length long, to the right of the line's direction when RgtSid,
+    ''' else to the left. The segment ends keep the point's elevation.
+    ''' </summary>
+    Public Function Bisectors(PntLst As List(Of Point3d), SegLen As Double, RgtSid As Boolean) As List(Of Segment)
+        Bisectors = New List(Of Segment)
+        For PntIdx As Integer = 0 To PntLst.Count - 1
+            Dim CurPnt As Point3d = PntLst(PntIdx)
+            ' * Unit directions of the segments arriving at and leaving the point (plan)
+            Dim InnVec As Vector3d = If(PntIdx > 0, PlanUnit(PntLst(PntIdx - 1), CurPnt), New Vector3d)
+            Dim OutVec As Vector3d = If(PntIdx < PntLst.Count - 1, PlanUnit(CurPnt, PntLst(PntIdx + 1)), New Vector3d)
+            Dim DirVec As Vector3d = InnVec + OutVec
+            If DirVec.Length = 0 Then DirVec = If(OutVec.Length > 0, OutVec, InnVec)
+            If DirVec.Length = 0 Then Continue For
+            DirVec = DirVec.GetNormal
+            ' * Right normal of the mean direction (left one when not RgtSid)
+            Dim NrmVec As Vector3d = If(RgtSid, New Vector3d(DirVec.Y, -DirVec.X, 0), New Vector3d(-DirVec.Y, DirVec.X, 0))
+            Bisectors.Add(New Segment(CurPnt, CurPnt + NrmVec * SegLen))
+        Next
+    End Function
+
+    ''' <summary>Unit vector in plan from one point to another (zero when they coincide in plan)</summary>
+    Private Function PlanUnit(BegPnt As Point3d, EndPnt As Point3d) As Vector3d
+        Dim DirVec As New Vector3d(EndPnt.X - BegPnt.X, EndPnt.Y - BegPnt.Y, 0)
+        If DirVec.Length = 0 Then Return DirVec
+        Return DirVec.GetNormal
+    End Function
+
+    ''' <summary>Return "X,Y" with each value in a number format ("" = full precision), invariant culture: KML's "longitude,latitude" when X holds longitude</summary>
+    Public Function ToStringXY(CurPnt As Point3d, NumFmt As String) As String
+        If GenStrings.IsInvalid(NumFmt) Then NumFmt = "R"
+        Return CurPnt.X.ToString(NumFmt, CultureInfo.InvariantCulture) & "," &
+               CurPnt.Y.ToString(NumFmt, CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>Return "Y,X" at full precision, invariant culture: "latitude,longitude" for web maps when X holds longitude</summary>
+    Public Function ToStringYX(CurPnt As Point3d) As String
+        Return CurPnt.Y.ToString("R", CultureInfo.InvariantCulture) & "," &
+               CurPnt.X.ToString("R", CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>Return the points turned about a base point by an angle in degrees (counter-clockwise)</summary>
+    Public Function Rotated(PntLst As List(Of Point3d), BasPnt As Point3d, AngDeg As Double) As List(Of Point3d)
+        Dim RotMat As Matrix3d = Matrix3d.Rotation(AngDeg * Math.PI / 180, Vector3d.ZAxis, BasPnt)
+        Return PntLst.Select(Function(P) P.TransformBy(RotMat)).ToList
+    End Function
+
+    ''' <summary>Return the points in the other order</summary>
+    Public Function Reversed(PntLst As IEnumerable(Of Point3d)) As List(Of Point3d)
+        Reversed = New List(Of Point3d)(PntLst)
+        Reversed.Reverse()
+    End Function
+
+    ''' <summary>Set the Z of every point of the list to an elevation</summary>
+    Public Sub SetElevation(PntLst As List(Of Point3d), ElvVal As Double)
+        For PntIdx As Integer = 0 To PntLst.Count - 1
+            PntLst(PntIdx) = New Point3d(PntLst(PntIdx).X, PntLst(PntIdx).Y, ElvVal)
+        Next
+    End Sub
+
+    ''' <summary>Return True when every point of the list lies at Z 0 (a plan figure)</summary>
+    Public Function IsZero(PntLst As List(Of Point3d)) As Boolean
+        Return PntLst.All(Function(CurPnt) CurPnt.Z = 0)
+    End Function
+
+    ''' <summary>Return the first point of a list</summary>
+    Public Function First(PntLst As List(Of Point3d)) As Point3d
+        Return PntLst(0)
+    End Function
+
+    ''' <summary>Return the plan area the points enclose as a polygon (closing side included, winding ignored)</summary>
+    Public Function Area(PntLst As List(Of Point3d)) As Double
+        Dim SgnAre As Double = 0
+        For PntIdx As Integer = 0 To PntLst.Count - 1
+            Dim CurPnt As Point3d = PntLst(PntIdx)
+            Dim NxtPnt As Point3d = PntLst((PntIdx + 1) Mod PntLst.Count)
+            SgnAre += CurPnt.X * NxtPnt.Y - NxtPnt.X * CurPnt.Y
+        Next
+        Return Math.Abs(SgnAre) / 2
     End Function
 
 End Module

@@ -42,4 +42,15 @@ Public Module SupExtText
         ToPolylines.Add(BoxPln)
     End Function
 
+    ''' <summary>Return the codes of the fields of a multiline text, one per %&lt;...&gt;% field in its text (none without fields)</summary>
+    Public Function FieldStrings(CurMtx As MText) As List(Of String)
+        FieldStrings = New List(Of String)
+        If Not CurMtx.HasFields Then Exit Function
+        Dim CurFld As Field = CurMtx.GetField().GetObject(OpenMode.ForRead)
+        For Each ChdFld As Field In CurFld.GetChildren
+            FieldStrings.Add(ChdFld.GetFieldCode)
+        Next
+        If FieldStrings.Count = 0 Then FieldStrings.Add(CurFld.GetFieldCode)
+    End Function
+
 End Module

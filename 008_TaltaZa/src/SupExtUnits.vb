@@ -20,6 +20,11 @@ Public Module SupExtUnits
         End Select
     End Function
 
+    ''' <summary>Return the INSUNITS values with a known length, for picking a unit by its number</summary>
+    Public Function UnitList() As List(Of Integer)
+        Return New List(Of Integer) From {1, 2, 3, 4, 5, 6, 7, 21}
+    End Function
+
     ''' <summary>Meters in one unit of an INSUNITS value; unitless and unknown values count as meters</summary>
     Private Function UnitMeters(UniVal As Integer) As Double
         Select Case UniVal

@@ -144,4 +144,46 @@ Public Module Surfaces
         Next
     End Sub
 
+    ''' <summary>The points (triangle corners) of a surface</summary>
+    Public Class Points
+
+        ''' <summary>Return the corners of a surface's triangles that lie inside extents in plan, each once</summary>
+        Public Shared Function InExtents(SurNam As String, LimExt As Extents3d) As List(Of Point3d)
+            Dim CrnLst As New List(Of Point3d)
+            For Each CurTri As Triangle In Triangles(SurNam)
+                For Each CrnPnt As Point3d In {CurTri.PointA, CurTri.PointB, CurTri.PointC}
+                    SupExtPoint3d.CheckAdd(CrnLst, CrnPnt)
+                Next
+            Next
+            Return SupExtPoint3d.InteriorPts(CrnLst, LimExt)
+        End Function
+
+        ''' <summary>
+        ''' Return, per boundary (closed point list by name), the surface points inside it: a grid
+        ''' of points a spacing apart over the boundary's extents, with the surface elevation, and
+        ''' the surface's own corners. Boundaries without a point on the surface are left out.
+        ''' </summary>
+        Public Shared Function InBoundaries(SurNam As String, BndDic As Dictionary(Of String, List(Of Point3d)), GrdSpc As Double) As Dictionary(Of String, List(Of Point3d))
+            Dim PntDic As New Dictionary(Of String, List(Of Point3d))
+            For Each BndKvp As KeyValuePair(Of String, List(Of Point3d)) In BndDic
+                If BndKvp.Value.Count < 3 Then Continue For
+                Dim BndExt As Extents3d = SupExtPoint3d.Extents(BndKvp.Value)
+                Dim InsLst As List(Of Point3d) = InExtents(SurNam, BndExt).Where(Function(CurPnt) SupExtPoint3d.Encloses(BndKvp.Value, CurPnt)).ToList
+                If GrdSpc > 0 Then
+                    For GrdX As Double = BndExt.MinPoint.X To BndExt.MaxPoint.X Step GrdSpc
+                        For GrdY As Double = BndExt.MinPoint.Y To BndExt.MaxPoint.Y Step GrdSpc
+                            Dim GrdPnt As New Point3d(GrdX, GrdY, 0)
+                            If Not SupExtPoint3d.Encloses(BndKvp.Value, GrdPnt) Then Continue For
+                            Dim GrdElv As Double = ElevAtPoint(GrdPnt, SurNam)
+                            If GrdElv <> OffSur Then InsLst.Add(New Point3d(GrdX, GrdY, GrdElv))
+                        Next
+                    Next
+                End If
+                If InsLst.Count > 0 Then PntDic.Add(BndKvp.Key, InsLst)
+            Next
+            Return PntDic
+        End Function
+
+    End Class
+
 End Module

@@ -108,4 +108,11 @@ Public Class Triangle
         End Get
     End Property
 
+    ''' <summary>The corners A, B and C</summary>
+    Public ReadOnly Property Points As List(Of Point3d)
+        Get
+            Return New List(Of Point3d) From {PointA, PointB, PointC}
+        End Get
+    End Property
+
 End Class

@@ -169,7 +169,7 @@ Public Module Triangulation
         Friend Function Result() As List(Of Integer())
             Result = New List(Of Integer())
             For TriIdx As Integer = 0 To TriVtx.Count - 1
-                If TriLiv(TriIdx) AndAlso TriVtx(TriIdx).All(Function(TriV) TriV < SupBeg) Then Result.Add(TriVtx(TriIdx))
+                If TriLiv(TriIdx) AndAlso TriVtx(TriIdx).All(Function(TriV) TriV < SupBeg OrElse TriV > SupBeg + 2) Then Result.Add(TriVtx(TriIdx))
             Next
         End Function
 

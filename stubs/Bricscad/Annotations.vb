@@ -564,6 +564,18 @@ Namespace Teigha.DatabaseServices
             Return VtxLst(index)
         End Function
 
+        ''' <summary>The indexes of the leaders: the single leader 0 once it has a vertex, else none.</summary>
+        Public Function GetLeaderIndexes() As ArrayList
+            Return If(VtxLst.Count > 0, New ArrayList From {0}, New ArrayList)
+        End Function
+
+        ''' <summary>Moves the first vertex (the arrow head end) of the leader line.</summary>
+        Public Sub SetFirstVertex(leaderLineIndex As Integer, point As Point3d)
+            If VtxLst.Count = 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
+            TouchMe()
+            VtxLst(0) = point
+        End Sub
+
         Friend Overrides Function ComputeExtents() As Extents3d
             Dim ExtVal As New Extents3d
             For Each PntVal As Point3d In VtxLst
@@ -585,6 +597,14 @@ Namespace Teigha.DatabaseServices
 
         Friend VtxLst As New List(Of Point3d)
         Friend AnnIdn As ObjectId
+
+        ''' <summary>Arrow and dimension scale: plain holders.</summary>
+        Public Property HasArrowHead As Boolean
+        Public Property Dimscale As Double = 1.0
+
+        ''' <summary>Brings the leader up to date with its annotation; the stand-in draws nothing, so there is nothing to redo.</summary>
+        Public Sub EvaluateLeader()
+        End Sub
 
         Public Property Annotation As ObjectId
             Get
@@ -702,6 +722,10 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>Where the text sits, and the elevation of the dimension: plain holders.</summary>
+        Public Property TextPosition As Point3d
+        Public Property Elevation As Double
+
         Friend Overrides Function ComputeExtents() As Extents3d
             Dim ExtVal As New Extents3d
             ExtVal.AddPoint(PntA) : ExtVal.AddPoint(PntB) : ExtVal.AddPoint(DimPnt)
@@ -731,6 +755,14 @@ Namespace Teigha.DatabaseServices
                 TouchMe()
                 PosPnt = value
             End Set
+        End Property
+
+        ''' <summary>The position the marker stands for; the stand-in keeps no geographic frame for
+        ''' markers, so it is the drawing position.</summary>
+        Public ReadOnly Property GeoPosition As Point3d
+            Get
+                Return PosPnt
+            End Get
         End Property
 
         Public Property Text As String

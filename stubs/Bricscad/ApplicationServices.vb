@@ -102,6 +102,9 @@ Namespace Bricscad.ApplicationServices
             Return Dialogs.ShowModal(owner, formToShow)
         End Function
 
+        ''' <summary>Whether the text window is shown; the stand-in's command line is its only text screen.</summary>
+        Public Shared Property DisplayTextScreen As Boolean
+
         ''' <summary>Prints the message (no window).</summary>
         Public Shared Sub ShowAlertDialog(message As String)
             Host.PrintLine("** " & message)

@@ -267,6 +267,28 @@ Namespace Teigha.DatabaseServices
             Return SegLst(SegIdx).PointAt(TVal)
         End Function
 
+        ''' <summary>The point of the curve nearest to a point as seen along a direction (e.g. in plan for
+        ''' the Z axis): the pieces are projected on the plane square to the direction.</summary>
+        Public Function GetClosestPointTo(givenPoint As Point3d, direction As Vector3d, extend As Boolean) As Point3d
+            Dim DirVec As Vector3d = direction.GetNormal()
+            Dim DX As Double = DirVec.X, DY As Double = DirVec.Y, DZ As Double = DirVec.Z
+            Dim PrjMat As Matrix3d = Matrix3d.FromValues(New Double() {1 - DX * DX, -DX * DY, -DX * DZ, 0, -DY * DX, 1 - DY * DY, -DY * DZ, 0, -DZ * DX, -DZ * DY, 1 - DZ * DZ, 0, 0, 0, 0, 1})
+            Dim PrjPnt As Point3d = PrjMat.Apply(givenPoint)
+            Dim SegLst As List(Of CrvSeg) = Segments()
+            If SegLst.Count = 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
+            Dim BstDst As Double = Double.MaxValue, BstPnt As Point3d = SegLst(0).PointAt(0)
+            For Each CurSeg As CrvSeg In SegLst
+                ' An arc square to the direction keeps its angles when projected; other arcs are
+                ' taken as they are.
+                Dim PrjSeg As CrvSeg = CurSeg.Transformed(PrjMat)
+                If TypeOf CurSeg Is ArcSeg AndAlso Math.Abs(CType(CurSeg, ArcSeg).AxsX.DotProduct(DirVec)) > 0.000000001 Then PrjSeg = CurSeg
+                Dim CurT As Double = PrjSeg.ClosestT(PrjPnt, Not (extend AndAlso SegLst.Count = 1))
+                Dim CurDst As Double = PrjMat.Apply(PrjSeg.PointAt(CurT)).DistanceTo(PrjPnt)
+                If CurDst < BstDst - 0.000000000001 Then BstDst = CurDst : BstPnt = CurSeg.PointAt(CurT)
+            Next
+            Return BstPnt
+        End Function
+
         ''' <summary>Tangent direction (not normalized) at a parameter.</summary>
         Public Function GetFirstDerivative(value As Double) As Vector3d
             Dim SegIdx As Integer, TVal As Double
@@ -345,6 +367,16 @@ Namespace Teigha.DatabaseServices
                     Dim EndPnt As Point3d = GetPointAtParameter(If(ParEnd > EndParam, ParEnd - ParSpn, ParEnd))
                     NewPln.AddVertexAt(NewPln.NumberOfVertices, New Point2d(EndPnt.X, EndPnt.Y), 0, 0, 0)
                     Return NewPln
+                Case TypeOf Me Is Polyline3d
+                    ' Straight pieces: the ends and the vertices between them.
+                    Dim PntCol As New Point3dCollection
+                    Dim CurPar As Double = ParBeg
+                    Do
+                        PntCol.Add(GetPointAtParameter(If(CurPar > EndParam, CurPar - ParSpn, CurPar)))
+                        If CurPar >= ParEnd - 0.000000001 Then Exit Do
+                        CurPar = Math.Min(Math.Floor(CurPar + 0.000000001) + 1, ParEnd)
+                    Loop
+                    Return New Polyline3d(CType(Me, Polyline3d).PlyTyp, PntCol, False)
                 Case Else
                     Throw New Teigha.Runtime.Exception(ErrorStatus.NotImplementedYet)
             End Select
@@ -398,6 +430,107 @@ Namespace Teigha.DatabaseServices
                 Throw New Teigha.Runtime.Exception(ErrorStatus.NotImplementedYet)
             End If
             Return OfsCol
+        End Function
+
+        ''' <summary>Adds to points where this curve and another one cross, in plan (the curves lying
+        ''' at one elevation; each point takes this curve's elevation there). intersectType lets this
+        ''' curve, the other or both run on past their ends: an open curve's end line goes on straight,
+        ''' its end arc becomes its circle. Points already in the collection are not added twice.</summary>
+        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, points As Point3dCollection, thisGraphicSystemMarker As IntPtr, otherGraphicSystemMarker As IntPtr)
+            Dim OthCrv As Curve = TryCast(entityPointer, Curve)
+            If OthCrv Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotImplementedYet)
+            Dim ExtThs As Boolean = intersectType = Intersect.ExtendThis OrElse intersectType = Intersect.ExtendBoth
+            Dim ExtOth As Boolean = intersectType = Intersect.ExtendArgument OrElse intersectType = Intersect.ExtendBoth
+            Dim ThsSeg As List(Of CrvSeg) = Segments(), OthSeg As List(Of CrvSeg) = OthCrv.Segments()
+            For ThsIdx As Integer = 0 To ThsSeg.Count - 1
+                Dim ThsBeg As Boolean = ExtThs AndAlso Not Closed AndAlso ThsIdx = 0
+                Dim ThsEnd As Boolean = ExtThs AndAlso Not Closed AndAlso ThsIdx = ThsSeg.Count - 1
+                For OthIdx As Integer = 0 To OthSeg.Count - 1
+                    Dim OthBeg As Boolean = ExtOth AndAlso Not OthCrv.Closed AndAlso OthIdx = 0
+                    Dim OthEnd As Boolean = ExtOth AndAlso Not OthCrv.Closed AndAlso OthIdx = OthSeg.Count - 1
+                    For Each CrsPnt As Point3d In SegCrossings(ThsSeg(ThsIdx), ThsBeg, ThsEnd, OthSeg(OthIdx), OthBeg, OthEnd)
+                        Dim NewPnt As Point3d = CrsPnt
+                        If Not points.Cast(Of Point3d).Any(Function(P) P.IsEqualTo(NewPnt)) Then points.Add(NewPnt)
+                    Next
+                Next
+            Next
+        End Sub
+
+        ''' <summary>Plan crossings of two pieces (Beg/End: the piece runs on past that end), with the
+        ''' first piece's elevation.</summary>
+        Private Shared Function SegCrossings(OneSeg As CrvSeg, OneBeg As Boolean, OneEnd As Boolean, TwoSeg As CrvSeg, TwoBeg As Boolean, TwoEnd As Boolean) As List(Of Point3d)
+            Dim CanLst As New List(Of Point3d)
+            Dim OneLin As LinSeg = TryCast(OneSeg, LinSeg), TwoLin As LinSeg = TryCast(TwoSeg, LinSeg)
+            Dim OneArc As ArcSeg = TryCast(OneSeg, ArcSeg), TwoArc As ArcSeg = TryCast(TwoSeg, ArcSeg)
+            If OneLin IsNot Nothing AndAlso TwoLin IsNot Nothing Then
+                Dim DirOne As Vector3d = OneLin.PntA.GetVectorTo(OneLin.PntB), DirTwo As Vector3d = TwoLin.PntA.GetVectorTo(TwoLin.PntB)
+                Dim DenVal As Double = DirOne.X * DirTwo.Y - DirOne.Y * DirTwo.X
+                If Math.Abs(DenVal) > 0.000000000001 Then
+                    Dim OfsX As Double = TwoLin.PntA.X - OneLin.PntA.X, OfsY As Double = TwoLin.PntA.Y - OneLin.PntA.Y
+                    Dim TOne As Double = (OfsX * DirTwo.Y - OfsY * DirTwo.X) / DenVal
+                    CanLst.Add(OneLin.PntA + DirOne * TOne)
+                End If
+            ElseIf OneLin IsNot Nothing OrElse TwoLin IsNot Nothing Then
+                Dim LinVal As LinSeg = If(OneLin, TwoLin), ArcVal As ArcSeg = If(OneArc, TwoArc)
+                CanLst.AddRange(LineCircle(LinVal.PntA, LinVal.PntB, ArcVal.Cen, ArcVal.Rad))
+            Else
+                ' Two circles: the chord through both crossings.
+                Dim CenDst As Double = Math.Sqrt((TwoArc.Cen.X - OneArc.Cen.X) ^ 2 + (TwoArc.Cen.Y - OneArc.Cen.Y) ^ 2)
+                If CenDst > 0 AndAlso CenDst <= OneArc.Rad + TwoArc.Rad + 0.000000001 AndAlso CenDst >= Math.Abs(OneArc.Rad - TwoArc.Rad) - 0.000000001 Then
+                    Dim AlgDst As Double = (OneArc.Rad ^ 2 - TwoArc.Rad ^ 2 + CenDst ^ 2) / (2 * CenDst)
+                    Dim HgtDst As Double = Math.Sqrt(Math.Max(0, OneArc.Rad ^ 2 - AlgDst ^ 2))
+                    Dim UnX As Double = (TwoArc.Cen.X - OneArc.Cen.X) / CenDst, UnY As Double = (TwoArc.Cen.Y - OneArc.Cen.Y) / CenDst
+                    Dim MidX As Double = OneArc.Cen.X + UnX * AlgDst, MidY As Double = OneArc.Cen.Y + UnY * AlgDst
+                    CanLst.Add(New Point3d(MidX - UnY * HgtDst, MidY + UnX * HgtDst, OneArc.Cen.Z))
+                    If HgtDst > 0.000000001 Then CanLst.Add(New Point3d(MidX + UnY * HgtDst, MidY - UnX * HgtDst, OneArc.Cen.Z))
+                End If
+            End If
+            Dim CrsLst As New List(Of Point3d)
+            For Each CanPnt As Point3d In CanLst
+                If Not OnPiece(OneSeg, OneBeg, OneEnd, CanPnt) OrElse Not OnPiece(TwoSeg, TwoBeg, TwoEnd, CanPnt) Then Continue For
+                ' The elevation of the first piece at that place.
+                Dim OnePnt As Point3d = OneSeg.PointAt(OneSeg.ClosestT(New Point3d(CanPnt.X, CanPnt.Y, OneSeg.PointAt(0).Z), False))
+                CrsLst.Add(New Point3d(CanPnt.X, CanPnt.Y, OnePnt.Z))
+            Next
+            Return CrsLst
+        End Function
+
+        ''' <summary>Plan crossings of the line through two points with a circle.</summary>
+        Private Shared Function LineCircle(PntA As Point3d, PntB As Point3d, Cen As Point3d, Rad As Double) As List(Of Point3d)
+            Dim CrsLst As New List(Of Point3d)
+            Dim DX As Double = PntB.X - PntA.X, DY As Double = PntB.Y - PntA.Y
+            Dim FX As Double = PntA.X - Cen.X, FY As Double = PntA.Y - Cen.Y
+            Dim QdA As Double = DX * DX + DY * DY, QdB As Double = 2 * (FX * DX + FY * DY), QdC As Double = FX * FX + FY * FY - Rad * Rad
+            If QdA = 0 Then Return CrsLst
+            Dim DisVal As Double = QdB * QdB - 4 * QdA * QdC
+            If DisVal < -0.000000001 * QdA * Rad * Rad Then Return CrsLst
+            Dim RtDis As Double = Math.Sqrt(Math.Max(0, DisVal))
+            Dim TvlLst As Double() = If(RtDis = 0, New Double() {-QdB / (2 * QdA)}, New Double() {(-QdB - RtDis) / (2 * QdA), (-QdB + RtDis) / (2 * QdA)})
+            For Each TVal As Double In TvlLst
+                CrsLst.Add(New Point3d(PntA.X + DX * TVal, PntA.Y + DY * TVal, PntA.Z + (PntB.Z - PntA.Z) * TVal))
+            Next
+            Return CrsLst
+        End Function
+
+        ''' <summary>Whether a plan point on a piece's line or circle lies on the piece (or past an end it runs on at).</summary>
+        Private Shared Function OnPiece(CurSeg As CrvSeg, RunBeg As Boolean, RunEnd As Boolean, PntVal As Point3d) As Boolean
+            Const TolVal As Double = 0.000000001
+            If TypeOf CurSeg Is LinSeg Then
+                Dim LinVal As LinSeg = CType(CurSeg, LinSeg)
+                Dim DirX As Double = LinVal.PntB.X - LinVal.PntA.X, DirY As Double = LinVal.PntB.Y - LinVal.PntA.Y
+                Dim LenSqr As Double = DirX * DirX + DirY * DirY
+                If LenSqr = 0 Then Return False
+                Dim TVal As Double = ((PntVal.X - LinVal.PntA.X) * DirX + (PntVal.Y - LinVal.PntA.Y) * DirY) / LenSqr
+                Return (RunBeg OrElse TVal >= -TolVal) AndAlso (RunEnd OrElse TVal <= 1 + TolVal)
+            End If
+            ' An arc that runs on at either end is its whole circle.
+            If RunBeg OrElse RunEnd Then Return True
+            Dim ArcVal As ArcSeg = CType(CurSeg, ArcSeg)
+            Dim OfsVec As Vector3d = ArcVal.Cen.GetVectorTo(PntVal)
+            Dim AngPnt As Double = Math.Atan2(OfsVec.DotProduct(ArcVal.AxsY), OfsVec.DotProduct(ArcVal.AxsX))
+            Dim RelAng As Double = If(ArcVal.AngSwp > 0, AngPnt - ArcVal.AngBeg, ArcVal.AngBeg - AngPnt)
+            RelAng -= 2 * Math.PI * Math.Floor(RelAng / (2 * Math.PI))
+            Return RelAng <= Math.Abs(ArcVal.AngSwp) + TolVal OrElse RelAng >= 2 * Math.PI - TolVal
         End Function
 
         Private Shared Function LeftNormal(PntA As Point3d, PntB As Point3d) As Vector3d
@@ -886,6 +1019,9 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>Linetype pattern generated along the whole polyline (kept, not drawn).</summary>
+        Public Property Plinegen As Boolean
+
         ''' <summary>Extrusion thickness (kept, not drawn).</summary>
         Public Property Thickness As Double
             Get
@@ -1027,6 +1163,13 @@ Namespace Teigha.DatabaseServices
         FitCurvePoly = 1
         QuadSplinePoly = 2
         CubicSplinePoly = 3
+    End Enum
+
+    Public Enum Intersect
+        OnBothOperands = 0
+        ExtendThis = 1
+        ExtendArgument = 2
+        ExtendBoth = 3
     End Enum
 
     Public Enum Poly3dType
@@ -1248,6 +1391,9 @@ Namespace Teigha.DatabaseServices
         Public Function AppendVertex(vertexToAppend As Vertex2d) As ObjectId
             Return AddVertex(vertexToAppend)
         End Function
+
+        ''' <summary>The width of all segments (a plain holder: widths are not drawn).</summary>
+        Public Property ConstantWidth As Double
     End Class
 
     ''' <summary>A 3d polyline made of PolylineVertex3d sub-objects.</summary>

@@ -394,6 +394,24 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The current multiline style: the CMLSTYLE entry of the style dictionary, or a null id.</summary>
+        Public Property CmlstyleID As ObjectId
+            Get
+                Dim DicIdn As ObjectId = MLStyleDictionaryId
+                If DicIdn.IsNull Then Return ObjectId.Null
+                Dim StyDic As DBDictionary = CType(DicIdn.GetObject(OpenMode.ForRead), DBDictionary)
+                Dim StyNam As String = CStr(Bricscad.ApplicationServices.Application.GetSystemVariable("CMLSTYLE"))
+                Return If(StyDic.Contains(StyNam), StyDic.GetAt(StyNam), ObjectId.Null)
+            End Get
+            Set(value As ObjectId)
+                Dim StyDic As DBDictionary = CType(MLStyleDictionaryId.GetObject(OpenMode.ForRead), DBDictionary)
+                Bricscad.ApplicationServices.Application.SetSystemVariable("CMLSTYLE", StyDic.KeyOf(value))
+            End Set
+        End Property
+
+        ''' <summary>The layer filters and layer groups of the drawing (kept, not saved in the drawing file).</summary>
+        Public Property LayerFilters As New Teigha.LayerManager.LayerFilterTree
+
         ''' <summary>The drawing's geolocation object; a drawing without one throws.</summary>
         Public ReadOnly Property GeoDataObject As ObjectId
             Get
@@ -506,6 +524,13 @@ Namespace Teigha.DatabaseServices
             Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "eUnknownHandle")
         End Function
 
+        ''' <summary>The handle the next new object gets.</summary>
+        Public ReadOnly Property Handseed As Handle
+            Get
+                Return New Handle(NxtHnd)
+            End Get
+        End Property
+
         Public Function TryGetObjectId(handle As Handle, ByRef id As ObjectId) As Boolean
             If ObjTbl.ContainsKey(handle.Value) Then
                 id = New ObjectId(Me, handle.Value)
@@ -549,6 +574,33 @@ Namespace Teigha.DatabaseServices
 
         ''' <summary>Upper-right corner of model space's extents, as UpdateExt left it.</summary>
         Public Property Extmax As Point3d = New Point3d(-1.0E+20, -1.0E+20, -1.0E+20)
+
+        ''' <summary>The current dimension style (DIMSTYLE).</summary>
+        Public Property Dimstyle As ObjectId
+            Get
+                Return TableEntry(DimTbl, CStr(HdrVar("DIMSTYLE")))
+            End Get
+            Set(value As ObjectId)
+                HdrVar("DIMSTYLE") = CType(ObjTbl(value.Hnd), SymbolTableRecord).Name
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Copies the model space of another database into a new block definition of this one, based at
+        ''' the other's INSBASE; a definition of that name that exists already is kept as it is.
+        ''' </summary>
+        Public Function Insert(blockName As String, dataBase As Database, preserveSourceDatabase As Boolean) As ObjectId
+            Dim BlkIdn As ObjectId = TableEntry(BlkTbl, blockName)
+            If Not BlkIdn.IsNull Then Return BlkIdn
+            Dim BlkRec As New BlockTableRecord With {.Name = blockName, .Origin = CType(dataBase.HdrVar("INSBASE"), Point3d)}
+            BlkIdn = CType(ObjTbl(BlkTbl.Hnd), BlockTable).AddRecord(BlkRec)
+            For Each SrcEnt As Entity In dataBase.ModelEntities()
+                Dim CpyEnt As Entity = CType(SrcEnt.Clone(), Entity)
+                If SrcEnt.FldObj IsNot Nothing Then CpyEnt.FldObj = New Field(SrcEnt.FldObj.FldCod, True) With {.OwnObj = CpyEnt}
+                BlkRec.AppendEntity(CpyEnt)
+            Next
+            Return BlkIdn
+        End Function
 
         ''' <summary>Computes Extmin/Extmax from the model space entities.</summary>
         Public Sub UpdateExt(findExtentsFromScratch As Boolean)
@@ -895,16 +947,31 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        ''' <summary>Fields are not evaluated by the stand-in.</summary>
+        ''' <summary>The field set on the object (SetField), Nothing when none.</summary>
+        Friend FldObj As Field
+
+        ''' <summary>True when a field was set on the object.</summary>
         Public ReadOnly Property HasFields As Boolean
             Get
-                Return False
+                Return FldObj IsNot Nothing
             End Get
         End Property
 
-        ''' <summary>The field of the object; the stand-in has no fields, so there is none to find.</summary>
+        ''' <summary>Sets a field on the object (adding it to the object's database) and evaluates it.</summary>
+        Public Function SetField(field As Field) As ObjectId
+            TouchMe()
+            FldObj = field
+            field.OwnObj = Me
+            If Dbs IsNot Nothing AndAlso field.Dbs Is Nothing Then Dbs.AddObject(field, ObjectId)
+            field.Evaluate()
+            Return field.ObjectId
+        End Function
+
+        ''' <summary>The field of the object; KeyNotFound when it has none.</summary>
         Public Function GetField() As ObjectId
-            Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound)
+            If FldObj Is Nothing OrElse Dbs Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound)
+            If FldObj.Dbs Is Nothing Then Dbs.AddObject(FldObj, ObjectId)
+            Return FldObj.ObjectId
         End Function
 
         Public ReadOnly Property ExtensionDictionary As ObjectId

@@ -18,7 +18,8 @@
 '     xNNNN=V    XData in order, x1001=APP starts an application (x1000=text x1040=1.5 x1010=1,2,3
 '                x1070=3 x1071=5 x1005=2A ...)
 ' - Entity keys: layer=NAME color=BYLAYER|BYBLOCK|1-255|r,g,b linetype=NAME ltscale=F visible=0
-'   (a layer or linetype that does not exist is created).
+'   (a layer or linetype that does not exist is created). hyperlink=NAME|DESCRIPTION|SUBLOCATION (one
+'   per hyperlink). field=CODE: the text field set on the entity (text with %<...>% codes, see Field).
 ' - Types and their own keys:
 '     HEADER      NAME=value ... drawing system variables (TEXTSIZE=2.5 INSBASE=0,0,0 LUPREC=4 ...)
 '     LINE        start=P end=P
@@ -240,7 +241,7 @@ Namespace Bricscad.StandIn
             Next
             SbdTxt.AppendLine("HEADER " & HdrWtr.Text())
             For Each ObjVal As DBObject In Dbs.AllObjects()
-                If ObjVal.ErsFlg OrElse TypeOf ObjVal Is Vertex OrElse TypeOf ObjVal Is GeoLocationData Then Continue For
+                If ObjVal.ErsFlg OrElse TypeOf ObjVal Is Vertex OrElse TypeOf ObjVal Is GeoLocationData OrElse TypeOf ObjVal Is Field Then Continue For
                 SbdTxt.AppendLine(ObjectLine(ObjVal))
             Next
             File.WriteAllText(FilNam, SbdTxt.ToString, New UTF8Encoding(False))

@@ -581,6 +581,126 @@ Namespace Bricscad.EditorInput
             End Get
         End Property
 
+        ''' <summary>
+        ''' The boundary around a point, as BOUNDARY traces it in plan from the curves of the current
+        ''' space: the curves are cut where they cross (arcs as short chords), loose ends are dropped,
+        ''' and the smallest loop holding the point is returned as a closed polyline at the point's
+        ''' elevation. An empty collection when no loop holds it. Islands are not traced.
+        ''' </summary>
+        Public Function TraceBoundary(seedPoint As Point3d, detectIslands As Boolean) As DBObjectCollection
+            Dim BndCol As New DBObjectCollection
+            ' * The pieces of every curve, in plan
+            Dim PceLst As New List(Of Point2d())
+            For Each EntVal As Entity In EdtDoc.Database.ModelEntities()
+                Dim CrvVal As Curve = TryCast(EntVal, Curve)
+                If CrvVal Is Nothing Then Continue For
+                For Each SegVal As CrvSeg In CrvVal.Segments()
+                    Dim StpCnt As Integer = 1
+                    If TypeOf SegVal Is ArcSeg Then StpCnt = Math.Max(2, CInt(Math.Ceiling(Math.Abs(CType(SegVal, ArcSeg).AngSwp) / (Math.PI / 36))))
+                    For StpIdx As Integer = 0 To StpCnt - 1
+                        Dim PntA As Point3d = SegVal.PointAt(StpIdx / StpCnt), PntB As Point3d = SegVal.PointAt((StpIdx + 1) / StpCnt)
+                        If Math.Abs(PntA.X - PntB.X) + Math.Abs(PntA.Y - PntB.Y) > 0.000000001 Then PceLst.Add({New Point2d(PntA.X, PntA.Y), New Point2d(PntB.X, PntB.Y)})
+                    Next
+                Next
+            Next
+            ' * Cut the pieces where they cross: the parameters along each piece
+            Dim CutLst As New List(Of List(Of Double))
+            For Each PceVal As Point2d() In PceLst
+                CutLst.Add(New List(Of Double) From {0.0, 1.0})
+            Next
+            For OneIdx As Integer = 0 To PceLst.Count - 1
+                For TwoIdx As Integer = OneIdx + 1 To PceLst.Count - 1
+                    Dim OneA As Point2d = PceLst(OneIdx)(0), OneB As Point2d = PceLst(OneIdx)(1)
+                    Dim TwoA As Point2d = PceLst(TwoIdx)(0), TwoB As Point2d = PceLst(TwoIdx)(1)
+                    Dim OneX As Double = OneB.X - OneA.X, OneY As Double = OneB.Y - OneA.Y, TwoX As Double = TwoB.X - TwoA.X, TwoY As Double = TwoB.Y - TwoA.Y
+                    Dim DenVal As Double = OneX * TwoY - OneY * TwoX
+                    If Math.Abs(DenVal) < 0.000000000001 Then Continue For
+                    Dim OneT As Double = ((TwoA.X - OneA.X) * TwoY - (TwoA.Y - OneA.Y) * TwoX) / DenVal
+                    Dim TwoT As Double = ((TwoA.X - OneA.X) * OneY - (TwoA.Y - OneA.Y) * OneX) / DenVal
+                    If OneT < -0.000000001 OrElse OneT > 1.000000001 OrElse TwoT < -0.000000001 OrElse TwoT > 1.000000001 Then Continue For
+                    CutLst(OneIdx).Add(Math.Max(0, Math.Min(1, OneT))) : CutLst(TwoIdx).Add(Math.Max(0, Math.Min(1, TwoT)))
+                Next
+            Next
+            ' * Nodes (points merged within 1e-6) and their neighbours
+            Dim NodLst As New List(Of Point2d), NodKey As New Dictionary(Of String, Integer), NbrLst As New List(Of HashSet(Of Integer))
+            Dim NodOf As Func(Of Point2d, Integer) =
+                Function(PntVal As Point2d) As Integer
+                    Dim KeyTxt As String = Math.Round(PntVal.X, 6).ToString("R", CultureInfo.InvariantCulture) & "," & Math.Round(PntVal.Y, 6).ToString("R", CultureInfo.InvariantCulture)
+                    Dim NodIdx As Integer
+                    If NodKey.TryGetValue(KeyTxt, NodIdx) Then Return NodIdx
+                    NodLst.Add(PntVal) : NbrLst.Add(New HashSet(Of Integer)) : NodKey(KeyTxt) = NodLst.Count - 1
+                    Return NodLst.Count - 1
+                End Function
+            For PceIdx As Integer = 0 To PceLst.Count - 1
+                Dim PntA As Point2d = PceLst(PceIdx)(0), PntB As Point2d = PceLst(PceIdx)(1)
+                Dim ParLst As List(Of Double) = CutLst(PceIdx).Distinct().OrderBy(Function(T) T).ToList()
+                For ParIdx As Integer = 0 To ParLst.Count - 2
+                    Dim BegT As Double = ParLst(ParIdx), EndT As Double = ParLst(ParIdx + 1)
+                    Dim BegIdx As Integer = NodOf(New Point2d(PntA.X + (PntB.X - PntA.X) * BegT, PntA.Y + (PntB.Y - PntA.Y) * BegT))
+                    Dim EndIdx As Integer = NodOf(New Point2d(PntA.X + (PntB.X - PntA.X) * EndT, PntA.Y + (PntB.Y - PntA.Y) * EndT))
+                    If BegIdx = EndIdx Then Continue For
+                    NbrLst(BegIdx).Add(EndIdx) : NbrLst(EndIdx).Add(BegIdx)
+                Next
+            Next
+            ' * Drop loose ends
+            Dim DrpFnd As Boolean = True
+            Do While DrpFnd
+                DrpFnd = False
+                For NodIdx As Integer = 0 To NodLst.Count - 1
+                    If NbrLst(NodIdx).Count = 1 Then
+                        NbrLst(NbrLst(NodIdx).First).Remove(NodIdx) : NbrLst(NodIdx).Clear() : DrpFnd = True
+                    End If
+                Next
+            Loop
+            ' * The first edge a ray from the point to +X meets, run so the point lies left of it
+            Dim FstBeg As Integer = -1, FstEnd As Integer = -1, FstDst As Double = Double.MaxValue
+            For NodIdx As Integer = 0 To NodLst.Count - 1
+                For Each NbrIdx As Integer In NbrLst(NodIdx)
+                    Dim PntA As Point2d = NodLst(NodIdx), PntB As Point2d = NodLst(NbrIdx)
+                    ' Upward edges only (each edge is seen from both ends), half-open in Y
+                    If Not (PntA.Y <= seedPoint.Y AndAlso PntB.Y > seedPoint.Y) Then Continue For
+                    Dim CrsX As Double = PntA.X + (seedPoint.Y - PntA.Y) / (PntB.Y - PntA.Y) * (PntB.X - PntA.X)
+                    If CrsX > seedPoint.X AndAlso CrsX - seedPoint.X < FstDst Then FstDst = CrsX - seedPoint.X : FstBeg = NodIdx : FstEnd = NbrIdx
+                Next
+            Next
+            If FstBeg < 0 Then Return BndCol
+            ' * Walk the loop keeping it on the left: at each node the edge next clockwise from the way back
+            Dim LopLst As New List(Of Integer) From {FstBeg}
+            Dim CurBeg As Integer = FstBeg, CurEnd As Integer = FstEnd
+            For StpIdx As Integer = 0 To NodLst.Count * 2
+                If CurEnd = FstBeg Then Exit For
+                LopLst.Add(CurEnd)
+                Dim BckAng As Double = Math.Atan2(NodLst(CurBeg).Y - NodLst(CurEnd).Y, NodLst(CurBeg).X - NodLst(CurEnd).X)
+                Dim NxtIdx As Integer = -1, NxtTrn As Double = Double.MaxValue
+                For Each NbrIdx As Integer In NbrLst(CurEnd)
+                    If NbrIdx = CurBeg AndAlso NbrLst(CurEnd).Count > 1 Then Continue For
+                    Dim NbrAng As Double = Math.Atan2(NodLst(NbrIdx).Y - NodLst(CurEnd).Y, NodLst(NbrIdx).X - NodLst(CurEnd).X)
+                    ' Clockwise turn from the way back, in (0, 2 pi]
+                    Dim TrnAng As Double = BckAng - NbrAng
+                    TrnAng -= 2 * Math.PI * Math.Floor(TrnAng / (2 * Math.PI))
+                    If TrnAng <= 0 Then TrnAng += 2 * Math.PI
+                    If TrnAng < NxtTrn Then NxtTrn = TrnAng : NxtIdx = NbrIdx
+                Next
+                CurBeg = CurEnd : CurEnd = NxtIdx
+            Next
+            If CurEnd <> FstBeg OrElse LopLst.Count < 3 Then Return BndCol
+            ' * A counter-clockwise loop holds the point; a clockwise one is the outside of the drawing
+            Dim AreSum As Double = 0
+            For LopIdx As Integer = 0 To LopLst.Count - 1
+                Dim PntA As Point2d = NodLst(LopLst(LopIdx)), PntB As Point2d = NodLst(LopLst((LopIdx + 1) Mod LopLst.Count))
+                AreSum += PntA.X * PntB.Y - PntB.X * PntA.Y
+            Next
+            If AreSum <= 0 Then Return BndCol
+            Dim BndPln As New Polyline
+            For Each NodIdx As Integer In LopLst
+                BndPln.AddVertexAt(BndPln.NumberOfVertices, NodLst(NodIdx), 0, 0, 0)
+            Next
+            BndPln.Closed = True
+            BndPln.Elevation = seedPoint.Z
+            BndCol.Add(BndPln)
+            Return BndCol
+        End Function
+
         ''' <summary>A view around the drawing's extents.</summary>
         Public Function GetCurrentView() As ViewTableRecord
             Dim ExtVal As New Extents3d
@@ -605,6 +725,10 @@ Namespace Bricscad.EditorInput
         End Sub
 
         Public Sub Regen()
+        End Sub
+
+        ''' <summary>No command line to redraw: the host prompts when it reads the next line.</summary>
+        Public Sub PostCommandPrompt()
         End Sub
 
         ''' <summary>Sets the current view: VIEWCTR takes its centre, VIEWSIZE its height.</summary>
@@ -903,6 +1027,11 @@ Namespace Bricscad.EditorInput
 
         Public Function SelectCrossingWindow(pt1 As Point3d, pt2 As Point3d, filter As SelectionFilter) As PromptSelectionResult
             Return MakeResult(Host.FilterIds(EdtDoc.Database, Host.WindowSelect(EdtDoc.Database, pt1, pt2, True), filter))
+        End Function
+
+        ''' <summary>Selects the entities crossed by a fence through the points.</summary>
+        Public Function SelectFence(fence As Point3dCollection, filter As SelectionFilter) As PromptSelectionResult
+            Return MakeResult(Host.FilterIds(EdtDoc.Database, Host.FenceSelect(EdtDoc.Database, fence), filter))
         End Function
 
         Private ImpIdn As New List(Of ObjectId)

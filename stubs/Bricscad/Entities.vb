@@ -2,6 +2,8 @@
 ' block references and attributes), written for the TaltaZa project from its callers and general
 ' CAD knowledge. It is not BricsCAD's code.
 
+Imports System.Globalization
+Imports System.Text.RegularExpressions
 Imports Teigha.Colors
 Imports Teigha.Geometry
 Imports Teigha.Runtime
@@ -227,7 +229,7 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         ''' <summary>The pieces of the entity, as new entities with its properties: a block reference its
-        ''' placed entities, a polyline its lines and arcs. Entities that do not explode throw
+        ''' placed entities, a polyline its lines and arcs, a region the lines of its outline. Entities that do not explode throw
         ''' eNotApplicable.</summary>
         Public Sub Explode(entitySet As DBObjectCollection)
             If TypeOf Me Is BlockReference Then
@@ -249,6 +251,14 @@ Namespace Teigha.DatabaseServices
                     End If
                     NewEnt.SetPropertiesFrom(Me)
                     entitySet.Add(NewEnt)
+                Next
+            ElseIf TypeOf Me Is Region Then
+                ' A region gives the lines of its outline.
+                Dim OutLst As List(Of Point3d) = CType(Me, Region).OutPts
+                For PntIdx As Integer = 0 To OutLst.Count - 1
+                    Dim NewLin As New Line(OutLst(PntIdx), OutLst((PntIdx + 1) Mod OutLst.Count))
+                    NewLin.SetPropertiesFrom(Me)
+                    entitySet.Add(NewLin)
                 Next
             Else
                 Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable)
@@ -304,6 +314,77 @@ Namespace Teigha.DatabaseServices
             Return New List(Of Point3d) From {ExtVal.MinPoint, ExtVal.MaxPoint}
         End Function
 
+        ''' <summary>Joins lines, arcs and open polylines that meet this polyline's ends onto it, in plan (the
+        ''' stand-in joins onto light-weight polylines only); returns the indexes of the entities joined.</summary>
+        Public Function JoinEntities(otherEntities As Entity()) As IntegerCollection
+            Dim BasPln As Polyline = TryCast(Me, Polyline)
+            If BasPln Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable)
+            TouchMe()
+            Dim JoiIdx As New IntegerCollection
+            Dim IsJoi As Boolean = True
+            Do While IsJoi
+                IsJoi = False
+                For OthIdx As Integer = 0 To otherEntities.Length - 1
+                    If JoiIdx.Contains(OthIdx) Then Continue For
+                    Dim PceLst As List(Of KeyValuePair(Of Point2d, Double)) = JoinPiece(otherEntities(OthIdx))
+                    If PceLst Is Nothing Then Continue For
+                    Dim BasBeg As Point2d = BasPln.GetPoint2dAt(0), BasEnd As Point2d = BasPln.GetPoint2dAt(BasPln.NumberOfVertices - 1)
+                    Dim PceBeg As Point2d = PceLst(0).Key, PceEnd As Point2d = PceLst(PceLst.Count - 1).Key
+                    If BasEnd.GetDistanceTo(PceEnd) < 0.000001 OrElse BasBeg.GetDistanceTo(PceBeg) < 0.000001 Then
+                        PceLst = ReversePiece(PceLst) : PceBeg = PceLst(0).Key : PceEnd = PceLst(PceLst.Count - 1).Key
+                    End If
+                    If BasEnd.GetDistanceTo(PceBeg) < 0.000001 Then
+                        BasPln.SetBulgeAt(BasPln.NumberOfVertices - 1, PceLst(0).Value)
+                        For PceIdx As Integer = 1 To PceLst.Count - 1
+                            BasPln.AddVertexAt(BasPln.NumberOfVertices, PceLst(PceIdx).Key, PceLst(PceIdx).Value, 0, 0)
+                        Next
+                    ElseIf BasBeg.GetDistanceTo(PceEnd) < 0.000001 Then
+                        For PceIdx As Integer = PceLst.Count - 2 To 0 Step -1
+                            BasPln.AddVertexAt(0, PceLst(PceIdx).Key, PceLst(PceIdx).Value, 0, 0)
+                        Next
+                    Else
+                        Continue For
+                    End If
+                    JoiIdx.Add(OthIdx)
+                    IsJoi = True
+                Next
+            Loop
+            Return JoiIdx
+        End Function
+
+        ''' <summary>Vertices and bulges of a line, arc or open polyline in plan, Nothing for other entities.</summary>
+        Private Shared Function JoinPiece(OthEnt As Entity) As List(Of KeyValuePair(Of Point2d, Double))
+            Dim PceLst As New List(Of KeyValuePair(Of Point2d, Double))
+            If TypeOf OthEnt Is Line Then
+                Dim OthLin As Line = CType(OthEnt, Line)
+                PceLst.Add(New KeyValuePair(Of Point2d, Double)(New Point2d(OthLin.StartPoint.X, OthLin.StartPoint.Y), 0))
+                PceLst.Add(New KeyValuePair(Of Point2d, Double)(New Point2d(OthLin.EndPoint.X, OthLin.EndPoint.Y), 0))
+            ElseIf TypeOf OthEnt Is Arc Then
+                Dim OthArc As Arc = CType(OthEnt, Arc)
+                Dim IncAng As Double = OthArc.EndAngle - OthArc.StartAngle
+                If IncAng <= 0 Then IncAng += 2 * Math.PI
+                PceLst.Add(New KeyValuePair(Of Point2d, Double)(New Point2d(OthArc.StartPoint.X, OthArc.StartPoint.Y), Math.Tan(IncAng / 4) * Math.Sign(OthArc.Normal.Z)))
+                PceLst.Add(New KeyValuePair(Of Point2d, Double)(New Point2d(OthArc.EndPoint.X, OthArc.EndPoint.Y), 0))
+            ElseIf TypeOf OthEnt Is Polyline AndAlso Not CType(OthEnt, Polyline).Closed Then
+                Dim OthPln As Polyline = CType(OthEnt, Polyline)
+                For VtxIdx As Integer = 0 To OthPln.NumberOfVertices - 1
+                    PceLst.Add(New KeyValuePair(Of Point2d, Double)(OthPln.GetPoint2dAt(VtxIdx), If(VtxIdx < OthPln.NumberOfVertices - 1, OthPln.GetBulgeAt(VtxIdx), 0)))
+                Next
+            Else
+                Return Nothing
+            End If
+            Return PceLst
+        End Function
+
+        ''' <summary>The same piece run the other way: vertices reversed, each arc bulging the other way.</summary>
+        Private Shared Function ReversePiece(PceLst As List(Of KeyValuePair(Of Point2d, Double))) As List(Of KeyValuePair(Of Point2d, Double))
+            Dim RevLst As New List(Of KeyValuePair(Of Point2d, Double))
+            For VtxIdx As Integer = PceLst.Count - 1 To 0 Step -1
+                RevLst.Add(New KeyValuePair(Of Point2d, Double)(PceLst(VtxIdx).Key, If(VtxIdx > 0, -PceLst(VtxIdx - 1).Value, 0)))
+            Next
+            Return RevLst
+        End Function
+
         ''' <summary>Angle of a direction (given by its angle in the XY plane) after a transformation.</summary>
         Friend Shared Function AngleAfter(Mat As Matrix3d, AngVal As Double) As Double
             Dim DirVec As Vector3d = Mat.Apply(New Vector3d(Math.Cos(AngVal), Math.Sin(AngVal), 0))
@@ -321,6 +402,7 @@ Namespace Teigha.DatabaseServices
             For Each HplVal As HyperLink In HplLst
                 Wtr.Add("hyperlink", HplVal.Name & "|" & HplVal.Description & "|" & HplVal.SubLocation)
             Next
+            If FldObj IsNot Nothing Then Wtr.Add("field", FldObj.FldCod)
         End Sub
 
         Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
@@ -330,6 +412,8 @@ Namespace Teigha.DatabaseServices
                 Case "linetype" : LtpNam = Val
                 Case "ltscale" : LtpScl = PropWriter.ToDouble(Val)
                 Case "visible" : VisFlg = (Val <> "0")
+                Case "field"
+                    FldObj = New Field(Val, True) With {.OwnObj = Me}
                 Case "hyperlink"
                     Dim HplPrt As String() = Val.Split("|"c)
                     HplLst.Add(New HyperLink With {.Name = HplPrt(0), .Description = If(HplPrt.Length > 1, HplPrt(1), ""), .SubLocation = If(HplPrt.Length > 2, HplPrt(2), "")})
@@ -627,6 +711,25 @@ Namespace Teigha.DatabaseServices
         Public Property BackgroundScaleFactor As Double = 1.5
         Public Property UseBackgroundColor As Boolean
 
+        ''' <summary>Direction of the text's baseline (from its rotation).</summary>
+        Public Property Direction As Vector3d
+            Get
+                Return New Vector3d(Math.Cos(TxtRot), Math.Sin(TxtRot), 0)
+            End Get
+            Set(value As Vector3d)
+                TouchMe()
+                TxtRot = Math.Atan2(value.Y, value.X)
+                If TxtRot < 0 Then TxtRot += 2 * Math.PI
+            End Set
+        End Property
+
+        ''' <summary>Height of the text's lines (0.67 of the height between lines).</summary>
+        Public ReadOnly Property ActualHeight As Double
+            Get
+                Return TxtHgt * (1 + 0.67 * (Text.Split(ChrW(10)).Length - 1))
+            End Get
+        End Property
+
         ''' <summary>Width of the longest line of text (an estimate: 0.6 of the height per character).</summary>
         Public ReadOnly Property ActualWidth As Double
             Get
@@ -634,10 +737,13 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        ''' <summary>The contents without format codes (\P becomes a line break).</summary>
+        ''' <summary>The contents without format codes (\P becomes a line break, {} groups and \X...; codes go).</summary>
         Public ReadOnly Property Text As String
             Get
-                Return TxtStr.Replace("\P", vbLf)
+                Dim TxtVal As String = TxtStr.Replace("\\", ChrW(1)).Replace("\{", ChrW(2)).Replace("\}", ChrW(3))
+                TxtVal = TxtVal.Replace("\P", vbLf).Replace("\~", " ")
+                TxtVal = System.Text.RegularExpressions.Regex.Replace(TxtVal, "\\[ACFHQTWfp][^;]*;|\\[LlOoKk]|[{}]", "")
+                Return TxtVal.Replace(ChrW(1), "\").Replace(ChrW(2), "{").Replace(ChrW(3), "}")
             End Get
         End Property
 
@@ -837,6 +943,15 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>The multiline text of a multiline attribute; the stand-in's attributes are single-line unless one is set.</summary>
+        Public Property MTextAttribute As MText
+
+        Public ReadOnly Property IsMTextAttribute As Boolean
+            Get
+                Return MTextAttribute IsNot Nothing
+            End Get
+        End Property
+
         ''' <summary>Takes tag, text, style, modes and geometry of a definition, placed by the block transform.</summary>
         Public Sub SetAttributeFromBlock(attDef As AttributeDefinition, blockTransform As Matrix3d)
             TouchMe()
@@ -845,6 +960,7 @@ Namespace Teigha.DatabaseServices
             TxtStr = attDef.TxtStr : StyNam = attDef.StyNam
             HorMod = attDef.HorMod : VerMod = attDef.VerMod : WidFac = attDef.WidFac
             PosPnt = attDef.PosPnt : AlnPnt = attDef.AlnPnt : TxtHgt = attDef.TxtHgt : TxtRot = attDef.TxtRot
+            If attDef.FldObj IsNot Nothing Then FldObj = New Field(attDef.FldObj.FldCod, True) With {.OwnObj = Me}
             ApplyTransform(blockTransform)
         End Sub
 
@@ -1002,6 +1118,16 @@ Namespace Teigha.DatabaseServices
             Next
         End Sub
 
+        ''' <summary>Explodes the reference into the block that holds it (the reference stays).</summary>
+        Public Sub ExplodeToOwnerSpace()
+            Dim EntSet As New DBObjectCollection
+            Explode(EntSet)
+            Dim OwnRec As BlockTableRecord = CType(OwnIdn.GetObject(OpenMode.ForWrite), BlockTableRecord)
+            For Each CpyEnt As Entity In EntSet
+                OwnRec.AppendEntity(CpyEnt)
+            Next
+        End Sub
+
         ''' <summary>Name of the block.</summary>
         Public ReadOnly Property Name As String
             Get
@@ -1126,13 +1252,106 @@ Namespace Teigha.DatabaseServices
         Inherits List(Of DynamicBlockReferenceProperty)
     End Class
 
-    ''' <summary>A text field (the stand-in holds none).</summary>
+    ''' <summary>
+    ''' A text field: text with %&lt;...&gt;% codes. Evaluate puts the value into the text of the object the field is
+    ''' set on. Codes evaluated: %&lt;\AcObjProp Object(%&lt;\_ObjId H&gt;%).Prop \f "fmt"&gt;% (a numeric property of the object
+    ''' with handle H, format %prN decimals, %ct8[F] times F, %ps[pre,suf]); others show as ####.
+    ''' </summary>
     Public Class Field
         Inherits DBObject
 
-        ''' <summary>Nothing to evaluate in the stand-in.</summary>
-        Public Sub Evaluate()
+        Friend FldCod As String = ""
+        Friend OwnObj As DBObject
+        Friend ParFld As Field, ParIdx As Integer
+
+        Public Sub New()
         End Sub
+
+        Public Sub New(value As String, textField As Boolean)
+            FldCod = value
+        End Sub
+
+        Public Function GetFieldCode() As String
+            Return FldCod
+        End Function
+
+        ''' <summary>Sets the code; a child's code replaces its piece of the parent's code.</summary>
+        Public Sub SetFieldCode(fieldCode As String)
+            FldCod = fieldCode
+            If ParFld IsNot Nothing Then
+                Dim PceLst As List(Of Tuple(Of Integer, Integer)) = Pieces(ParFld.FldCod)
+                If ParIdx < PceLst.Count Then ParFld.FldCod = ParFld.FldCod.Substring(0, PceLst(ParIdx).Item1) & fieldCode & ParFld.FldCod.Substring(PceLst(ParIdx).Item1 + PceLst(ParIdx).Item2)
+            End If
+        End Sub
+
+        ''' <summary>The %&lt;...&gt;% pieces of the code, each as a field of its own.</summary>
+        Public Function GetChildren() As Field()
+            Dim PceLst As List(Of Tuple(Of Integer, Integer)) = Pieces(FldCod)
+            Return PceLst.Select(Function(P, I) New Field(FldCod.Substring(P.Item1, P.Item2), False) With {.ParFld = Me, .ParIdx = I}).ToArray
+        End Function
+
+        ''' <summary>Computes the text and puts it into the object the field is set on (a child evaluates its parent).</summary>
+        Public Sub Evaluate()
+            If ParFld IsNot Nothing Then ParFld.Evaluate() : Exit Sub
+            If OwnObj Is Nothing Then Exit Sub
+            Dim TxtVal As String = FldCod
+            Dim PceLst As List(Of Tuple(Of Integer, Integer)) = Pieces(FldCod)
+            For PceIdx As Integer = PceLst.Count - 1 To 0 Step -1
+                TxtVal = TxtVal.Substring(0, PceLst(PceIdx).Item1) & PieceValue(FldCod.Substring(PceLst(PceIdx).Item1, PceLst(PceIdx).Item2)) & TxtVal.Substring(PceLst(PceIdx).Item1 + PceLst(PceIdx).Item2)
+            Next
+            If TypeOf OwnObj Is MText Then CType(OwnObj, MText).TxtStr = TxtVal
+            If TypeOf OwnObj Is DBText Then CType(OwnObj, DBText).TxtStr = TxtVal
+        End Sub
+
+        ''' <summary>Start and length of the outermost %&lt;...&gt;% pieces.</summary>
+        Private Shared Function Pieces(CodTxt As String) As List(Of Tuple(Of Integer, Integer))
+            Dim PceLst As New List(Of Tuple(Of Integer, Integer))
+            Dim ChrIdx As Integer = 0, BegIdx As Integer = -1, DepVal As Integer = 0
+            Do While ChrIdx < CodTxt.Length - 1
+                If CodTxt.Substring(ChrIdx, 2) = "%<" Then
+                    If DepVal = 0 Then BegIdx = ChrIdx
+                    DepVal += 1 : ChrIdx += 2
+                ElseIf CodTxt.Substring(ChrIdx, 2) = ">%" AndAlso DepVal > 0 Then
+                    DepVal -= 1 : ChrIdx += 2
+                    If DepVal = 0 Then PceLst.Add(Tuple.Create(BegIdx, ChrIdx - BegIdx))
+                Else
+                    ChrIdx += 1
+                End If
+            Loop
+            Return PceLst
+        End Function
+
+        Private Function PieceValue(PceTxt As String) As String
+            Dim PceMat As Match = Regex.Match(PceTxt, "^%<\\AcObjProp Object\(%<\\_ObjId ([0-9A-Fa-f]+)>%\)\.(\w+)(?: \\f ""([^""]*)"")?>%$")
+            Dim PrpObj As DBObject = Nothing
+            If Not PceMat.Success OrElse OwnObj.Dbs Is Nothing OrElse Not OwnObj.Dbs.ObjTbl.TryGetValue(Convert.ToInt64(PceMat.Groups(1).Value, 16), PrpObj) Then Return "####"
+            Dim PrpInf As Reflection.PropertyInfo = PrpObj.GetType.GetProperty(PceMat.Groups(2).Value)
+            If PrpInf Is Nothing Then Return "####"
+            Dim FmtTxt As String = PceMat.Groups(3).Value
+            Dim PrpVal As Object = PrpInf.GetValue(PrpObj)
+            If TypeOf PrpVal Is Point3d Then
+                ' * %ptN picks the coordinates by bits: 1 X, 2 Y, 4 Z (all when not given)
+                Dim PntMat As Match = Regex.Match(FmtTxt, "%pt(\d)")
+                Dim BitVal As Integer = If(PntMat.Success, CInt(PntMat.Groups(1).Value), 7)
+                Dim CrdArr As Double() = CType(PrpVal, Point3d).ToArray
+                Dim CrdLst As New List(Of String)
+                For CrdIdx As Integer = 0 To 2
+                    If (BitVal And (1 << CrdIdx)) <> 0 Then CrdLst.Add(FormatNumber(CrdArr(CrdIdx), FmtTxt))
+                Next
+                Return String.Join(", ", CrdLst)
+            End If
+            Return FormatNumber(Convert.ToDouble(PrpVal), FmtTxt)
+        End Function
+
+        Private Shared Function FormatNumber(NumVal As Double, FmtTxt As String) As String
+            Dim FacMat As Match = Regex.Match(FmtTxt, "%ct8\[([^\]]+)\]")
+            If FacMat.Success Then NumVal *= Double.Parse(FacMat.Groups(1).Value, CultureInfo.InvariantCulture)
+            Dim PrcMat As Match = Regex.Match(FmtTxt, "%pr(\d)")
+            Dim ValTxt As String = NumVal.ToString("F" & If(PrcMat.Success, PrcMat.Groups(1).Value, "4"), CultureInfo.InvariantCulture)
+            Dim AffMat As Match = Regex.Match(FmtTxt, "%ps\[([^,\]]*),([^\]]*)\]")
+            If AffMat.Success Then ValTxt = AffMat.Groups(1).Value & ValTxt & AffMat.Groups(2).Value
+            Return ValTxt
+        End Function
     End Class
 
     ''' <summary>A hyperlink of an entity: the linked file or address, its description and a place inside it.</summary>

@@ -918,6 +918,32 @@ Namespace Bricscad.StandIn
             Return ResLst
         End Function
 
+        ''' <summary>The model space entities that the fence (an open line through the points) crosses, in plan.</summary>
+        Friend Function FenceSelect(Dbs As Database, FncPnt As Point3dCollection) As List(Of ObjectId)
+            Dim ResLst As New List(Of ObjectId)
+            For Each EntVal As Entity In Dbs.ModelEntities()
+                Dim SmpLst As List(Of Point3d) = EntVal.SamplePoints()
+                Dim IsHit As Boolean = False
+                For FncIdx As Integer = 0 To FncPnt.Count - 2
+                    For SmpIdx As Integer = 0 To SmpLst.Count - 2
+                        If SegmentsCross(FncPnt(FncIdx), FncPnt(FncIdx + 1), SmpLst(SmpIdx), SmpLst(SmpIdx + 1)) Then IsHit = True : Exit For
+                    Next
+                    If IsHit Then Exit For
+                Next
+                If IsHit Then ResLst.Add(EntVal.ObjectId)
+            Next
+            Return ResLst
+        End Function
+
+        ''' <summary>True when two pieces cross or touch in plan.</summary>
+        Friend Function SegmentsCross(OneBeg As Point3d, OneEnd As Point3d, TwoBeg As Point3d, TwoEnd As Point3d) As Boolean
+            Dim DenVal As Double = (OneEnd.X - OneBeg.X) * (TwoEnd.Y - TwoBeg.Y) - (OneEnd.Y - OneBeg.Y) * (TwoEnd.X - TwoBeg.X)
+            If Math.Abs(DenVal) < 0.000000001 Then Return False
+            Dim OneFac As Double = ((TwoBeg.X - OneBeg.X) * (TwoEnd.Y - TwoBeg.Y) - (TwoBeg.Y - OneBeg.Y) * (TwoEnd.X - TwoBeg.X)) / DenVal
+            Dim TwoFac As Double = ((TwoBeg.X - OneBeg.X) * (OneEnd.Y - OneBeg.Y) - (TwoBeg.Y - OneBeg.Y) * (OneEnd.X - OneBeg.X)) / DenVal
+            Return OneFac >= 0 AndAlso OneFac <= 1 AndAlso TwoFac >= 0 AndAlso TwoFac <= 1
+        End Function
+
         Private Function CrossesBox(PntLst As List(Of Point3d), MinX As Double, MinY As Double, MaxX As Double, MaxY As Double) As Boolean
             For Idx As Integer = 0 To PntLst.Count - 1
                 Dim PntA As Point3d = PntLst(Idx)

@@ -10,6 +10,31 @@ Imports Teigha.Runtime
 
 Namespace Teigha.DatabaseServices
 
+    ''' <summary>A PDF underlay placed in the drawing (a plain holder: its insertion point only).</summary>
+    Public Class PdfReference
+        Inherits Entity
+
+        Friend PosPnt As Point3d
+
+        Public Property Position As Point3d
+            Get
+                Return PosPnt
+            End Get
+            Set(value As Point3d)
+                TouchMe()
+                PosPnt = value
+            End Set
+        End Property
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Return New Extents3d(PosPnt, PosPnt)
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            PosPnt = Mat.Apply(PosPnt)
+        End Sub
+    End Class
+
     ''' <summary>A raster image placed in the drawing.</summary>
     Public Class RasterImage
         Inherits Entity

@@ -202,9 +202,25 @@ Namespace Teigha.Runtime
         End Function
     End Class
 
-    ''' <summary>Base of the overrules; the stand-in only keeps the objects.</summary>
+    ''' <summary>Base of the overrules; the stand-in only keeps the objects and which classes they are registered for.</summary>
     Public MustInherit Class Overrule
         Inherits RXObject
+
+        Friend Shared ReadOnly OvrReg As New List(Of KeyValuePair(Of RXClass, Overrule))
+
+        ''' <summary>Whether overrules act at all (off until switched on).</summary>
+        Public Shared Property Overruling As Boolean
+
+        ''' <summary>Registers an overrule for a class (addAtLast: after those registered before).</summary>
+        Public Shared Sub AddOverrule(targetClass As RXClass, overrule As Overrule, addAtLast As Boolean)
+            Dim NewKvp As New KeyValuePair(Of RXClass, Overrule)(targetClass, overrule)
+            If addAtLast Then OvrReg.Add(NewKvp) Else OvrReg.Insert(0, NewKvp)
+        End Sub
+
+        ''' <summary>Removes an overrule from a class.</summary>
+        Public Shared Sub RemoveOverrule(targetClass As RXClass, overrule As Overrule)
+            OvrReg.RemoveAll(Function(K) K.Key Is targetClass AndAlso K.Value Is overrule)
+        End Sub
     End Class
 
 End Namespace

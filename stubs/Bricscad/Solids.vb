@@ -204,6 +204,12 @@ Namespace Teigha.DatabaseServices
             Return VtxLst(index)
         End Function
 
+        Public Sub MoveVertexAt(index As Integer, newPosition As Point3d)
+            If index < 0 OrElse index >= VtxLst.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
+            TouchMe()
+            VtxLst(index) = newPosition
+        End Sub
+
         ''' <summary>The vertices, widened in plan by Scale on every side (unit element offsets).</summary>
         Friend Overrides Function ComputeExtents() As Extents3d
             Dim ExtVal As New Extents3d
@@ -296,6 +302,169 @@ Namespace Teigha.DatabaseServices
         Public Property EndRoundCap As Boolean
         Public Property Filled As Boolean
         Public ReadOnly Property Elements As New MlineStyleElementCollection
+    End Class
+
+    ''' <summary>A 2D solid: a filled face of three or four corners (the fourth equals the third for a triangle).</summary>
+    Public Class Solid
+        Inherits Entity
+
+        Friend CrnLst As New List(Of Point3d) From {Point3d.Origin, Point3d.Origin, Point3d.Origin, Point3d.Origin}
+
+        Public Function GetPointAt(index As Short) As Point3d
+            Return CrnLst(index)
+        End Function
+
+        Public Sub SetPointAt(index As Short, point As Point3d)
+            TouchMe()
+            CrnLst(index) = point
+        End Sub
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each PntVal As Point3d In CrnLst
+                ExtVal.AddPoint(PntVal)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            CrnLst = CrnLst.Select(Function(P) Mat.Apply(P)).ToList()
+        End Sub
+    End Class
+
+    ''' <summary>Kind of a polygon mesh surface.</summary>
+    Public Enum PolyMeshType
+        SimpleMesh = 0
+        QuadSurfaceMesh = 5
+        CubicSurfaceMesh = 6
+        BezierSurfaceMesh = 8
+    End Enum
+
+    ''' <summary>Base of the meshes made of vertex sub-objects (For Each gives the vertex ids).</summary>
+    Public MustInherit Class VertexMesh
+        Inherits Entity
+        Implements IEnumerable(Of ObjectId)
+
+        Friend VtxIds As New List(Of ObjectId)
+        Friend PndVtx As New List(Of Vertex)
+
+        Friend Function Vertices() As List(Of Vertex)
+            If Dbs Is Nothing Then Return PndVtx
+            Return VtxIds.Where(Function(V) V.IsValid AndAlso Not V.IsErased).Select(Function(V) CType(Dbs.ObjTbl(V.Hnd), Vertex)).ToList()
+        End Function
+
+        Protected Function AddVertex(VtxVal As Vertex) As ObjectId
+            If Dbs Is Nothing Then
+                PndVtx.Add(VtxVal)
+                Return ObjectId.Null
+            End If
+            TouchMe()
+            Dim VtxIdn As ObjectId = Dbs.AddObject(VtxVal, ObjectId)
+            VtxIds.Add(VtxIdn)
+            Return VtxIdn
+        End Function
+
+        Friend Overrides Sub OnAdded()
+            MyBase.OnAdded()
+            For Each VtxVal As Vertex In PndVtx
+                VtxVal.LayNam = LayNam
+                VtxIds.Add(Dbs.AddObject(VtxVal, ObjectId))
+            Next
+            PndVtx = New List(Of Vertex)
+        End Sub
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each VtxVal As Vertex In Vertices()
+                ExtVal.AddPoint(VtxVal.PosPnt)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            For Each VtxVal As Vertex In Vertices()
+                VtxVal.TouchMe()
+                VtxVal.ApplyTransform(Mat)
+            Next
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
+            Return VtxIds.Where(Function(V) V.IsValid AndAlso Not V.IsErased).ToList().GetEnumerator()
+        End Function
+
+        Private Function GetEnumeratorOld() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>A vertex of a polyface mesh.</summary>
+    Public Class PolyFaceMeshVertex
+        Inherits Vertex
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(position As Point3d)
+            PosPnt = position
+        End Sub
+    End Class
+
+    ''' <summary>A polyface mesh; holds its vertices (the face records are not kept).</summary>
+    Public Class PolyFaceMesh
+        Inherits VertexMesh
+
+        Public Function AppendVertex(vertexToAppend As PolyFaceMeshVertex) As ObjectId
+            Return AddVertex(vertexToAppend)
+        End Function
+    End Class
+
+    ''' <summary>A vertex of a polygon mesh.</summary>
+    Public Class PolygonMeshVertex
+        Inherits Vertex
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(position As Point3d)
+            PosPnt = position
+        End Sub
+    End Class
+
+    ''' <summary>A polygon mesh of M by N vertices.</summary>
+    Public Class PolygonMesh
+        Inherits VertexMesh
+
+        Public Property PolyMeshType As PolyMeshType = PolyMeshType.SimpleMesh
+
+        Public Function AppendVertex(vertexToAppend As PolygonMeshVertex) As ObjectId
+            Return AddVertex(vertexToAppend)
+        End Function
+    End Class
+
+    ''' <summary>A subdivision mesh; holds its vertex points (faces are not kept).</summary>
+    Public Class SubDMesh
+        Inherits Entity
+
+        Friend VtxLst As New List(Of Point3d)
+
+        ''' <summary>A copy of the vertex points: changing it leaves the mesh as it is.</summary>
+        Public ReadOnly Property Vertices As Point3dCollection
+            Get
+                Return New Point3dCollection(VtxLst.ToArray())
+            End Get
+        End Property
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each PntVal As Point3d In VtxLst
+                ExtVal.AddPoint(PntVal)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            VtxLst = VtxLst.Select(Function(P) Mat.Apply(P)).ToList()
+        End Sub
     End Class
 
 End Namespace

@@ -369,6 +369,20 @@ Namespace Teigha.DatabaseServices
     ''' <summary>A dimension style (name only).</summary>
     Public Class DimStyleTableRecord
         Inherits SymbolTableRecord
+
+        ''' <summary>Dimension variables: plain holders (the stand-in draws no dimensions).</summary>
+        Public Property Dimasz As Double = 0.18
+        Public Property Dimcen As Double = 0.09
+        Public Property Dimdec As Integer = 4
+        Public Property Dimscale As Double = 1.0
+        Public Property Dimsd1 As Boolean
+        Public Property Dimsd2 As Boolean
+        Public Property Dimse1 As Boolean
+        Public Property Dimse2 As Boolean
+        Public Property Dimtad As Integer
+        Public Property Dimtih As Boolean = True
+        Public Property Dimtmove As Integer
+        Public Property Dimtoh As Boolean = True
     End Class
 
     ''' <summary>A named view (a plain holder).</summary>
@@ -380,6 +394,13 @@ Namespace Teigha.DatabaseServices
         Public Property Width As Double = 100
         Public Property Target As Point3d
         Public Property ViewDirection As Vector3d = Vector3d.ZAxis
+        ''' <summary>Rotation of the view about its direction, radians.</summary>
+        Public Property ViewTwist As Double
+
+
+        ''' <summary>Gives the view the world coordinate system as its UCS; the stand-in's views keep no UCS of their own.</summary>
+        Public Sub SetUcsToWorld()
+        End Sub
     End Class
 
     ''' <summary>An entry of a dictionary.</summary>
@@ -705,6 +726,13 @@ Namespace Teigha.DatabaseServices
             TouchMe()
             Dim NewLst As List(Of ObjectId) = GetFullDrawOrder(0).Cast(Of ObjectId).Where(Function(I) Not objectIds.Contains(I)).ToList()
             NewLst.AddRange(objectIds.Cast(Of ObjectId))
+            SrtLst = NewLst
+        End Sub
+
+        Public Sub MoveToBottom(objectIds As ObjectIdCollection)
+            TouchMe()
+            Dim NewLst As New List(Of ObjectId)(objectIds.Cast(Of ObjectId))
+            NewLst.AddRange(GetFullDrawOrder(0).Cast(Of ObjectId).Where(Function(I) Not objectIds.Contains(I)))
             SrtLst = NewLst
         End Sub
     End Class

@@ -76,7 +76,7 @@ Public Class EntityDataTests
     End Function
 
     Private Shared Function Oid(HndStr As String) As ObjectId
-        Return ActDbs.GetObjectId(False, New Handle(Convert.ToInt64(HndStr, 16)), 0)
+        Return ActDbs.GetObjectId(False, New Handle(System.Convert.ToInt64(HndStr, 16)), 0)
     End Function
 
     ''' <summary>The data fields of an object, read the way the commands read them.</summary>

@@ -21,6 +21,11 @@ Public Class ImgMapCommands
         ImgCmdUtils.WorldCommand()
     End Sub
 
+    <CommandMethod("TzImgTmsTil")>
+    Public Shared Sub ImgTmsTil()
+        Application.ShowModalDialog(New ImgTmsTiles())
+    End Sub
+
 End Class
 
 ''' <summary>
@@ -113,6 +118,15 @@ Public Class ProjectionTests
                 Assert.InRange(CurPnt.Z - StubServer.Elevation(CurPnt.X, CurPnt.Y), -0.01, 0.01)
             Next
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TileDialogOpensWithItsIcons()
+        Dim LodOut As String = ""
+        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
+        ' * The designer fills the icon list from the form's resources and names each icon
+        Dim DlgOut As String = Run("TzImgTmsTil" & vbLf)
+        Assert.False(DlgOut.Contains("Error"), DlgOut)
     End Sub
 
     ''' <summary>Loads the commands and opens a drawing holding an 8x4 pixel image (handle A3) at 100,200, 16 by 8 units.</summary>

@@ -34,7 +34,7 @@ Public Module SpineRun
     Public Function Obj(Of T As DBObject)(HndStr As String) As T
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
-            Return CType(CurDbs.GetObjectId(False, New Handle(Convert.ToInt64(HndStr, 16)), 0).GetObject(OpenMode.ForRead), T)
+            Return CType(CurDbs.GetObjectId(False, New Handle(System.Convert.ToInt64(HndStr, 16)), 0).GetObject(OpenMode.ForRead), T)
         End Using
     End Function
 
