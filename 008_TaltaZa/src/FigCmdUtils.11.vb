@@ -152,6 +152,8 @@ Partial Friend Module FigCmdUtils
                                 intSkp = intSkp + 1
                             End If
                         End While
+                        ' The walk stops on the last point, so an open figure gets it here.
+                        If Not SupExtEntity.IsClosed(entFig) Then colVrt.Add(New Vertex3d(colPnt(colPnt.Count - 1)))
                         If blnEdit Then
                             GenFigures.SetData(entFig, colVrt)
                             ' Colour 1 marks the figures whose arcs were restored.

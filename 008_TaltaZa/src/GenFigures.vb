@@ -268,4 +268,75 @@ Public Module GenFigures
         SupExtEntity.SetExtended(FigEnt, XdaDic, "DSMW_XDATA")
     End Sub
 
+    ''' <summary>
+    ''' Return the ends of the figure's shortest (MinMax -1) or longest (MinMax 1) side, measured
+    ''' straight in plan; a closed figure's closing side counts.
+    ''' </summary>
+    Public Function FigSegMinMax(FigOid As ObjectId, MinMax As Integer) As SupExtPoint3d.Point3dPair
+        Dim PntLst As List(Of Point3d) = Vertex3dList.Points(GetData(FigOid.GetObject(OpenMode.ForRead)))
+        Dim SegCnt As Integer = If(SupExtEntity.IsClosed(FigOid.GetObject(OpenMode.ForRead)), PntLst.Count, PntLst.Count - 1)
+        Dim ResPir As New SupExtPoint3d.Point3dPair
+        Dim ResDst As Double = Double.NaN
+        For SegIdx As Integer = 0 To SegCnt - 1
+            Dim CurPir As New SupExtPoint3d.Point3dPair(PntLst(SegIdx), PntLst((SegIdx + 1) Mod PntLst.Count))
+            ' * Keep the side when it beats the best one so far in the asked direction
+            If Double.IsNaN(ResDst) OrElse Math.Sign(CurPir.Distance2D - ResDst) = Math.Sign(MinMax) Then
+                ResPir = CurPir : ResDst = CurPir.Distance2D
+            End If
+        Next
+        Return ResPir
+    End Function
+
+    ''' <summary>
+    ''' Return the two vertices of the figure nearest (MinMax -1) or farthest (MinMax 1) apart in
+    ''' plan across the figure: vertices not joined by a side. Without such a pair both points are
+    ''' the first vertex.
+    ''' </summary>
+    Public Function FigGapMinMax(FigOid As ObjectId, MinMax As Integer) As SupExtPoint3d.Point3dPair
+        Dim PntLst As List(Of Point3d) = Vertex3dList.Points(GetData(FigOid.GetObject(OpenMode.ForRead)))
+        Dim FigCls As Boolean = SupExtEntity.IsClosed(FigOid.GetObject(OpenMode.ForRead))
+        If PntLst.Count = 0 Then Return New SupExtPoint3d.Point3dPair
+        Dim ResPir As New SupExtPoint3d.Point3dPair(PntLst(0), PntLst(0))
+        Dim ResDst As Double = Double.NaN
+        For OneIdx As Integer = 0 To PntLst.Count - 1
+            For TwoIdx As Integer = OneIdx + 2 To PntLst.Count - 1
+                ' * First and last vertex of a closed figure are joined by its closing side
+                If FigCls AndAlso OneIdx = 0 AndAlso TwoIdx = PntLst.Count - 1 Then Continue For
+                Dim CurPir As New SupExtPoint3d.Point3dPair(PntLst(OneIdx), PntLst(TwoIdx))
+                If Double.IsNaN(ResDst) OrElse Math.Sign(CurPir.Distance2D - ResDst) = Math.Sign(MinMax) Then
+                    ResPir = CurPir : ResDst = CurPir.Distance2D
+                End If
+            Next
+        Next
+        Return ResPir
+    End Function
+
+    ''' <summary>
+    ''' Make the figure run straight between its vertices nearest (in plan) to two points: the
+    ''' vertices between them are dropped and the side joining them loses its arc.
+    ''' </summary>
+    Public Sub FigStraighten(FigOid As ObjectId, BegPnt As Point3d, EndPnt As Point3d)
+        Dim FigEnt As Entity = FigOid.GetObject(OpenMode.ForWrite)
+        Dim VtxLst As List(Of Vertex3d) = GetData(FigEnt)
+        If VtxLst.Count < 3 Then Exit Sub
+        Dim BegIdx As Integer = NearestVertex(VtxLst, BegPnt)
+        Dim EndIdx As Integer = NearestVertex(VtxLst, EndPnt)
+        ' * The vertices are walked in list order, whichever point was picked first
+        Dim LowIdx As Integer = Math.Min(BegIdx, EndIdx)
+        Dim HigIdx As Integer = Math.Max(BegIdx, EndIdx)
+        If HigIdx - LowIdx < 1 Then Exit Sub
+        VtxLst(LowIdx).Bulge = 0
+        VtxLst.RemoveRange(LowIdx + 1, HigIdx - LowIdx - 1)
+        SetData(FigEnt, VtxLst)
+    End Sub
+
+    ''' <summary>Return the index of the vertex nearest in plan to a point</summary>
+    Private Function NearestVertex(VtxLst As List(Of Vertex3d), RefPnt As Point3d) As Integer
+        Dim NeaIdx As Integer = 0
+        For VtxIdx As Integer = 1 To VtxLst.Count - 1
+            If ExtMath.Distance(VtxLst(VtxIdx).Point, RefPnt, False) < ExtMath.Distance(VtxLst(NeaIdx).Point, RefPnt, False) Then NeaIdx = VtxIdx
+        Next
+        Return NeaIdx
+    End Function
+
 End Module

@@ -305,4 +305,9 @@ Public Module Points
         Return String.Join(",", RngLst)
     End Function
 
+    ''' <summary>Return numbers as ranges, e.g. "1-3,7" for 1, 2, 3, 7 (see the text version)</summary>
+    Public Function RangeString(NumLst As List(Of Integer)) As String
+        Return RangeString(NumLst.Select(Function(CurNum) CurNum.ToString).ToList)
+    End Function
+
 End Module

@@ -298,6 +298,10 @@ Public Module SupExtPoint3d
             Me.Item1 = ValOne
             Me.Item2 = ValTwo
         End Sub
+        ''' <summary>Return the plan distance between the two points</summary>
+        Public Function Distance2D() As Double
+            Return ExtMath.Distance(Item1, Item2, False)
+        End Function
     End Structure
 
     ''' <summary>Return the point of a list nearest to a point in plan; RnkIdx 1 gives the second nearest and so on</summary>
@@ -453,6 +457,44 @@ Public Module SupExtPoint3d
             SgnAre += CurPnt.X * NxtPnt.Y - NxtPnt.X * CurPnt.Y
         Next
         Return Math.Abs(SgnAre) / 2
+    End Function
+
+    ''' <summary>Return the length of the path through the points, in plan or in 3D</summary>
+    Public Function Length(PntLst As List(Of Point3d), Use3d As Boolean) As Double
+        Dim PthLen As Double = 0
+        For PntIdx As Integer = 1 To PntLst.Count - 1
+            PthLen += ExtMath.Distance(PntLst(PntIdx - 1), PntLst(PntIdx), Use3d)
+        Next
+        Return PthLen
+    End Function
+
+    ''' <summary>
+    ''' Return the spacing at each point, one per point: its plan distance from the point before it,
+    ''' the first point taking its distance to the second. So a short entry at index 5 means points
+    ''' 4 and 5 are close.
+    ''' </summary>
+    Public Function Distances(PntLst As List(Of Point3d)) As List(Of Double)
+        Dim DstLst As New List(Of Double)
+        For PntIdx As Integer = 1 To PntLst.Count - 1
+            DstLst.Add(ExtMath.Distance(PntLst(PntIdx - 1), PntLst(PntIdx), False))
+        Next
+        If DstLst.Count > 0 Then DstLst.Insert(0, DstLst(0))
+        Return DstLst
+    End Function
+
+    ''' <summary>
+    ''' Return the grade from one point to another: rise over plan run, rising positive (0.75 for 30
+    ''' up over 40). Points above one another give 0.
+    ''' </summary>
+    Public Function SlopeTo(BegPnt As Point3d, EndPnt As Point3d) As Double
+        Dim RunDst As Double = ExtMath.Distance(BegPnt, EndPnt, False)
+        If RunDst = 0 Then Return 0
+        Return (EndPnt.Z - BegPnt.Z) / RunDst
+    End Function
+
+    ''' <summary>Return a point moved south (along -Y) by a distance</summary>
+    Public Function South(CurPnt As Point3d, DstVal As Double) As Point3d
+        Return New Point3d(CurPnt.X, CurPnt.Y - DstVal, CurPnt.Z)
     End Function
 
 End Module

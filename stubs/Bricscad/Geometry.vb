@@ -830,6 +830,33 @@ Namespace Teigha.Geometry
             Dim AxsY As Vector3d = Normal.CrossProduct(ReferenceVector).GetNormal()
             Return Center + ReferenceVector.GetNormal().MultiplyBy(Radius * Math.Cos(Ang)) + AxsY.MultiplyBy(Radius * Math.Sin(Ang))
         End Function
+
+        ''' <summary>The point of the arc nearest to a point: the point's direction from the centre in the
+        ''' arc's plane where that falls within the arc, else the nearer end.</summary>
+        Public Function GetClosestPointTo(point As Point3d) As PointOnCurve3d
+            Dim PntVec As Vector3d = Center.GetVectorTo(point)
+            Dim PlnVec As Vector3d = PntVec - Normal.MultiplyBy(PntVec.DotProduct(Normal))
+            If PlnVec.Length > 1.0E-12 Then
+                ' * Angles run from the start angle round to the end angle
+                Dim RelAng As Double = ReferenceVector.GetAngleTo(PlnVec, Normal) - StartAngle
+                RelAng = RelAng Mod (2 * Math.PI)
+                If RelAng < 0 Then RelAng += 2 * Math.PI
+                If RelAng <= EndAngle - StartAngle Then Return New PointOnCurve3d(PointAt(StartAngle + RelAng))
+            End If
+            If point.DistanceTo(StartPoint) <= point.DistanceTo(EndPoint) Then Return New PointOnCurve3d(StartPoint)
+            Return New PointOnCurve3d(EndPoint)
+        End Function
+    End Class
+
+    ''' <summary>A point found on a curve (GetClosestPointTo).</summary>
+    Public Class PointOnCurve3d
+        Inherits Teigha.Runtime.DisposableWrapper
+
+        Public Sub New(point As Point3d)
+            Me.Point = point
+        End Sub
+
+        Public ReadOnly Property Point As Point3d
     End Class
 
     ''' <summary>A list of integers (viewport numbers of transient graphics).</summary>

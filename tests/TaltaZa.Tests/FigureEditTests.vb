@@ -21,6 +21,16 @@ Public Class FigEditCommands
         FigCmdUtils.Draw.Midway()
     End Sub
 
+    <CommandMethod("TzFigResArc")>
+    Public Shared Sub FigResArc()
+        FigCmdUtils.RestoreArcs()
+    End Sub
+
+    <CommandMethod("TzFigStats")>
+    Public Shared Sub FigStats()
+        FigCmdUtils.Statistics()
+    End Sub
+
 End Class
 
 Public Class FigureEditTests
@@ -76,6 +86,39 @@ Public Class FigureEditTests
             Assert.Equal({0.0, 25.0, 50.0, 75.0, 100.0}, MidPts.Select(Function(P) Math.Round(P.X, 9)).ToArray)
             Assert.All(MidPts, Sub(P) Assert.Equal(5.0, P.Y, 9))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestoreArcsReplacesDenseArcRunByOneBulgeKeepingLastPoint()
+        ' * Long sides into and out of eleven points on a half circle of radius 10 (spacing 3.13)
+        Dim PlnLin As String = "LWPOLYLINE handle=2A v=-40,0"
+        For AngIdx As Integer = 0 To 10
+            Dim AngRad As Double = Math.PI * (1 - AngIdx / 10)
+            PlnLin &= " v=" & (10 * Math.Cos(AngRad)).ToString("0.############", Globalization.CultureInfo.InvariantCulture) & "," &
+                              (10 * Math.Sin(AngRad)).ToString("0.############", Globalization.CultureInfo.InvariantCulture)
+        Next
+        Dim RunOut As String = OpenRun(PlnLin & " v=40,0", "TzFigResArc" & vbLf & "ALL" & vbLf & vbLf)
+        Assert.Contains("DS> Restored (1) Arcs on (1) Figures.", RunOut)
+        Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
+            Dim FigPln As Polyline = SpineRun.Obj(Of Polyline)("2A")
+            Dim FigPts As List(Of Point3d) = Vertex3dList.Points(GenFigures.GetData(FigPln))
+            Assert.Equal({-40.0, -10.0, 10.0, 40.0}, FigPts.Select(Function(P) Math.Round(P.X, 9)).ToArray)
+            ' * The half circle runs clockwise from its first point to its last
+            Assert.Equal(-1.0, FigPln.GetBulgeAt(1), 9)
+            Assert.Equal(0.0, FigPln.GetBulgeAt(0), 9)
+            Assert.Equal(1, FigPln.ColorIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StatisticsReportGivesGapsAcrossAndSidesLeavingClosingSideOfOpenFigure()
+        ' * Sides 10, 4, 7 (and 5 closing); across: 0-2 10.770, 1-3 8.062, 0-3 5.000 only when open
+        Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,4 v=3,4" & vbLf &
+                                       "LWPOLYLINE handle=2B v=0,0 v=10,0 v=10,4 v=3,4 closed=1",
+                                       "TzFigStats" & vbLf & "ALL" & vbLf & vbLf & "Report")
+        Assert.Contains("FigNam,VtxCnt,ClkWis,BoxWid,BoxHgt,GapMin,GapMax,SegMin,SegMax,CtrPnt", RunOut)
+        Assert.Contains(",4,False,10.000,4.000,5.000,10.770,4.000,10.000,", RunOut)
+        Assert.Contains(",4,False,10.000,4.000,8.062,10.770,4.000,10.000,", RunOut)
     End Sub
 
     <Fact>

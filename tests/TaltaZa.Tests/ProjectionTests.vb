@@ -26,6 +26,11 @@ Public Class ImgMapCommands
         Application.ShowModalDialog(New ImgTmsTiles())
     End Sub
 
+    <CommandMethod("TzMapShpMan")>
+    Public Shared Sub MapShpMan()
+        Application.ShowModalDialog(New MapShapeMan)
+    End Sub
+
 End Class
 
 ''' <summary>
@@ -185,6 +190,40 @@ Public Class ProjectionTests
         ' * Pixels twice the size, the corner unchanged
         Dim WldVal As Double() = File.ReadAllLines(Path.ChangeExtension(ImgFil, ".pgw")).Select(Function(L) Double.Parse(L, Globalization.CultureInfo.InvariantCulture)).ToArray
         Assert.Equal({4.0, 0, 0, -4.0, 100.0, 208.0}, WldVal)
+    End Sub
+
+    <Fact>
+    Public Sub ShapefileExportedByObjectTypeAndImportedBack()
+        Dim LodOut As String = ""
+        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
+        Dim ShpFol As String = Path.Combine(Path.GetTempPath, "taltaza_shapes")
+        If Directory.Exists(ShpFol) Then Directory.Delete(ShpFol, True)
+        Directory.CreateDirectory(ShpFol)
+        Dim DwgFil As String = Path.Combine(ShpFol, "shapes.dwg")
+        File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & "LWPOLYLINE v=10,20 v=30,20 v=30,50 layer=ROADS" & vbLf &
+                          "LWPOLYLINE v=0,0 v=5,5 layer=ROADS" & vbLf)
+        Run("OPEN " & DwgFil)
+        Dim ExpFol As String = Path.Combine(ShpFol, "Export")
+        ' * Export the open polylines, found by object type, as a polyline shapefile
+        Dim ExpOut As String = Run("TzMapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf &
+                                   "@ExpSrc=Object Type" & vbLf & "@ExpCol" & vbLf & "@ExpPrc" & vbLf)
+        Console.WriteLine(ExpOut)
+        Dim ShpLst As String() = Directory.GetFiles(ExpFol, "*.shp")
+        Assert.True(ShpLst.Length = 1, ExpOut & String.Join(",", Directory.GetFiles(ExpFol)))
+        ' * Import the folder back as 2d polylines
+        Dim ImpOut As String = Run("TzMapShpMan" & vbLf & "@TabCon=Import" & vbLf & "@ImpFol=" & ExpFol & vbLf &
+                                   "@ImpFil" & vbLf & "@ImpPrc" & vbLf)
+        Console.WriteLine(ImpOut)
+        Dim PlnLst As New List(Of String)
+        Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            For Each EntOid As ObjectId In SupExtDatabase.ModelSpace(CurDbs, OpenMode.ForRead)
+                Dim CurPln As Polyline = TryCast(EntOid.GetObject(OpenMode.ForRead), Polyline)
+                If CurPln Is Nothing Then Continue For
+                PlnLst.Add(String.Join(" ", Enumerable.Range(0, CurPln.NumberOfVertices).Select(Function(I) CurPln.GetPoint2dAt(I).ToString)))
+            Next
+        End Using
+        Assert.True(False, ImpOut & String.Join(vbLf, PlnLst))
     End Sub
 
 End Class

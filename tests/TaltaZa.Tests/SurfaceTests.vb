@@ -17,11 +17,6 @@ Public Class SurPntCommands
         Application.ShowModalDialog(New PntEditClusters)
     End Sub
 
-    <CommandMethod("TzSurMasPts")>
-    Public Shared Sub SurMasPts()
-        Application.ShowModalDialog(New SurMassPoints)
-    End Sub
-
 End Class
 
 Public Class SurfaceTests
@@ -285,25 +280,6 @@ Public Class SurfaceTests
             Assert.Equal({"101", "103"}, PntLst.Select(Function(SurPnt) SurPnt.Point).OrderBy(Function(PntNam) PntNam))
             Assert.True(PntLst(PointList.IndexOf(PntLst, "101")).Location.IsEqualTo(New Point3d(0.3, 0, 11)))
         End Using
-    End Sub
-
-    <Fact(Skip:="Being finished")>
-    Public Sub MassPointsFilterAFileIntoASurface()
-        OpenDrawing("")
-        Dim XyzFil As String = TmpFile(".xyz")
-        File.WriteAllLines(XyzFil, PlanePoints.Select(Function(CurPnt) String.Format(Globalization.CultureInfo.InvariantCulture, "{0} {1} {2}", CurPnt.X, CurPnt.Y, CurPnt.Z)))
-        ' * The elevation filter keeps the points from 10 to 30, below the plane's top corner
-        HostRun.Run("TzSurMasPts" & vbLf & "@TbrOpn" & vbLf & "@file=" & XyzFil & vbLf &
-                    "@BndApp=0" & vbLf & "@DisApp=0" & vbLf & "@FacApp=0" & vbLf & "@IntApp=0" & vbLf &
-                    "@ElvApp=1" & vbLf & "@ElvMin=10" & vbLf & "@ElvMax=30" & vbLf & "@OutTin=1" & vbLf & "@TinNam=MassSurface" & vbLf & "@PrcTog" & vbLf & "*CANCEL*")
-        Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
-            Assert.True(Surfaces.GetNameDict.ContainsKey("MassSurface"))
-            Dim KepCnt As Integer = PlanePoints.Where(Function(CurPnt) CurPnt.Z >= 10 AndAlso CurPnt.Z <= 30).Count
-            Dim TriLst As List(Of Triangle) = Surfaces.Triangles("MassSurface")
-            Assert.Equal(KepCnt, TriLst.SelectMany(Function(CurTri) {CurTri.PointA, CurTri.PointB, CurTri.PointC}).Distinct.Count)
-            Assert.Equal(2 * 2.5 + 3 * 2.5 + 1, Surfaces.ElevAtPoint(New Point3d(2.5, 2.5, 0), "MassSurface"), 6)
-        End Using
-        File.Delete(XyzFil)
     End Sub
 
 End Class
