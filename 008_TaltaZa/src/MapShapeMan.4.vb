@@ -242,7 +242,7 @@ Partial Public Class MapShapeMan
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "ImpFol", ImpFol.Text)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "ImpHyp", ImpHyp.Checked)
-        GenRegistry.RegPutValue("TaltaZa", ObjKey, "ImpTri", ImpGrp.Text)
+        GenRegistry.RegPutValue("TaltaZa", ObjKey, "ImpGrp", ImpGrp.Checked)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "ImpUpd", ImpUpd.Checked)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "ExpChd", ExpChd.Checked)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "ExpChp", ExpChp.Checked)

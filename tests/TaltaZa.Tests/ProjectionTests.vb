@@ -203,27 +203,27 @@ Public Class ProjectionTests
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & "LWPOLYLINE v=10,20 v=30,20 v=30,50 layer=ROADS" & vbLf &
                           "LWPOLYLINE v=0,0 v=5,5 layer=ROADS" & vbLf)
         Run("OPEN " & DwgFil)
+        ' * Export: the open polylines, found by object type, make one polyline file (code 03)
         Dim ExpFol As String = Path.Combine(ShpFol, "Export")
-        ' * Export the open polylines, found by object type, as a polyline shapefile
         Dim ExpOut As String = Run("TzMapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf &
                                    "@ExpSrc=Object Type" & vbLf & "@ExpCol" & vbLf & "@ExpPrc" & vbLf)
-        Console.WriteLine(ExpOut)
-        Dim ShpLst As String() = Directory.GetFiles(ExpFol, "*.shp")
-        Assert.True(ShpLst.Length = 1, ExpOut & String.Join(",", Directory.GetFiles(ExpFol)))
-        ' * Import the folder back as 2d polylines
+        Assert.True(File.Exists(Path.Combine(ExpFol, "CADLW-03.shp")), ExpOut)
+        ' * Import: the file comes back as 2d polylines on the layer its Layer field names, grouped
         Dim ImpOut As String = Run("TzMapShpMan" & vbLf & "@TabCon=Import" & vbLf & "@ImpFol=" & ExpFol & vbLf &
                                    "@ImpFil" & vbLf & "@ImpPrc" & vbLf)
-        Console.WriteLine(ImpOut)
         Dim PlnLst As New List(Of String)
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
             For Each EntOid As ObjectId In SupExtDatabase.ModelSpace(CurDbs, OpenMode.ForRead)
                 Dim CurPln As Polyline = TryCast(EntOid.GetObject(OpenMode.ForRead), Polyline)
                 If CurPln Is Nothing Then Continue For
-                PlnLst.Add(String.Join(" ", Enumerable.Range(0, CurPln.NumberOfVertices).Select(Function(I) CurPln.GetPoint2dAt(I).ToString)))
+                PlnLst.Add(CurPln.Layer & " " & String.Join(" ", Enumerable.Range(0, CurPln.NumberOfVertices).Select(Function(I) CurPln.GetPoint2dAt(I).ToString)))
             Next
+            Dim ImpGrp As Group = SupExtGroup.GroupByName("CADLW-03 (03)")
+            Assert.True(ImpGrp IsNot Nothing, ImpOut)
+            Assert.Equal(2, ImpGrp.NumEntities)
         End Using
-        Assert.True(False, ImpOut & String.Join(vbLf, PlnLst))
+        Assert.Equal({"ROADS (10,20) (30,20) (30,50)", "ROADS (0,0) (5,5)", "ROADS (10,20) (30,20) (30,50)", "ROADS (0,0) (5,5)"}, PlnLst)
     End Sub
 
 End Class
