@@ -227,15 +227,7 @@ Public NotInheritable Class GenBrowser
     Public Shared Sub SendToWord(WebObj As WebBrowser)
         Dim TmpFil As String = TempReport(WebObj)
         If TmpFil.Length = 0 Then Exit Sub
-        Dim WrdApp As Object = GenDataGrid.OfficeApp("Word.Application", "Microsoft Word")
-        If WrdApp Is Nothing Then Exit Sub
-        Try
-            WrdApp.Documents.Open(TmpFil)
-            WrdApp.Visible = True
-        Catch ex As Exception
-            WrdApp.Visible = True
-            MsgBox("Word could not open the report:" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
-        End Try
+        GenDataGrid.OpenInWord(TmpFil, "report")
     End Sub
 
 #End Region

@@ -110,14 +110,21 @@ Public Module GenDataGrid
         If GrdObj Is Nothing Then Exit Sub
         Dim TmpFil As String = Path.Combine(Path.GetTempPath, "DotNetSupp_" & GenDateTime.DateTimeKey() & ".htm")
         File.WriteAllText(TmpFil, HtmlTable(GrdObj, UseFmt), Encoding.UTF8)
+        OpenInWord(TmpFil, "grid")
+    End Sub
+
+    ''' <summary>
+    ''' Opens an HTML file in Word. When Word is not installed or can't open it a message says so.
+    ''' </summary>
+    Friend Sub OpenInWord(HtmFil As String, DocNam As String)
         Dim WrdApp As Object = OfficeApp("Word.Application", "Microsoft Word")
         If WrdApp Is Nothing Then Exit Sub
         Try
-            WrdApp.Documents.Open(TmpFil)
+            WrdApp.Documents.Open(HtmFil)
             WrdApp.Visible = True
         Catch ex As Exception
             WrdApp.Visible = True
-            MsgBox("Word could not open the grid:" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
+            MsgBox("Word could not open the " & DocNam & ":" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 

@@ -35,17 +35,6 @@ End Class
 
 Public Class FigureEditTests
 
-    ''' <summary>Loads TaltaZa and these commands, opens a drawing of the given object lines and runs script lines.</summary>
-    Private Shared Function OpenRun(ObjLin As String, Lines As String) As String
-        SpineRun.LoadTaltaZa()
-        Dim LodOut As String = ""
-        Assert.True(HostRun.Load(GetType(FigEditCommands).Assembly.Location, True, LodOut))
-        Dim DwgFil As String = Path.Combine(Path.GetTempPath, "figedit_test.dwg")
-        File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
-        HostRun.Run("OPEN " & DwgFil)
-        Return HostRun.Run(Lines)
-    End Function
-
     Private Shared Function ActDbs() As Database
         Return Application.DocumentManager.MdiActiveDocument.Database
     End Function
@@ -53,7 +42,7 @@ Public Class FigureEditTests
     <Fact>
     Public Sub SetClockwiseReversesKeepingStartAndArcAndTurnsFlatFigureEastward()
         ' * A counter-clockwise square with an arc on its closing side, and a line running west
-        Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,10,0.5 closed=1" & vbLf &
+        Dim RunOut As String = FigureTests.OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,10,0.5 closed=1" & vbLf &
                                        "LINE handle=2B start=20,0,0 end=5,0,0",
                                        "TzFigSetClk" & vbLf & "ALL" & vbLf & vbLf & "clockWise")
         Assert.Contains("DS> Processed (1) Closed Figures, (1) Open Figures.", RunOut)
@@ -69,7 +58,7 @@ Public Class FigureEditTests
             Assert.Equal(New Point3d(5, 0, 0), FigLin.StartPoint)
         End Using
         ' * A figure already clockwise is left and not counted
-        RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=0,10 v=10,10 v=10,0 closed=1",
+        RunOut = FigureTests.OpenRun("LWPOLYLINE handle=2A v=0,0 v=0,10 v=10,10 v=10,0 closed=1",
                          "TzFigSetClk" & vbLf & "ALL" & vbLf & vbLf & "clockWise")
         Assert.Contains("DS> Processed (0) Closed Figures, (0) Open Figures.", RunOut)
     End Sub
@@ -77,7 +66,7 @@ Public Class FigureEditTests
     <Fact>
     Public Sub MidwaySamplingPairsStationsOfOppositeFigures()
         ' * Two 100 long lines 10 apart, the second drawn the other way: 4 divisions give 5 stations
-        OpenRun("LINE handle=2A start=0,0,0 end=100,0,0" & vbLf & "LINE handle=2B start=100,10,0 end=0,10,0",
+        FigureTests.OpenRun("LINE handle=2A start=0,0,0 end=100,0,0" & vbLf & "LINE handle=2B start=100,10,0 end=0,10,0",
                 "TzFigDrwMid" & vbLf & "ALL" & vbLf & vbLf & "Sampling" & vbLf & "4")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim MidPln As Polyline = SupExtDatabase.ModelSpace(ActDbs, OpenMode.ForRead).Cast(Of ObjectId).
@@ -97,7 +86,7 @@ Public Class FigureEditTests
             PlnLin &= " v=" & (10 * Math.Cos(AngRad)).ToString("0.############", Globalization.CultureInfo.InvariantCulture) & "," &
                               (10 * Math.Sin(AngRad)).ToString("0.############", Globalization.CultureInfo.InvariantCulture)
         Next
-        Dim RunOut As String = OpenRun(PlnLin & " v=40,0", "TzFigResArc" & vbLf & "ALL" & vbLf & vbLf)
+        Dim RunOut As String = FigureTests.OpenRun(PlnLin & " v=40,0", "TzFigResArc" & vbLf & "ALL" & vbLf & vbLf)
         Assert.Contains("DS> Restored (1) Arcs on (1) Figures.", RunOut)
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim FigPln As Polyline = SpineRun.Obj(Of Polyline)("2A")
@@ -113,7 +102,7 @@ Public Class FigureEditTests
     <Fact>
     Public Sub StatisticsReportGivesGapsAcrossAndSidesLeavingClosingSideOfOpenFigure()
         ' * Sides 10, 4, 7 (and 5 closing); across: 0-2 10.770, 1-3 8.062, 0-3 5.000 only when open
-        Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,4 v=3,4" & vbLf &
+        Dim RunOut As String = FigureTests.OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,4 v=3,4" & vbLf &
                                        "LWPOLYLINE handle=2B v=0,0 v=10,0 v=10,4 v=3,4 closed=1",
                                        "TzFigStats" & vbLf & "ALL" & vbLf & vbLf & "Report")
         Assert.Contains("FigNam,VtxCnt,ClkWis,BoxWid,BoxHgt,GapMin,GapMax,SegMin,SegMax,CtrPnt", RunOut)
@@ -123,7 +112,7 @@ Public Class FigureEditTests
 
     <Fact>
     Public Sub TransformPointsRescaleCircleAndRebuildMPolygonOnlyOnMatchingCount()
-        OpenRun("CIRCLE handle=2A center=10,0,0 radius=5", "")
+        FigureTests.OpenRun("CIRCLE handle=2A center=10,0,0 radius=5", "")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             ' * Circle: centre and radius point scaled by 2 about the origin double the radius
             Dim CirOid As ObjectId = SpineRun.Obj(Of Circle)("2A").ObjectId

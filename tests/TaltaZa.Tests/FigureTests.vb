@@ -46,7 +46,7 @@ End Class
 Public Class FigureTests
 
     ''' <summary>Loads TaltaZa and these commands, opens a drawing of the given object lines and runs script lines.</summary>
-    Private Shared Function OpenRun(ObjLin As String, Lines As String) As String
+    Friend Shared Function OpenRun(ObjLin As String, Lines As String) As String
         SpineRun.LoadTaltaZa()
         Dim LodOut As String = ""
         Assert.True(HostRun.Load(GetType(FigCommands).Assembly.Location, True, LodOut))
