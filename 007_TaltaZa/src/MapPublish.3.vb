@@ -107,7 +107,7 @@ Partial Public Class MapPublish
         ' from the final format choice.
         KmlZip.Checked = GenRegistry.RegGetValue("TaltaZa", ObjKey, "KmlZip", False)
         KmlPrp.Checked = GenRegistry.RegGetValue("TaltaZa", ObjKey, "KmlPrp", True)
-        KmlNod.Checked = GenRegistry.RegGetValue("TaltaZa", ObjKey, "KmlBlk", False)
+        KmlNod.Checked = GenRegistry.RegGetValue("TaltaZa", ObjKey, "KmlNod", False)
 
         ' Load the KML Parameter File
 

@@ -207,7 +207,7 @@ Partial Public Class MapPublish
                                 Case "Hatch"
                                     Dim Hat As Hatch = Ent
                                     If Hat.PatternName.ToUpper = "SOLID" Then
-                                        Dim PlyLst As List(Of Polyline) = SupExtHatch.ToPolylines(Hat)
+                                        Dim PlyLst As List(Of KeyValuePair(Of String, Polyline)) = SupExtHatch.ToPolylines(Hat)
                                     Else
                                         ' Patterned hatches are written as their individual line
                                         ' segments.

@@ -2,8 +2,8 @@ Imports Teigha.DatabaseServices
 Imports DotNetSupp
 
 ''' <summary>
-''' Block reference helpers: attribute values and dynamic block properties by name, and attribute
-''' orientation.
+''' Block reference helpers: attribute values and dynamic block properties by name, attribute
+''' orientation, and the reference's curves as polylines.
 ''' </summary>
 Public Module SupExtBlockRef
 
@@ -68,5 +68,40 @@ Public Module SupExtBlockRef
             End If
         Next
     End Sub
+
+    ''' <summary>
+    ''' Return the curves of a block reference as polylines in world coordinates, not in the
+    ''' database (the caller disposes them): the reference is exploded, polylines are kept, other
+    ''' curves become polylines through their points (arcs as chords) at the first point's elevation,
+    ''' and nested references are taken apart the same way when DoNest is True. Other entities are left out.
+    ''' </summary>
+    Public Function ToPolylines(BlkRef As BlockReference, DoNest As Boolean) As List(Of Polyline)
+        Dim PlnLst As New List(Of Polyline)
+        Dim EntSet As New DBObjectCollection
+        BlkRef.Explode(EntSet)
+        For Each EntObj As DBObject In EntSet
+            If TypeOf EntObj Is Polyline Then
+                PlnLst.Add(EntObj)
+                Continue For
+            End If
+            If TypeOf EntObj Is BlockReference AndAlso DoNest Then
+                PlnLst.AddRange(ToPolylines(CType(EntObj, BlockReference), True))
+            ElseIf TypeOf EntObj Is Curve Then
+                Dim CrvPts As List(Of Teigha.Geometry.Point3d) = SupExtEntity.Points(EntObj, New PointParms)
+                If CrvPts.Count > 1 Then
+                    Dim NewPln As New Polyline
+                    NewPln.SetPropertiesFrom(EntObj)
+                    For Each CrvPnt As Teigha.Geometry.Point3d In CrvPts
+                        NewPln.AddVertexAt(NewPln.NumberOfVertices, SupExtPoint3d.To2D(CrvPnt), 0, 0, 0)
+                    Next
+                    NewPln.Closed = CType(EntObj, Curve).Closed
+                    NewPln.Elevation = CrvPts(0).Z
+                    PlnLst.Add(NewPln)
+                End If
+            End If
+            EntObj.Dispose()
+        Next
+        Return PlnLst
+    End Function
 
 End Module

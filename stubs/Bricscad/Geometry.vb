@@ -864,6 +864,11 @@ Namespace Teigha.Geometry
         Inherits List(Of Integer)
     End Class
 
+    ''' <summary>A list of 32-bit integers (the face list of a subdivision mesh).</summary>
+    Public Class Int32Collection
+        Inherits List(Of Integer)
+    End Class
+
     ''' <summary>An origin with an X and a Y axis (the Z axis is their cross product).</summary>
     Public Structure CoordinateSystem3d
 

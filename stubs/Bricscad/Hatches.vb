@@ -1,7 +1,9 @@
 ' Stand-in for the BricsCAD .NET API (Teigha.DatabaseServices: hatches, MPolygons and their boundary
-' loops; Teigha.Geometry: the 2D curves of a non-polyline loop), written for the TaltaZa project from
-' its callers. It is not BricsCAD's code. A hatch or MPolygon holds its boundary loops (bulge vertices
-' in the entity's plane at its elevation); the fill is not computed.
+' loops; Teigha.Geometry: the 2D curves of a non-polyline loop and hatch lines), written for the TaltaZa
+' project from its callers. It is not BricsCAD's code. A hatch or MPolygon holds its boundary loops
+' (bulge vertices in the entity's plane at its elevation). A hatch's pattern lines are parallel lines
+' at PatternAngle, PatternSpace apart (one through the origin), clipped even-odd to the loops taken
+' as straight edges (bulges ignored); no other pattern is drawn.
 
 Imports Teigha.Geometry
 Imports Bricscad.StandIn
@@ -13,6 +15,19 @@ Namespace Teigha.Geometry
     End Class
 
     Public Class LineSegment2d
+        Inherits Curve2d
+
+        Public Sub New(point1 As Point2d, point2 As Point2d)
+            StartPoint = point1
+            EndPoint = point2
+        End Sub
+
+        Public ReadOnly Property StartPoint As Point2d
+        Public ReadOnly Property EndPoint As Point2d
+    End Class
+
+    ''' <summary>A line through two points (a hatch line runs from the one to the other).</summary>
+    Public Class Line2d
         Inherits Curve2d
 
         Public Sub New(point1 As Point2d, point2 As Point2d)
@@ -102,6 +117,10 @@ Namespace Teigha.DatabaseServices
         Public Property Elevation As Double
         Public Property Normal As Vector3d = Vector3d.ZAxis
         Public Property PatternName As String = "SOLID"
+        Public Property PatternAngle As Double
+        Public Property PatternSpace As Double = 1.0
+
+        Friend HatLns As List(Of Line2d)
 
         Public ReadOnly Property NumberOfLoops As Integer
             Get
@@ -126,9 +145,56 @@ Namespace Teigha.DatabaseServices
             Return New Plane(New Point3d(0, 0, Elevation), Normal)
         End Function
 
-        ''' <summary>The fill is not computed by the stand-in.</summary>
+        ''' <summary>Computes the pattern lines (see the file's head); none for the SOLID pattern.</summary>
         Public Sub EvaluateHatch(underEstimateNumLines As Boolean)
+            HatLns = New List(Of Line2d)
+            If PatternName.ToUpper() = "SOLID" OrElse PatternSpace <= 0 Then Exit Sub
+            Dim DirVec As New Vector2d(Math.Cos(PatternAngle), Math.Sin(PatternAngle))
+            Dim NrmVec As New Vector2d(-DirVec.Y, DirVec.X)
+            ' * Straight edges of every loop
+            Dim EdgLst As New List(Of Point2d())
+            For Each CurLop As HatchLoop In LopLst
+                Dim LopPts As List(Of Point2d) = If(CurLop.IsPolyline, CurLop.Polyline.Select(Function(V) V.Vertex).ToList(),
+                                                    CurLop.Curves.OfType(Of LineSegment2d).Select(Function(L) L.StartPoint).ToList())
+                For PntIdx As Integer = 0 To LopPts.Count - 1
+                    EdgLst.Add({LopPts(PntIdx), LopPts((PntIdx + 1) Mod LopPts.Count)})
+                Next
+            Next
+            If EdgLst.Count = 0 Then Exit Sub
+            Dim OfsOf = Function(P As Point2d) P.X * NrmVec.X + P.Y * NrmVec.Y
+            Dim OfsMin As Double = EdgLst.Min(Function(E) OfsOf(E(0))), OfsMax As Double = EdgLst.Max(Function(E) OfsOf(E(0)))
+            For LinIdx As Long = CLng(Math.Ceiling(OfsMin / PatternSpace)) To CLng(Math.Floor(OfsMax / PatternSpace))
+                Dim LinOfs As Double = LinIdx * PatternSpace
+                ' * Crossings along the line, paired inside-outside
+                Dim CrsLst As New List(Of Double)
+                For Each CurEdg As Point2d() In EdgLst
+                    Dim BegOfs As Double = OfsOf(CurEdg(0)), EndOfs As Double = OfsOf(CurEdg(1))
+                    If (BegOfs <= LinOfs) = (EndOfs <= LinOfs) Then Continue For
+                    Dim CrsFac As Double = (LinOfs - BegOfs) / (EndOfs - BegOfs)
+                    CrsLst.Add((CurEdg(0).X + (CurEdg(1).X - CurEdg(0).X) * CrsFac) * DirVec.X + (CurEdg(0).Y + (CurEdg(1).Y - CurEdg(0).Y) * CrsFac) * DirVec.Y)
+                Next
+                CrsLst.Sort()
+                For CrsIdx As Integer = 0 To CrsLst.Count - 2 Step 2
+                    If CrsLst(CrsIdx + 1) - CrsLst(CrsIdx) <= 1.0E-10 Then Continue For
+                    Dim PntAt = Function(AlgDst As Double) New Point2d(NrmVec.X * LinOfs + DirVec.X * AlgDst, NrmVec.Y * LinOfs + DirVec.Y * AlgDst)
+                    HatLns.Add(New Line2d(PntAt(CrsLst(CrsIdx)), PntAt(CrsLst(CrsIdx + 1))))
+                Next
+            Next
         End Sub
+
+        ''' <summary>Evaluates the hatch and gives the number of its pattern lines.</summary>
+        Public ReadOnly Property NumberOfHatchLines As Integer
+            Get
+                EvaluateHatch(False)
+                Return HatLns.Count
+            End Get
+        End Property
+
+        ''' <summary>A pattern line of the last evaluation, in the hatch's plane.</summary>
+        Public Function GetHatchLineDataAt(index As Integer) As Line2d
+            If HatLns Is Nothing Then EvaluateHatch(False)
+            Return HatLns(index)
+        End Function
 
         Friend Overrides Function ComputeExtents() As Extents3d
             Dim ExtVal As New Extents3d

@@ -1,7 +1,8 @@
 ' Stand-in for the BricsCAD .NET API (Teigha.DatabaseServices: regions, 3D solids, wipeouts, multilines and
 ' multiline styles), written for the TaltaZa project from its callers and general CAD knowledge.
 ' It is not BricsCAD's code. Solids and regions are plain holders: they keep the outline points
-' they were made from (moved along by transformations), which give their extents, and no more.
+' they were made from (moved along by transformations), which give their extents; a solid writes
+' the hull of its bottom and top outlines as an STL file.
 
 Imports Teigha.Colors
 Imports Teigha.Geometry
@@ -56,7 +57,7 @@ Namespace Teigha.DatabaseServices
         End Sub
     End Class
 
-    ''' <summary>A 3D solid; holds the points of its bottom and top outlines.</summary>
+    ''' <summary>A 3D solid; holds the points of its bottom outline, then those of its top outline.</summary>
     Public Class Solid3d
         Inherits Entity
 
@@ -79,8 +80,49 @@ Namespace Teigha.DatabaseServices
             For SmpIdx As Integer = 0 To 31
                 Dim AngVal As Double = 2 * Math.PI * SmpIdx / 32
                 HulPts.Add(New Point3d(xRadius * Math.Cos(AngVal), yRadius * Math.Sin(AngVal), -height / 2))
+            Next
+            For SmpIdx As Integer = 0 To 31
+                Dim AngVal As Double = 2 * Math.PI * SmpIdx / 32
                 HulPts.Add(New Point3d(topXRadius * Math.Cos(AngVal), TopYrd * Math.Sin(AngVal), height / 2))
             Next
+        End Sub
+
+        ''' <summary>Writes the hull as an ASCII STL file (no binary one): each side quad as two triangles,
+        ''' the bottom and top outlines as fans, turned to face outward; flat triangles are left out.</summary>
+        Public Sub StlOut(fileName As String, asciiFormat As Boolean)
+            Dim PntCnt As Integer = HulPts.Count \ 2
+            Dim TriLst As New List(Of Point3d())
+            Dim AddTri = Sub(PntA As Point3d, PntB As Point3d, PntC As Point3d) TriLst.Add({PntA, PntB, PntC})
+            For PntIdx As Integer = 0 To PntCnt - 1
+                Dim NxtIdx As Integer = (PntIdx + 1) Mod PntCnt
+                AddTri(HulPts(PntIdx), HulPts(NxtIdx), HulPts(PntCnt + NxtIdx))
+                AddTri(HulPts(PntIdx), HulPts(PntCnt + NxtIdx), HulPts(PntCnt + PntIdx))
+            Next
+            For PntIdx As Integer = 1 To PntCnt - 2
+                AddTri(HulPts(0), HulPts(PntIdx + 1), HulPts(PntIdx))
+                AddTri(HulPts(PntCnt), HulPts(PntCnt + PntIdx), HulPts(PntCnt + PntIdx + 1))
+            Next
+            ' * Outward when the bottom runs counter-clockwise seen from the top
+            Dim VolSum As Double = TriLst.Sum(Function(T) (T(0) - Point3d.Origin).DotProduct((T(1) - Point3d.Origin).CrossProduct(T(2) - Point3d.Origin)))
+            If VolSum < 0 Then TriLst = TriLst.Select(Function(T) New Point3d() {T(0), T(2), T(1)}).ToList()
+            TriLst = TriLst.Where(Function(T) (T(1) - T(0)).CrossProduct(T(2) - T(0)).Length > 1.0E-12).ToList()
+            Dim InvCul As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            If asciiFormat Then
+                Using StlWtr As New System.IO.StreamWriter(fileName)
+                    StlWtr.WriteLine("solid Solid3d")
+                    For Each CurTri As Point3d() In TriLst
+                        Dim NrmVec As Vector3d = (CurTri(1) - CurTri(0)).CrossProduct(CurTri(2) - CurTri(0)).GetNormal()
+                        StlWtr.WriteLine(String.Format(InvCul, "  facet normal {0:E} {1:E} {2:E}", NrmVec.X, NrmVec.Y, NrmVec.Z))
+                        StlWtr.WriteLine("    outer loop")
+                        For Each CurPnt As Point3d In CurTri
+                            StlWtr.WriteLine(String.Format(InvCul, "      vertex {0:R} {1:R} {2:R}", CurPnt.X, CurPnt.Y, CurPnt.Z))
+                        Next
+                        StlWtr.WriteLine("    endloop")
+                        StlWtr.WriteLine("  endfacet")
+                    Next
+                    StlWtr.WriteLine("endsolid Solid3d")
+                End Using
+            End If
         End Sub
 
         Friend Overrides Function ComputeExtents() As Extents3d
@@ -441,11 +483,22 @@ Namespace Teigha.DatabaseServices
         End Function
     End Class
 
-    ''' <summary>A subdivision mesh; holds its vertex points (faces are not kept).</summary>
+    ''' <summary>A subdivision mesh; holds its vertex points and its face list.</summary>
     Public Class SubDMesh
         Inherits Entity
 
         Friend VtxLst As New List(Of Point3d)
+        ''' <summary>Per face its number of vertices, then that many vertex indices.</summary>
+        Friend FacLst As New List(Of Integer)
+
+        ''' <summary>A copy of the face list: per face a count, then that many vertex indices.</summary>
+        Public ReadOnly Property FaceArray As Int32Collection
+            Get
+                Dim FacCol As New Int32Collection
+                FacCol.AddRange(FacLst)
+                Return FacCol
+            End Get
+        End Property
 
         ''' <summary>A copy of the vertex points: changing it leaves the mesh as it is.</summary>
         Public ReadOnly Property Vertices As Point3dCollection

@@ -31,6 +31,11 @@ Public Class ImgMapCommands
         Application.ShowModalDialog(New MapShapeMan)
     End Sub
 
+    <CommandMethod("TzMapFilPub")>
+    Public Shared Sub MapFilPub()
+        Application.ShowModalDialog(New MapPublish)
+    End Sub
+
 End Class
 
 ''' <summary>
@@ -224,6 +229,46 @@ Public Class ProjectionTests
             Assert.Equal(2, ImpGrp.NumEntities)
         End Using
         Assert.Equal({"ROADS (10,20) (30,20) (30,50)", "ROADS (0,0) (5,5)", "ROADS (10,20) (30,20) (30,50)", "ROADS (0,0) (5,5)"}, PlnLst)
+    End Sub
+
+    <Fact>
+    Public Sub MapPublishedAsKmlAndLeaflet()
+        Dim LodOut As String = ""
+        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
+        Dim PubFol As String = Path.Combine(Path.GetTempPath, "taltaza_publish")
+        If Directory.Exists(PubFol) Then Directory.Delete(PubFol, True)
+        Directory.CreateDirectory(PubFol)
+        Dim DwgFil As String = Path.Combine(PubFol, "publish.dwg")
+        ' * A road in Texas Central (US feet), near Austin
+        File.WriteAllText(DwgFil, "HEADER CGEOCS=TX83-CF" & vbLf & "APPID name=DSMW_XDATA" & vbLf &
+                          "LWPOLYLINE v=3115000,10071000 v=3116000,10072000 layer=ROADS color=1" & vbLf)
+        Run("OPEN " & DwgFil)
+        ' * The file-node option is read back under the name it is saved under
+        DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "MapFilPub", "KmlNod", True)
+        Run("TzMapFilPub" & vbLf & "@Cancel" & vbLf)
+        Assert.True(CBool(DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "MapFilPub", "KmlNod", False)))
+        ' * KML: the road's layer folder holds it in longitude, latitude
+        Dim KmlFil As String = Path.Combine(PubFol, "road.kml")
+        Dim KmlOut As String = Run("TzMapFilPub" & vbLf & "@OutKml=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
+                                   "@KmlAsc=1" & vbLf & "@PrgFor" & vbLf & "@FilNam=" & KmlFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
+        Assert.True(File.Exists(KmlFil), KmlOut)
+        Dim KmlTxt As String = File.ReadAllText(KmlFil)
+        Assert.Contains("<name>ROADS</name>", KmlTxt)
+        Dim CrdLst As List(Of Double()) = Text.RegularExpressions.Regex.Matches(KmlTxt, "(-9\d\.\d+),(\d\d\.\d+)").Cast(Of Text.RegularExpressions.Match).
+            Select(Function(M) {Double.Parse(M.Groups(1).Value, Globalization.CultureInfo.InvariantCulture), Double.Parse(M.Groups(2).Value, Globalization.CultureInfo.InvariantCulture)}).ToList
+        Assert.Equal(2, CrdLst.Count)
+        Assert.InRange(CrdLst(0)(0), -97.75, -97.73)
+        Assert.InRange(CrdLst(0)(1), 30.26, 30.28)
+        Assert.True(CrdLst(1)(0) > CrdLst(0)(0) AndAlso CrdLst(1)(1) > CrdLst(0)(1))
+        ' * Leaflet: a page with the map set on the drawing and the road drawn on it
+        Dim HtmFil As String = Path.Combine(PubFol, "road.htm")
+        Dim HtmOut As String = Run("TzMapFilPub" & vbLf & "@OutLea=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
+                                   "@LeaBak=<None>" & vbLf & "@PrgFor" & vbLf & "@ZomIni=15" & vbLf & "@PrgFor" & vbLf &
+                                   "@FilNam=" & HtmFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
+        Assert.True(File.Exists(HtmFil), HtmOut)
+        Dim HtmTxt As String = File.ReadAllText(HtmFil)
+        Assert.Contains("L.map('map').setView([30.2", HtmTxt)
+        Assert.Contains("], 15);", HtmTxt)
     End Sub
 
 End Class
