@@ -249,7 +249,8 @@ Public Module GenStrings
             If WrdLst.Count = 0 Then Return ""
             Return WrdLst(WrdLst.Count - 1)
         End If
-        Dim SepIdx As Integer = InpStr.LastIndexOf(SepStr, StringComparison.Ordinal)
+        ' * A "\" separator splits paths, so "/" (as Mono writes them) counts too
+        Dim SepIdx As Integer = If(SepStr = "\", InpStr.LastIndexOfAny({"\"c, "/"c}), InpStr.LastIndexOf(SepStr, StringComparison.Ordinal))
         If SepIdx < 0 Then Return InpStr
         Return InpStr.Substring(SepIdx + SepStr.Length)
     End Function

@@ -371,6 +371,17 @@ Public Module SupExtEditor
         Return SupExtDatabase.ActDbs.CurrentSpaceId.GetObject(OpenMode.ForWrite)
     End Function
 
+    ''' <summary>Return the number of entities in the active drawing's model space</summary>
+    Public Function ModelCount(CurEdt As Editor) As Integer
+        Dim EntCnt As Integer = 0
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            For Each EntOid As ObjectId In SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForRead)
+                EntCnt += 1
+            Next
+        End Using
+        Return EntCnt
+    End Function
+
     ''' <summary>Return the full path of the active drawing file</summary>
     Public Function FullName(CurEdt As Editor) As String
         Return DwgFull(CurEdt)

@@ -32,12 +32,13 @@ Public Module Surfaces
 
     ''' <summary>Return the names of the drawing's surfaces, name to name</summary>
     Public Function GetNameDict() As Dictionary(Of String, String)
-        GetNameDict = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        Dim NamDic As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Dim BlkTbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
         For Each BlkOid As ObjectId In BlkTbl
             Dim BlkRec As BlockTableRecord = BlkOid.GetObject(OpenMode.ForRead)
-            If BlkRec.Comments = AppSupport.AppSurBlk Then GetNameDict(BlkRec.Name) = BlkRec.Name
+            If BlkRec.Comments = AppSupport.AppSurBlk Then NamDic(BlkRec.Name) = BlkRec.Name
         Next
+        Return NamDic
     End Function
 
     ''' <summary>Return the surface triangle under a point, Nothing off the surface</summary>

@@ -575,6 +575,40 @@ Namespace Teigha.DatabaseServices
         ''' <summary>Upper-right corner of model space's extents, as UpdateExt left it.</summary>
         Public Property Extmax As Point3d = New Point3d(-1.0E+20, -1.0E+20, -1.0E+20)
 
+        ''' <summary>Current linetype (CELTYPE).</summary>
+        Public Property Celtype As ObjectId
+            Get
+                Dim LtpIdn As ObjectId = TableEntry(LtpTbl, CStr(HdrVar("CELTYPE")))
+                If LtpIdn.IsNull Then LtpIdn = TableEntry(LtpTbl, "ByLayer")
+                Return LtpIdn
+            End Get
+            Set(value As ObjectId)
+                HdrVar("CELTYPE") = CType(ObjTbl(value.Hnd), SymbolTableRecord).Name
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Loads the linetypes of a .lin file whose names match ltypeName (wildcards allowed): each
+        ''' "*NAME,description" line of the file gives a linetype and its description. An exact name
+        ''' the drawing has already throws eDuplicateRecordName; a wildcard skips those.
+        ''' </summary>
+        Public Sub LoadLineTypeFile(ltypeName As String, fileName As String)
+            If Not System.IO.File.Exists(fileName) Then Throw New Teigha.Runtime.Exception(ErrorStatus.FileNotFound, "File not found: " & fileName)
+            Dim IsWild As Boolean = ltypeName.IndexOfAny({"*"c, "?"c, "#"c, ","c}) >= 0
+            Dim TblVal As LinetypeTable = CType(ObjTbl(LtpTbl.Hnd), LinetypeTable)
+            For Each LinTxt As String In System.IO.File.ReadAllLines(fileName)
+                If Not LinTxt.StartsWith("*") Then Continue For
+                Dim ComPos As Integer = LinTxt.IndexOf(","c)
+                Dim LtpNam As String = If(ComPos < 0, LinTxt.Substring(1), LinTxt.Substring(1, ComPos - 1)).Trim
+                If LtpNam = "" OrElse Not Bricscad.EditorInput.SelectionFilter.WildMatch(LtpNam, ltypeName) Then Continue For
+                If TblVal.Has(LtpNam) Then
+                    If IsWild Then Continue For
+                    Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateKey, "eDuplicateRecordName")
+                End If
+                TblVal.AddRecord(New LinetypeTableRecord With {.Name = LtpNam, .Comments = If(ComPos < 0, "", LinTxt.Substring(ComPos + 1).Trim)})
+            Next
+        End Sub
+
         ''' <summary>The current dimension style (DIMSTYLE).</summary>
         Public Property Dimstyle As ObjectId
             Get
@@ -631,6 +665,13 @@ Namespace Teigha.DatabaseServices
                 End If
                 Dim BlkRef As BlockReference = TryCast(ObjVal, BlockReference)
                 If BlkRef IsNot Nothing Then UsdSet.Add(BlkRef.BlkIdn.Hnd)
+            Next
+            For Each LayIdn As ObjectId In CType(ObjTbl(LayTbl.Hnd), SymbolTable).RecLst
+                Dim LayRec As LayerTableRecord = TryCast(ObjTbl(LayIdn.Hnd), LayerTableRecord)
+                If LayRec IsNot Nothing AndAlso Not LayRec.ErsFlg Then UsdSet.Add(LayRec.LinetypeObjectId.Hnd)
+            Next
+            For Each LtpNam As String In {"ByBlock", "ByLayer", "Continuous", CStr(HdrVar("CELTYPE"))}
+                UsdSet.Add(TableEntry(LtpTbl, LtpNam).Hnd)
             Next
             UsdSet.Add(TableEntry(LayTbl, "0").Hnd)
             UsdSet.Add(TableEntry(LayTbl, CStr(HdrVar("CLAYER"))).Hnd)

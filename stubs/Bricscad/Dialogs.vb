@@ -32,6 +32,8 @@ Namespace Bricscad.StandIn
         Private CnlFrm As Form, CnlCnt As Integer
         ''' <summary>The answer for the next file or folder dialog.</summary>
         Friend NextFile As String
+        ''' <summary>The file dialog last seen on top, and when it was first seen.</summary>
+        Private FilFrm As Form, FilSen As Date
 
         Friend Function ShowModal(OwnWin As IWin32Window, FrmVal As Form) As DialogResult
             EnsureTimer()
@@ -111,6 +113,12 @@ Namespace Bricscad.StandIn
             Dim TopFrm As Form = TopDialog()
             If TopFrm Is Nothing Then Exit Sub
             If TopFrm Is RunFrm Then Exit Sub
+            If IsFileDialog(TopFrm) Then
+                If TopFrm IsNot FilFrm Then FilFrm = TopFrm : FilSen = Date.Now
+                ' * Mono fills a file dialog's list on a worker thread: a dialog answered before that is
+                ' * done can take the process down, so it is given half a second
+                If (Date.Now - FilSen).TotalMilliseconds < 500 Then Exit Sub
+            End If
             IsBusy = True
             Try
                 If IsFileDialog(TopFrm) AndAlso NextFile IsNot Nothing Then

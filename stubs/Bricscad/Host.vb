@@ -874,7 +874,8 @@ Namespace Bricscad.StandIn
             Dim ResLst As New List(Of ObjectId)
             Dim Idx As Integer = 0
             Do While Idx < TokLst.Length
-                Dim TokTxt As String = TokLst(Idx).ToUpperInvariant
+                ' * A leading _ marks the English option (_L), as typed in BricsCAD
+                Dim TokTxt As String = TokLst(Idx).ToUpperInvariant.TrimStart("_"c)
                 Select Case TokTxt
                     Case "ALL"
                         ResLst.AddRange(AllSpaceEntities(Dbs))

@@ -201,7 +201,8 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Friend Overrides Sub AdoptChild(ChdIdn As ObjectId, ChdKey As String)
-            EntLst.Add(ChdIdn)
+            ' Its extension dictionary names it as owner too, but is none of its entities.
+            If TypeOf Dbs.ObjTbl(ChdIdn.Hnd) Is Entity Then EntLst.Add(ChdIdn)
         End Sub
 
         Friend Overrides Sub WriteProps(Wtr As Bricscad.StandIn.PropWriter)
@@ -714,8 +715,23 @@ Namespace Teigha.DatabaseServices
         Friend BlkRec As BlockTableRecord
         Friend SrtLst As List(Of ObjectId)
 
+        Friend Overrides Sub WriteProps(Wtr As Bricscad.StandIn.PropWriter)
+            For Each EntIdn As ObjectId In If(SrtLst, New List(Of ObjectId))
+                Wtr.Add("entity", EntIdn.Handle.ToString)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key <> "entity" Then Return False
+            If SrtLst Is Nothing Then SrtLst = New List(Of ObjectId)
+            SrtLst.Add(New ObjectId(Bricscad.StandIn.DrawingFile.Loading, Convert.ToInt64(Val, 16)))
+            Return True
+        End Function
+
         ''' <summary>Entities in the order they are drawn (last on top).</summary>
         Public Function GetFullDrawOrder(honorSortentsMask As Byte) As ObjectIdCollection
+            ' * Read from a file: the block is the owner of the extension dictionary holding the table
+            If BlkRec Is Nothing Then BlkRec = CType(Dbs.ObjTbl(Dbs.ObjTbl(OwnIdn.Hnd).OwnIdn.Hnd), BlockTableRecord)
             Dim OrdLst As List(Of ObjectId) = If(SrtLst, New List(Of ObjectId))
             Dim NewLst As List(Of ObjectId) = OrdLst.Where(Function(I) BlkRec.EntLst.Contains(I)).ToList()
             NewLst.AddRange(BlkRec.EntLst.Where(Function(I) Not NewLst.Contains(I)))

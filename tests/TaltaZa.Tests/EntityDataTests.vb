@@ -51,11 +51,6 @@ Public Class EntPipCommands
         NetCmdUtils.Import()
     End Sub
 
-    <CommandMethod("TzEpaSwmImp")>
-    Public Shared Sub EpaSwmImp()
-        Application.ShowModalDialog(New EpaSwmmImport)
-    End Sub
-
 End Class
 
 Public Class EntityDataTests
@@ -202,8 +197,9 @@ Public Class EntityDataTests
 
     <Fact>
     Public Sub SwmmFileDrawsNodesAndConduitsInDialog()
+        SpineRun.LoadTaltaZa()
         OpenDrawing("")
-        Run("TzEpaSwmImp" & vbLf & "@FilSel" & vbLf & "@file=" & DataFile("two_nodes.inp") & vbLf & "@Accept")
+        Run("EpaSwmImp" & vbLf & "@FilSel" & vbLf & "@file=" & DataFile("two_nodes.inp") & vbLf & "@Accept")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim MdlSpc As BlockTableRecord = SupExtDatabase.ModelSpace(ActDbs, OpenMode.ForRead)
             Dim EntLst As List(Of Entity) = MdlSpc.Cast(Of ObjectId).Select(Function(I) CType(I.GetObject(OpenMode.ForRead), Entity)).ToList

@@ -1,86 +1,121 @@
-Imports Bricscad.Runtime
-Imports Bricscad.StandIn
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
-Imports Teigha.Runtime
 Imports TaltaZa
 
-''' <summary>
-''' The curve commands as AppCommand.6 joins them (its lines call CrvCmdUtils; AppCommand.6 is not
-''' in the build yet), so the host can run them from a script.
-''' </summary>
-Public Class CurveCommands
-
-    <CommandMethod("TstCrvPpp")>
-    Public Shared Sub CrvGenPpp()
-        CrvCmdUtils.PntPntPnt()
-    End Sub
-
-    <CommandMethod("TstCrvRpp")>
-    Public Shared Sub CrvGenRpp()
-        CrvCmdUtils.RadPntPnt()
-    End Sub
-
-    <CommandMethod("TstCrvLpp")>
-    Public Shared Sub CrvGenLpp()
-        CrvCmdUtils.PntPntLen()
-    End Sub
-
-End Class
+' The curve commands of AppCommand.6 run under their real names in the host (TaltaZa loaded behind
+' its check), then the curve helpers they rest on.
 
 Public Class GeometryTests
 
-    ''' <summary>Loads the test commands and returns the last arc of model space after running the lines.</summary>
-    Private Shared Function RunForArc(Lines As String) As Arc
-        SamplePlugin.Refuse = False
-        Dim LodOut As String = ""
-        Assert.True(HostRun.Load(GetType(CurveCommands).Assembly.Location, True, LodOut))
-        HostRun.Run(Lines)
+    ''' <summary>Two lines along the axes that stop short of their corner at the origin.</summary>
+    Private Const AxeDwg As String = "LINE handle=2B start=2,0,0 end=30,0,0" & vbLf & "LINE handle=2C start=0,2,0 end=0,30,0"
+
+    ''' <summary>Runs the lines on a drawing of the given object lines and returns the entities of model space.</summary>
+    Private Shared Function RunForEnts(DwgTxt As String, Lines As String, Optional ByRef CmdOut As String = "") As List(Of Entity)
+        CmdOut = SpineRun.OpenRun(DwgTxt, Lines)
         Dim ActDbs As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        RunForEnts = New List(Of Entity)
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim MdlSpc As BlockTableRecord = ActTrn.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(ActDbs), OpenMode.ForRead)
-            RunForArc = Nothing
             For Each EntOid As ObjectId In MdlSpc
-                Dim CurEnt As Entity = ActTrn.GetObject(EntOid, OpenMode.ForRead)
-                If TypeOf CurEnt Is Arc Then RunForArc = CurEnt
+                RunForEnts.Add(ActTrn.GetObject(EntOid, OpenMode.ForRead))
             Next
             ActTrn.Commit()
         End Using
     End Function
 
+    ''' <summary>Runs the lines on a drawing of the given object lines and returns the last arc of model space.</summary>
+    Private Shared Function RunForArc(DwgTxt As String, Lines As String) As Arc
+        RunForArc = RunForEnts(DwgTxt, Lines).OfType(Of Arc).LastOrDefault
+        Assert.NotNull(RunForArc)
+    End Function
+
+    ''' <summary>Checks an arc's centre, radius and stored angles (radians, a turn apart counts as equal).</summary>
+    Private Shared Sub AssertArc(CurArc As Arc, CenX As Double, CenY As Double, RadVal As Double, BegAng As Double, EndAng As Double)
+        Assert.Equal(CenX, CurArc.Center.X, 6)
+        Assert.Equal(CenY, CurArc.Center.Y, 6)
+        Assert.Equal(RadVal, CurArc.Radius, 6)
+        Assert.Equal(0.0, Math.IEEERemainder(CurArc.StartAngle - BegAng, 2 * Math.PI), 6)
+        Assert.Equal(0.0, Math.IEEERemainder(CurArc.EndAngle - EndAng, 2 * Math.PI), 6)
+    End Sub
+
     <Fact>
     Public Sub ThreePointArcClockwiseIsStoredFromItsEnd()
         ' * Over the top from (0,0) to (20,0) turns clockwise: centre 10,0, radius 10, stored 0 to 180
-        Dim NewArc As Arc = RunForArc("TstCrvPpp" & vbLf & "0,0" & vbLf & "10,10" & vbLf & "20,0")
-        Assert.NotNull(NewArc)
-        Assert.Equal(10.0, NewArc.Center.X, 6)
-        Assert.Equal(0.0, NewArc.Center.Y, 6)
-        Assert.Equal(10.0, NewArc.Radius, 6)
-        Assert.Equal(0.0, NewArc.StartAngle, 6)
-        Assert.Equal(Math.PI, NewArc.EndAngle, 6)
+        AssertArc(RunForArc("", "CrvGenPpp" & vbLf & "0,0" & vbLf & "10,10" & vbLf & "20,0"), 10, 0, 10, 0, Math.PI)
     End Sub
 
     <Fact>
     Public Sub RadiusAndEndsGiveTheShortArcSeenFromTheCentre()
         ' * Leftmost (-6,8), rightmost (6,8), radius 10: the centre is the origin below them
-        Dim NewArc As Arc = RunForArc("TstCrvRpp" & vbLf & "-6,8" & vbLf & "6,8" & vbLf & "10")
-        Assert.NotNull(NewArc)
-        Assert.Equal(0.0, NewArc.Center.X, 6)
-        Assert.Equal(0.0, NewArc.Center.Y, 6)
-        Assert.Equal(Math.Atan2(8, 6), NewArc.StartAngle, 6)
-        Assert.Equal(Math.Atan2(8, -6), NewArc.EndAngle, 6)
+        AssertArc(RunForArc("", "CrvGenRpp" & vbLf & "-6,8" & vbLf & "6,8" & vbLf & "10"), 0, 0, 10, Math.Atan2(8, 6), Math.Atan2(8, -6))
     End Sub
 
     <Fact>
     Public Sub ArcLengthBetweenTwoPointsGivesItsRadius()
-        ' * A half circle over a chord of 20 is 10π long: radius 10
-        Dim NewArc As Arc = RunForArc("TstCrvLpp" & vbLf & "100,0" & vbLf & "120,0" & vbLf & (10 * Math.PI).ToString(Globalization.CultureInfo.InvariantCulture))
-        Assert.NotNull(NewArc)
+        ' * A half circle over a chord of 20 is 10π long: radius 10, clockwise over the top, stored east to west
+        Dim NewArc As Arc = RunForArc("", "CrvGenLpp" & vbLf & "100,0" & vbLf & "120,0" & vbLf & (10 * Math.PI).ToString(Globalization.CultureInfo.InvariantCulture))
         Assert.Equal(10.0, NewArc.Radius, 4)
         Assert.Equal(110.0, NewArc.Center.X, 4)
-        ' * Clockwise from 100,0 to 120,0 over the top: stored counter-clockwise from east to west
         Assert.Equal(1.0, Math.Cos(NewArc.StartAngle), 6)
         Assert.Equal(Math.PI, NewArc.EndAngle, 4)
+    End Sub
+
+    <Fact>
+    Public Sub ComplementAddsTheRestOfTheCircle()
+        ' * The quarter from 0 to 90 degrees keeps its place; its complement runs from 90 round to 0
+        Dim NewArc As Arc = RunForArc("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966", "CrvGenCom" & vbLf & "#2A")
+        Assert.NotEqual("2A", NewArc.Handle.ToString)
+        AssertArc(NewArc, 0, 0, 10, Math.PI / 2, 0)
+    End Sub
+
+    <Fact>
+    Public Sub DirectionRadiusAndLengthContinueTheSegment()
+        ' * East from (10,0), turning right on radius 10 for 5π (90°): centre (10,-10), ends at (20,-10)
+        AssertArc(RunForArc("", "CrvGenDrl" & vbLf & "0,0" & vbLf & "10,0" & vbLf & "Right" & vbLf & "10" & vbLf & (5 * Math.PI).ToString(Globalization.CultureInfo.InvariantCulture)),
+                  10, -10, 10, 0, Math.PI / 2)
+    End Sub
+
+    <Fact>
+    Public Sub RadiusAndTwoDirectionsTurnAboutTheCentre()
+        ' * From (0,0) east 10 to the centre (10,0), out north to (10,10): the quarter from 90 to 180
+        AssertArc(RunForArc("", "CrvGenRdd" & vbLf & "0,0" & vbLf & "10" & vbLf & "0" & vbLf & "90"), 10, 0, 10, Math.PI / 2, Math.PI)
+    End Sub
+
+    <Fact>
+    Public Sub QuickFitDrawsTheCircleThroughThePicks()
+        ' * Three points of the circle of radius 5 about (3,4), picked counter-clockwise from east to west
+        AssertArc(RunForArc("", "CrvQuiFit" & vbLf & "8,4" & vbLf & "3,9" & vbLf & "-2,4" & vbLf & vbLf), 3, 4, 5, 0, Math.PI)
+    End Sub
+
+    <Fact>
+    Public Sub PointAndTwoTangentsPickTheCircleNearTheFirstPick()
+        ' * Circles on both axes through (9,2): r² - 22r + 85 = 0, r = 5 or 17; picks near (5,0) and (0,5) take r = 5
+        Dim NewArc As Arc = RunForArc(AxeDwg, "CrvGenPtt" & vbLf & "9,2" & vbLf & "5,0" & vbLf & "0,5")
+        Assert.Equal(5.0, NewArc.Center.X, 6)
+        Assert.Equal(5.0, NewArc.Center.Y, 6)
+        Assert.Equal(5.0, NewArc.Radius, 6)
+        ' * Its ends are the tangent points (0,5) and (5,0)
+        Assert.Equal(Math.PI, Math.Min(NewArc.StartAngle, NewArc.EndAngle), 6)
+        Assert.Equal(1.5 * Math.PI, Math.Max(NewArc.StartAngle, NewArc.EndAngle), 6)
+    End Sub
+
+    <Fact>
+    Public Sub DrawTangentRedrawsToThePickedEndErasesAndContinues()
+        ' * Picked near (100,0): the copy runs from 110,0 to 100,0, is erased, and ARC continues from it
+        Dim CmdOut As String = ""
+        Assert.Single(RunForEnts("LINE handle=2D start=100,0,0 end=110,0,0", "CrvDrwTan" & vbLf & "Arc" & vbLf & "101,0", CmdOut))
+        Assert.Contains("Start of line: 110,0,0", CmdOut)
+        Assert.Contains("Next point: 100,0,0", CmdOut)
+        Assert.Contains("Start point of arc", CmdOut)
+    End Sub
+
+    <Fact>
+    Public Sub UnitConvertSendsTheValueInDrawingUnits()
+        ' * 100 feet in a metre drawing: factor 0.3048, 30.48 typed at the prompt waiting
+        Dim CmdOut As String = SpineRun.OpenRun("HEADER INSUNITS=6", "UC" & vbLf & "2" & vbLf & "100")
+        Assert.Contains("Resulting Scale Factor: 0.3048", CmdOut)
+        Assert.Contains("Command: 30.48", CmdOut)
     End Sub
 
     <Fact>

@@ -30,11 +30,6 @@ Public Class LabParCommands
         Application.ShowModalDialog(New FigDetReport())
     End Sub
 
-    <CommandMethod("TzGenCrdTrn")>
-    Public Shared Sub GenCrdTrn()
-        GenCmdUtils.Transform()
-    End Sub
-
     <CommandMethod("TzLabCrdPnt")>
     Public Shared Sub LabCrdPnt()
         MapLabels.CoordBlock()
@@ -254,7 +249,7 @@ Public Class LabelParcelTests
     Public Sub TransformFitsHelmertFromThreePointPairsAndMovesTheSelection()
         ' * Old to new: turned 90 degrees left, scaled by 2, moved to 100,100
         Dim RunOut As String = OpenRun("LINE handle=2A start=0,0 end=10,0",
-                                       "TzGenCrdTrn" & vbLf & "Helmert" & vbLf & "Points" & vbLf & "0,0" & vbLf & "10,0" & vbLf & "0,10" & vbLf &
+                                       "ObjCrdTrn" & vbLf & "Helmert" & vbLf & "Points" & vbLf & "0,0" & vbLf & "10,0" & vbLf & "0,10" & vbLf &
                                        "100,100" & vbLf & "100,120" & vbLf & "80,100" & vbLf & "#2A" & vbLf & vbLf & vbLf)
         Dim CurLin As Line = SpineRun.Obj(Of Line)("2A")
         Assert.True(CurLin.StartPoint.IsEqualTo(New Point3d(100, 100, 0), New Tolerance(0.000001, 0.000001)), CurLin.StartPoint.ToString)

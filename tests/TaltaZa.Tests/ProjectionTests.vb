@@ -6,8 +6,8 @@ Imports TaltaZa
 Imports WebServices
 
 ''' <summary>
-''' The IMG, MAP, PRJ and GEN commands as AppCommand.3-6 call them (those files are not built
-''' yet), so the host can run them with their prompts.
+''' The IMG commands as AppCommand.5 calls them (that file is not built yet), so the host can run
+''' them with their prompts.
 ''' </summary>
 Public Class ImgMapCommands
 
@@ -24,16 +24,6 @@ Public Class ImgMapCommands
     <CommandMethod("TzImgTmsTil")>
     Public Shared Sub ImgTmsTil()
         Application.ShowModalDialog(New ImgTmsTiles())
-    End Sub
-
-    <CommandMethod("TzMapShpMan")>
-    Public Shared Sub MapShpMan()
-        Application.ShowModalDialog(New MapShapeMan)
-    End Sub
-
-    <CommandMethod("TzMapFilPub")>
-    Public Shared Sub MapFilPub()
-        Application.ShowModalDialog(New MapPublish)
     End Sub
 
 End Class
@@ -207,14 +197,15 @@ Public Class ProjectionTests
         Dim DwgFil As String = Path.Combine(ShpFol, "shapes.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & "LWPOLYLINE v=10,20 v=30,20 v=30,50 layer=ROADS" & vbLf &
                           "LWPOLYLINE v=0,0 v=5,5 layer=ROADS" & vbLf)
+        SpineRun.LoadTaltaZa()
         Run("OPEN " & DwgFil)
         ' * Export: the open polylines, found by object type, make one polyline file (code 03)
         Dim ExpFol As String = Path.Combine(ShpFol, "Export")
-        Dim ExpOut As String = Run("TzMapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf &
+        Dim ExpOut As String = Run("MapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf &
                                    "@ExpSrc=Object Type" & vbLf & "@ExpCol" & vbLf & "@ExpPrc" & vbLf)
         Assert.True(File.Exists(Path.Combine(ExpFol, "CADLW-03.shp")), ExpOut)
         ' * Import: the file comes back as 2d polylines on the layer its Layer field names, grouped
-        Dim ImpOut As String = Run("TzMapShpMan" & vbLf & "@TabCon=Import" & vbLf & "@ImpFol=" & ExpFol & vbLf &
+        Dim ImpOut As String = Run("MapShpMan" & vbLf & "@TabCon=Import" & vbLf & "@ImpFol=" & ExpFol & vbLf &
                                    "@ImpFil" & vbLf & "@ImpPrc" & vbLf)
         Dim PlnLst As New List(Of String)
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -242,14 +233,15 @@ Public Class ProjectionTests
         ' * A road in Texas Central (US feet), near Austin
         File.WriteAllText(DwgFil, "HEADER CGEOCS=TX83-CF" & vbLf & "APPID name=DSMW_XDATA" & vbLf &
                           "LWPOLYLINE v=3115000,10071000 v=3116000,10072000 layer=ROADS color=1" & vbLf)
+        SpineRun.LoadTaltaZa()
         Run("OPEN " & DwgFil)
         ' * The file-node option is read back under the name it is saved under
         DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "MapFilPub", "KmlNod", True)
-        Run("TzMapFilPub" & vbLf & "@Cancel" & vbLf)
+        Run("MapFilPub" & vbLf & "@Cancel" & vbLf)
         Assert.True(CBool(DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "MapFilPub", "KmlNod", False)))
         ' * KML: the road's layer folder holds it in longitude, latitude
         Dim KmlFil As String = Path.Combine(PubFol, "road.kml")
-        Dim KmlOut As String = Run("TzMapFilPub" & vbLf & "@OutKml=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
+        Dim KmlOut As String = Run("MapFilPub" & vbLf & "@OutKml=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
                                    "@KmlAsc=1" & vbLf & "@PrgFor" & vbLf & "@FilNam=" & KmlFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
         Assert.True(File.Exists(KmlFil), KmlOut)
         Dim KmlTxt As String = File.ReadAllText(KmlFil)
@@ -262,7 +254,7 @@ Public Class ProjectionTests
         Assert.True(CrdLst(1)(0) > CrdLst(0)(0) AndAlso CrdLst(1)(1) > CrdLst(0)(1))
         ' * Leaflet: a page with the map set on the drawing and the road drawn on it
         Dim HtmFil As String = Path.Combine(PubFol, "road.htm")
-        Dim HtmOut As String = Run("TzMapFilPub" & vbLf & "@OutLea=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
+        Dim HtmOut As String = Run("MapFilPub" & vbLf & "@OutLea=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
                                    "@LeaBak=<None>" & vbLf & "@PrgFor" & vbLf & "@ZomIni=15" & vbLf & "@PrgFor" & vbLf &
                                    "@FilNam=" & HtmFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
         Assert.True(File.Exists(HtmFil), HtmOut)
