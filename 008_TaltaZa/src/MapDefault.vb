@@ -381,6 +381,20 @@ Public Module MapDefault
         End Set
     End Property
 
+    ''' <summary>
+    ''' Takes over the values of an edited copy of the settings (the settings dialog): each value
+    ''' that differs is set and written to the registry, except UpdChkNow, which is not kept
+    ''' between sessions.
+    ''' </summary>
+    Public Sub Save(NewSet As AppSetClass)
+        For Each SetPrp In GetType(AppSetClass).GetProperties
+            Dim NewVal As Object = SetPrp.GetValue(NewSet)
+            If Object.Equals(NewVal, SetPrp.GetValue(Current)) Then Continue For
+            SetPrp.SetValue(Current, NewVal)
+            If SetPrp.Name <> "UpdChkNow" Then Store(SetPrp.Name, NewVal)
+        Next
+    End Sub
+
     ''' <summary>The application name under which the plug-in's registry values are kept</summary>
     Public Const KeyApp As String = "TaltaZa"
 

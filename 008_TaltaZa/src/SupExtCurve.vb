@@ -42,11 +42,12 @@ Public Module SupExtCurve
 
     ''' <summary>
     ''' Add to the curve's space the offsets of a curve at a distance (left positive), raised by an
-    ''' elevation difference, and return their ids. OfsTyp names the kind of offset; every kind is
-    ''' drawn as a plain offset.
+    ''' elevation difference, and return their ids. OfsTyp is the flow direction: "R"/"Reversed"
+    ''' offsets to the other side, any other is drawn as a plain offset.
     ''' </summary>
     Public Function Offsets(CurCrv As Curve, OfsTyp As String, OfsDis As Double, ElvDif As Double) As List(Of ObjectId)
         Offsets = New List(Of ObjectId)
+        If OfsTyp.StartsWith("R", StringComparison.OrdinalIgnoreCase) Then OfsDis = -OfsDis
         Dim OwnBtr As BlockTableRecord = CurCrv.OwnerId.GetObject(OpenMode.ForWrite)
         For Each OfsObj As DBObject In CurCrv.GetOffsetCurves(OfsDis)
             Dim OfsCrv As Curve = OfsObj

@@ -6,6 +6,8 @@
 '   @Name=value        sets a control: text box text, check/radio box 1/0, numeric value, combo or
 '                      list item by its text, tab page by its text, date
 '   @Grid[row,col]=v   sets a grid cell (col is an index or a column name)
+'   @Grid[Name]=v      sets the property Name of the object a property grid shows (v as its
+'                      type converter reads it, invariant culture)
 '   @Name              clicks a button, menu or tool strip item
 '   @file=PATH         answers the next Open/Save/Folder dialog (also at the command prompt, for a
 '                      file dialog the next command opens)
@@ -201,6 +203,15 @@ Namespace Bricscad.StandIn
             Dim EqlPos As Integer = BodTxt.IndexOf("="c)
             Dim NamTxt As String = If(EqlPos < 0, BodTxt, BodTxt.Substring(0, EqlPos)).Trim
             Dim ValTxt As String = If(EqlPos < 0, Nothing, BodTxt.Substring(EqlPos + 1))
+            Dim PrgBrk As Integer = NamTxt.IndexOf("["c)
+            Dim PrpGrd As PropertyGrid = If(PrgBrk > 0, TryCast(FindNamed(FrmVal, NamTxt.Substring(0, PrgBrk)), PropertyGrid), Nothing)
+            If PrpGrd IsNot Nothing Then
+                Dim PrpDsc As System.ComponentModel.PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(PrpGrd.SelectedObject)(NamTxt.Substring(PrgBrk + 1).TrimEnd("]"c).Trim)
+                If PrpDsc Is Nothing Then Host.PrintLine("No property " & NamTxt & " in " & FrmVal.Name & ".") : Exit Sub
+                PrpDsc.SetValue(PrpGrd.SelectedObject, PrpDsc.Converter.ConvertFromInvariantString(ValTxt))
+                PrpGrd.Refresh()
+                Exit Sub
+            End If
             Dim RowIdx As Integer = -1, ColTxt As String = Nothing
             Dim BrkPos As Integer = NamTxt.IndexOf("["c)
             If BrkPos > 0 AndAlso NamTxt.EndsWith("]") Then
