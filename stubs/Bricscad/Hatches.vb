@@ -14,10 +14,11 @@ Namespace Teigha.Geometry
     Public MustInherit Class Curve2d
     End Class
 
-    Public Class LineSegment2d
+    ''' <summary>A straight 2D curve from one point to another.</summary>
+    Public MustInherit Class LinearEntity2d
         Inherits Curve2d
 
-        Public Sub New(point1 As Point2d, point2 As Point2d)
+        Protected Sub New(point1 As Point2d, point2 As Point2d)
             StartPoint = point1
             EndPoint = point2
         End Sub
@@ -26,17 +27,21 @@ Namespace Teigha.Geometry
         Public ReadOnly Property EndPoint As Point2d
     End Class
 
-    ''' <summary>A line through two points (a hatch line runs from the one to the other).</summary>
-    Public Class Line2d
-        Inherits Curve2d
+    Public Class LineSegment2d
+        Inherits LinearEntity2d
 
         Public Sub New(point1 As Point2d, point2 As Point2d)
-            StartPoint = point1
-            EndPoint = point2
+            MyBase.New(point1, point2)
         End Sub
+    End Class
 
-        Public ReadOnly Property StartPoint As Point2d
-        Public ReadOnly Property EndPoint As Point2d
+    ''' <summary>A line through two points (a hatch line runs from the one to the other).</summary>
+    Public Class Line2d
+        Inherits LinearEntity2d
+
+        Public Sub New(point1 As Point2d, point2 As Point2d)
+            MyBase.New(point1, point2)
+        End Sub
     End Class
 
     Public Class CircularArc2d
