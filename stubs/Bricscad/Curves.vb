@@ -140,6 +140,13 @@ Namespace Teigha.DatabaseServices
             Dim SclVal As Double = NewX.Length
             Return New ArcSeg(Mat.Apply(Cen), Rad * SclVal, NewX.GetNormal(), NewY.GetNormal(), AngBeg, AngSwp)
         End Function
+
+        ''' <summary>Exact: the centre's part (cx dy - cy dx) plus r² times the plan cross of the axes times the sweep.</summary>
+        Overrides Function PlanArea() As Double
+            Dim PntA As Point3d = PointAt(0), PntB As Point3d = PointAt(1)
+            Dim AxsCrs As Double = AxsX.X * AxsY.Y - AxsX.Y * AxsY.X
+            Return (Cen.X * (PntB.Y - PntA.Y) - Cen.Y * (PntB.X - PntA.X) + Rad * Rad * AxsCrs * AngSwp) / 2
+        End Function
     End Class
 
     ''' <summary>Base of curves: parameters, distances and closest points along the piece chain.</summary>

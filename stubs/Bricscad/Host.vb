@@ -12,7 +12,11 @@
 ' - (name arg ...) calls a LispFunction: strings in quotes, numbers, points as (x y z), nil, T.
 ' - Host commands: OPEN FILE, SAVEAS FILE, DUMP, NETLOAD FILE, QUIT. Native commands the plug-in
 '   sends: REGEN, REGENALL, REDRAW, ZOOM, ERASE, LINE, ARC (Enter at the first prompt of LINE or ARC
-'   continues from the last line or arc drawn, an ARC tangent to it).
+'   continues from the last line or arc drawn, an ARC tangent to it; LINE's next point takes Angle or
+'   Length, then asks both). A native command that the
+'   plug-in's Editor.Command leaves open goes on reading the script lines, as from the user.
+' - At a waiting prompt, 'NAME runs a plug-in command registered CommandFlags.Transparent; the words
+'   it sends (SendStringToExecute) answer the prompt.
 ' - Lines starting with @ act on an open dialog or palette (see Dialogs.vb).
 ' Everything is written to Console.Out, so tests can capture it with Console.SetOut.
 
@@ -46,7 +50,6 @@ Namespace Bricscad.StandIn
         Private ReadOnly FrontQ As New LinkedList(Of String)
         Private ReadOnly PendQ As New List(Of String)
         Private ReadOnly ArgStk As New Stack(Of Queue(Of String))
-        Private ArgExh As Boolean
         Private AtLinBeg As Boolean = True
         Private QuitReq As Boolean
         Private ShutDone As Boolean
@@ -54,6 +57,8 @@ Namespace Bricscad.StandIn
         ''' <summary>The command running now (CMDNAMES), or "".</summary>
         Friend CurrentCommand As String = ""
         Friend LastPoint As Point3d
+        ' * End and end direction of the last segment LINE or ARC drew, and in which drawing (kept when it is erased)
+        Private LstSegDbs As Database, LstSegEnd As Point3d, LstSegDir As Vector3d
 
         ' ------------------------------------------------------------------ public entry points
 
@@ -257,13 +262,12 @@ Namespace Bricscad.StandIn
 
         ' ------------------------------------------------------------------ input
 
-        ''' <summary>The next input line: arguments of a running Editor.Command, typed-ahead words, then the script.</summary>
+        ''' <summary>The next input line: arguments of a running Editor.Command, typed-ahead words, then the script.
+        ''' A command its arguments leave open goes on reading the typed-ahead words and the script, as from the user.</summary>
         Friend Function NextLine() As String
             If ArgStk.Count > 0 Then
                 Dim ArgQue As Queue(Of String) = ArgStk.Peek
                 If ArgQue.Count > 0 Then Return ArgQue.Dequeue()
-                If Not ArgExh Then ArgExh = True : Return ""
-                Return Nothing
             End If
             If FrontQ.Count > 0 Then
                 Dim LinTxt As String = FrontQ.First.Value
@@ -287,6 +291,11 @@ Namespace Bricscad.StandIn
             If AtLinBeg Then PmtTxt = PmtTxt.TrimStart(ChrW(10)) Else If Not PmtTxt.StartsWith(vbLf) Then PmtTxt = vbLf & PmtTxt
             Print(PmtTxt)
             Dim InpTxt As String = NextLine()
+            ' * A transparent command typed with a leading ' runs now; what it sends answers this prompt
+            Do While InpTxt IsNot Nothing AndAlso RunTransparent(InpTxt)
+                Print(PmtTxt.TrimStart(ChrW(10)))
+                InpTxt = NextLine()
+            Loop
             If InpTxt Is Nothing OrElse InpTxt.Trim.ToUpperInvariant = "*CANCEL*" Then
                 Print("*Cancel*" & vbLf)
                 Return Nothing
@@ -294,6 +303,36 @@ Namespace Bricscad.StandIn
             Print(InpTxt & vbLf)
             AtLinBeg = True
             Return InpTxt
+        End Function
+
+        ''' <summary>'NAME of a CommandFlags.Transparent plug-in command: runs it inside the waiting prompt;
+        ''' the words it sends (SendStringToExecute) are read next. False for any other answer.</summary>
+        Private Function RunTransparent(InpTxt As String) As Boolean
+            Dim TrmTxt As String = InpTxt.Trim
+            If Not TrmTxt.StartsWith("'") Then Return False
+            Dim SpcPos As Integer = TrmTxt.IndexOf(" "c)
+            Dim CmdNam As String = CleanName(If(SpcPos < 0, TrmTxt, TrmTxt.Substring(0, SpcPos)))
+            Dim CmdVal As CmdDef = Nothing
+            If Not CmdTbl.TryGetValue(CmdNam, CmdVal) Then Return False
+            If Not CmdVal.Method.GetCustomAttributes(GetType(CommandMethodAttribute), False).Cast(Of CommandMethodAttribute).Any(Function(A) A.GlobalName.Equals(CmdNam, StringComparison.OrdinalIgnoreCase) AndAlso (A.Flags And CommandFlags.Transparent) <> 0) Then Return False
+            Print(TrmTxt & vbLf)
+            AtLinBeg = True
+            If SpcPos >= 0 Then
+                Dim WrdLst As String() = TrmTxt.Substring(SpcPos + 1).Trim.Split(" "c)
+                For Idx As Integer = WrdLst.Length - 1 To 0 Step -1
+                    FrontQ.AddFirst(WrdLst(Idx))
+                Next
+            End If
+            Dim PndCnt As Integer = PendQ.Count
+            Dim OutCmd As String = CurrentCommand
+            RunCommand(CmdNam)
+            ' * Only what the transparent command sent answers the prompt; what was queued before waits
+            For Idx As Integer = PendQ.Count - 1 To PndCnt Step -1
+                FrontQ.AddFirst(PendQ(Idx))
+                PendQ.RemoveAt(Idx)
+            Next
+            PrintLine("Resuming " & OutCmd & " command.")
+            Return True
         End Function
 
         ''' <summary>SendStringToExecute: the words run after the current command (a space is Enter).</summary>
@@ -311,7 +350,7 @@ Namespace Bricscad.StandIn
             PendQ.Clear()
         End Sub
 
-        ''' <summary>Editor.Command: runs a command at once, its prompts answered by the given values.</summary>
+        ''' <summary>Editor.Command: runs a command at once, its prompts answered by the given values, then (left open) by what the user types.</summary>
         Friend Sub RunNow(ParLst As Object())
             Dim TokLst As New List(Of String)
             For Each ParVal As Object In ParLst
@@ -320,13 +359,10 @@ Namespace Bricscad.StandIn
             If TokLst.Count = 0 Then Exit Sub
             Dim CmdNam As String = TokLst(0)
             ArgStk.Push(New Queue(Of String)(TokLst.Skip(1)))
-            Dim OldExh As Boolean = ArgExh
-            ArgExh = False
             Try
                 RunCommand(CleanName(CmdNam))
             Finally
                 ArgStk.Pop()
-                ArgExh = OldExh
             End Try
         End Sub
 
@@ -550,22 +586,39 @@ Namespace Bricscad.StandIn
                 Exit Sub
             End If
             Do
-                PntRes = ActDoc.Editor.GetPoint("Next point: ")
-                If PntRes.Status <> PromptStatus.OK Then Exit Do
+                Dim NxtOpt As New PromptPointOptions("Next point: ") With {.AppendKeywordsToMessage = False}
+                NxtOpt.Keywords.Add("Angle") : NxtOpt.Keywords.Add("Length")
+                PntRes = ActDoc.Editor.GetPoint(NxtOpt)
+                Dim EndPnt As Point3d = PntRes.Value
+                If PntRes.Status = PromptStatus.Keyword Then
+                    ' * Angle or Length: both are asked, in the order of the option, and give the next point
+                    Dim AngFst As Boolean = PntRes.StringResult = "Angle"
+                    Dim AngRes As PromptDoubleResult = Nothing, LenRes As PromptDoubleResult = Nothing
+                    If AngFst Then AngRes = ActDoc.Editor.GetAngle(New PromptAngleOptions("Angle of line: "))
+                    If Not AngFst OrElse AngRes.Status = PromptStatus.OK Then LenRes = ActDoc.Editor.GetDistance("Length of line: ")
+                    If Not AngFst AndAlso LenRes.Status = PromptStatus.OK Then AngRes = ActDoc.Editor.GetAngle(New PromptAngleOptions("Angle of line: "))
+                    If AngRes Is Nothing OrElse LenRes Is Nothing OrElse AngRes.Status <> PromptStatus.OK OrElse LenRes.Status <> PromptStatus.OK Then Exit Do
+                    EndPnt = PrvPnt + New Vector3d(Math.Cos(AngRes.Value), Math.Sin(AngRes.Value), 0) * LenRes.Value
+                ElseIf PntRes.Status <> PromptStatus.OK Then
+                    Exit Do
+                End If
                 Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
                     Dim MdlRec As BlockTableRecord = CType(ActTrn.GetObject(ActDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
-                    Dim NewLin As New Line(PrvPnt, PntRes.Value)
+                    Dim NewLin As New Line(PrvPnt, EndPnt)
                     NewLin.SetDatabaseDefaults(ActDoc.Database)
                     MdlRec.AppendEntity(NewLin)
                     ActTrn.AddNewlyCreatedDBObject(NewLin, True)
                     ActTrn.Commit()
                 End Using
-                PrvPnt = PntRes.Value
+                If EndPnt <> PrvPnt Then LstSegDbs = ActDoc.Database : LstSegEnd = EndPnt : LstSegDir = PrvPnt.GetVectorTo(EndPnt).GetNormal()
+                PrvPnt = EndPnt
             Loop
         End Sub
 
-        ''' <summary>End point and end direction of the last line or arc in the current space.</summary>
+        ''' <summary>End point and end direction of the last segment LINE or ARC drew in this drawing (also when
+        ''' erased since), else of the last line or arc in the current space.</summary>
         Private Function LastLineArcEnd(Dbs As Database, ByRef EndPnt As Point3d, ByRef EndDir As Vector3d) As Boolean
+            If LstSegDbs Is Dbs Then EndPnt = LstSegEnd : EndDir = LstSegDir : Return True
             For Each EntVal As Entity In Enumerable.Reverse(Dbs.ModelEntities())
                 If TypeOf EntVal Is Line Then
                     Dim CurLin As Line = CType(EntVal, Line)
@@ -588,7 +641,7 @@ Namespace Bricscad.StandIn
         Private Sub NativeArc()
             Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim PntRes As PromptPointResult = ActDoc.Editor.GetPoint("Start point of arc or [Center]: ")
-            Dim NewArc As Arc = Nothing
+            Dim NewArc As Arc = Nothing, IsCcw As Boolean
             If PntRes.Status = PromptStatus.OK Then
                 Dim BegPnt As Point3d = PntRes.Value
                 PntRes = ActDoc.Editor.GetPoint("Second point of arc: ")
@@ -601,6 +654,7 @@ Namespace Bricscad.StandIn
                 Dim EndAng As Double = Math.Atan2(PntRes.Value.Y - CirArc.Center.Y, PntRes.Value.X - CirArc.Center.X)
                 ' * Entity arcs run counter-clockwise: a clockwise pick order is stored from its end
                 If CirArc.Normal.Z < 0 Then NewArc = New Arc(CirArc.Center, CirArc.Radius, EndAng, BegAng) Else NewArc = New Arc(CirArc.Center, CirArc.Radius, BegAng, EndAng)
+                IsCcw = CirArc.Normal.Z >= 0
             ElseIf PntRes.Status = PromptStatus.None Then
                 Dim BegPnt As Point3d, TanDir As Vector3d
                 If Not LastLineArcEnd(ActDoc.Database, BegPnt, TanDir) Then Exit Sub
@@ -617,6 +671,7 @@ Namespace Bricscad.StandIn
                 Dim EndAng As Double = Math.Atan2(PntRes.Value.Y - CenPnt.Y, PntRes.Value.X - CenPnt.X)
                 ' * A centre on the left turns counter-clockwise
                 If RadVal > 0 Then NewArc = New Arc(CenPnt, RadVal, BegAng, EndAng) Else NewArc = New Arc(CenPnt, -RadVal, EndAng, BegAng)
+                IsCcw = RadVal > 0
             Else
                 Exit Sub
             End If
@@ -627,6 +682,9 @@ Namespace Bricscad.StandIn
                 ActTrn.AddNewlyCreatedDBObject(NewArc, True)
                 ActTrn.Commit()
             End Using
+            ' * The arc ends at the last point given, turning the way it was drawn
+            LstSegDbs = ActDoc.Database : LstSegEnd = PntRes.Value
+            LstSegDir = Vector3d.ZAxis.CrossProduct(NewArc.Center.GetVectorTo(PntRes.Value)).GetNormal() * If(IsCcw, 1.0, -1.0)
         End Sub
 
         ' ------------------------------------------------------------------ LISP
