@@ -331,7 +331,7 @@ Namespace Bricscad.StandIn
                 FrontQ.AddFirst(PendQ(Idx))
                 PendQ.RemoveAt(Idx)
             Next
-            PrintLine("Resuming " & OutCmd & " command.")
+            If OutCmd <> "" Then PrintLine("Resuming " & OutCmd & " command.")
             Return True
         End Function
 
