@@ -25,6 +25,9 @@ Public NotInheritable Class GenBrowser
 
     Private Const RegApp As String = "DotNetSupp"
 
+    ''' <summary>The last report made in each browser, for a browser without an engine that gives its page back.</summary>
+    Private Shared ReadOnly RepHtm As New System.Runtime.CompilerServices.ConditionalWeakTable(Of WebBrowser, String)
+
 #Region "Report settings"
 
     ''' <summary>
@@ -159,6 +162,8 @@ Public NotInheritable Class GenBrowser
         End If
         AppendPairs(HtmBld, FtrDic)
         HtmBld.AppendLine("</body></html>")
+        RepHtm.Remove(WebObj)
+        RepHtm.Add(WebObj, HtmBld.ToString)
         WebObj.DocumentText = HtmBld.ToString
     End Sub
 
@@ -259,6 +264,7 @@ Public NotInheritable Class GenBrowser
         Catch ex As Exception
             HtmStr = Nothing
         End Try
+        If String.IsNullOrEmpty(HtmStr) Then RepHtm.TryGetValue(WebObj, HtmStr)
         Return If(HtmStr, "")
     End Function
 
