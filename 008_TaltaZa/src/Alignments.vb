@@ -82,4 +82,21 @@ Public Module Alignments
         GetList.Sort(StringComparer.OrdinalIgnoreCase)
     End Function
 
+    ''' <summary>
+    ''' Return the point at a station and offset of an alignment (offset positive to the right, as
+    ''' StationOffset gives it), at the curve's elevation there. False when the station falls
+    ''' outside the alignment.
+    ''' </summary>
+    Public Function PointAt(AliInf As AlignInfo, StaVal As Double, OfsVal As Double, ByRef PntLoc As Point3d) As Boolean
+        If Not AliInf.HorOid.IsValid Then Return False
+        If StaVal < AliInf.BegSta - 0.000001 OrElse StaVal > AliInf.EndSta + 0.000001 Then Return False
+        Dim AliCrv As Curve = AliInf.HorOid.GetObject(OpenMode.ForRead)
+        Dim CrvLen As Double = AliCrv.GetDistanceAtParameter(AliCrv.EndParam)
+        Dim CrvPnt As Point3d = AliCrv.GetPointAtDist(Math.Max(0, Math.Min(CrvLen, StaVal - AliInf.BegSta)))
+        ' * Right of the direction of travel is the direction turned clockwise
+        Dim CrvDir As Vector3d = AliCrv.GetFirstDerivative(CrvPnt).GetNormal
+        PntLoc = CrvPnt + New Vector3d(CrvDir.Y, -CrvDir.X, 0) * OfsVal
+        Return True
+    End Function
+
 End Module
