@@ -572,6 +572,22 @@ Namespace Bricscad.EditorInput
 
         Public Event PointMonitor As PointMonitorEventHandler
 
+        ''' <summary>While on, a point typed at the command prompt moves the cursor there: the point monitor runs.</summary>
+        Friend Property ForcedPick As Boolean
+
+        Public Sub TurnForcedPickOn()
+            ForcedPick = True
+        End Sub
+
+        Public Sub TurnForcedPickOff()
+            ForcedPick = False
+        End Sub
+
+        ''' <summary>The cursor moved to a point typed at the command prompt (forced picking on).</summary>
+        Friend Sub MoveCursor(PntVal As Point3d)
+            RaisePointMonitor(PntVal)
+        End Sub
+
         Public Property CurrentUserCoordinateSystem As Matrix3d = Matrix3d.Identity
 
         ''' <summary>The stand-in has no viewports.</summary>

@@ -367,6 +367,11 @@ Namespace Bricscad.StandIn
                 CallLisp(TrmTxt)
                 Exit Sub
             End If
+            Dim CurPnt As Point3d
+            If Application.DocumentManager.MdiActiveDocument IsNot Nothing AndAlso Application.DocumentManager.MdiActiveDocument.Editor.ForcedPick AndAlso TryPoint(TrmTxt, CurPnt) Then
+                Application.DocumentManager.MdiActiveDocument.Editor.MoveCursor(CurPnt)
+                Exit Sub
+            End If
             Dim SpcPos As Integer = TrmTxt.IndexOf(" "c)
             Dim CmdNam As String = CleanName(If(SpcPos < 0, TrmTxt, TrmTxt.Substring(0, SpcPos)))
             Dim RstTxt As String = If(SpcPos < 0, "", TrmTxt.Substring(SpcPos + 1).Trim)
