@@ -29,10 +29,11 @@ Partial Public Module PntCmdUtils
     ''' <summary>
     ''' Add survey points at locations, numbered on from a starting number the user confirms, with
     ''' a description when the settings ask for one (and an elevation for a single point when
-    ''' AskElv and the settings ask for it). Runs inside the caller's transaction; returns the
-    ''' new points (none when a prompt was cancelled or a number is taken).
+    ''' AskElv and the settings ask for it); descriptions of their own (DesLst) are not asked.
+    ''' Runs inside the caller's transaction; returns the new points (none when a prompt was
+    ''' cancelled or a number is taken).
     ''' </summary>
-    Private Function AddNew(LocLst As List(Of Point3d), DesStr As String, Optional AskElv As Boolean = True) As List(Of SurveyPoint)
+    Private Function AddNew(LocLst As List(Of Point3d), DesStr As String, Optional AskElv As Boolean = True, Optional DesLst As List(Of String) = Nothing) As List(Of SurveyPoint)
         AddNew = New List(Of SurveyPoint)
         If LocLst.Count = 0 Then Exit Function
         Dim NumOpt As New PromptIntegerOptions(vbCrLf & "DS> Starting Point Number:")
@@ -50,7 +51,7 @@ Partial Public Module PntCmdUtils
                 Exit Function
             End If
         Next
-        If MapDefault.Current.PntPmtDes Then
+        If MapDefault.Current.PntPmtDes AndAlso DesLst Is Nothing Then
             Dim DesOpt As New PromptStringOptions(vbCrLf & "DS> Description:")
             DesOpt.AllowSpaces = True
             DesOpt.DefaultValue = DesStr
@@ -71,7 +72,7 @@ Partial Public Module PntCmdUtils
             Dim SurPnt As New SurveyPoint
             SurPnt.Point = (NumRes.Value + NumIdx).ToString
             SurPnt.Location = LocLst(NumIdx)
-            SurPnt.RawDescription = If(DesStr, "")
+            SurPnt.RawDescription = If(DesLst Is Nothing, If(DesStr, ""), DesLst(NumIdx))
             SurPnt.FullDescription = SurPnt.RawDescription
             AddNew.Add(SurPnt)
         Next

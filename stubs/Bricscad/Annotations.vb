@@ -482,6 +482,11 @@ Namespace Teigha.DatabaseServices
             VtxLst.Add(point)
         End Sub
 
+        ''' <summary>The arrow head end of the leader line.</summary>
+        Public Function GetFirstVertex(leaderLineIndex As Integer) As Point3d
+            Return VtxLst(0)
+        End Function
+
         Friend CntTyp As ContentType = ContentType.MTextContent
         Friend BlkIdn As ObjectId
         Friend BlkScl As New Scale3d(1)
