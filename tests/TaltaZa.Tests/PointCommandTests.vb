@@ -61,6 +61,16 @@ Public Class PointCommandTests
     End Sub
 
     <Fact>
+    Public Sub Pn2AndPn3AnswerAWaitingPointPromptByNumber()
+        ' * Transparent 'PN3 / 'PN2 at LINE's prompts (needs the host's transparent commands)
+        Dim CmdOut As String = RunPnt("LINE|'PN3|2|'PN2|3|'PN2|77|*CANCEL*")
+        Assert.Contains("DS> Point 77 Not Found !", CmdOut)
+        Dim NewLin As Line = Assert.Single(Ents(Of Line)())
+        Assert.Equal(New Point3d(100, 0, 20), NewLin.StartPoint)
+        Assert.Equal(New Point3d(100, 100, 0), NewLin.EndPoint)
+    End Sub
+
+    <Fact>
     Public Sub HppReportsThePointUnderATypedCursorWhileOn()
         MapDefault.Current.PntSymNam = "PNT"
         Try
