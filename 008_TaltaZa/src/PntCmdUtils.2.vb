@@ -226,7 +226,7 @@ Partial Public Module PntCmdUtils
             End If
             Dim MdlSpc As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
             For Each PlyPnt As List(Of Point3d) In PlyLst
-                SupExtBlockRec.AddLwPolyline(MdlSpc, PlyPnt.Select(Function(CurPnt) SupExtPoint3d.Flattened(CurPnt, 0)).ToList, Nothing).Closed = True
+                SupExtBlockRec.AddLwPolyline(MdlSpc, PlyPnt, Nothing).Closed = True
             Next
             ActTrn.Commit()
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Wrapped " & PntLst.Count & " Points: " & PlyLst.Count & " Outline(s), " &

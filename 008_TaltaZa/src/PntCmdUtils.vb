@@ -197,6 +197,7 @@ Partial Public Module PntCmdUtils
     ''' answers that prompt with the survey point's location, in 2D (elevation 0) or 3D.
     ''' </summary>
     Public Sub TransCmd(DimNum As Integer)
+        SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
         Dim NamOpt As New PromptStringOptions(vbCrLf & "DS> Point Number:")
         NamOpt.AllowSpaces = False
         Dim NamRes As PromptResult = SupExtEditor.ActEdt.GetString(NamOpt)

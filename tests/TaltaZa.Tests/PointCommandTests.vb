@@ -125,6 +125,25 @@ Public Class PointCommandTests
         AssertAt(PntNow()("5"), 50, 0, 5)
     End Sub
 
+    <Fact>
+    Public Sub NewPointsAskDescriptionAndElevationWhenTheSettingsSaySo()
+        GenRegistry.RegPutValue("TaltaZa", "PntSetNxt", "NxtNum", 0)
+        MapDefault.Current.PntPmtDes = True
+        MapDefault.Current.PntPmtElv = True
+        Try
+            ' * A single new point asks both, a run of points only the description
+            SpineRun.OpenRun(PntDwg, "PntIntPts" & vbLf & "1" & vbLf & "3" & vbLf & "2" & vbLf & "4" & vbLf & vbLf & "MH 12" & vbLf & "99.5" & vbLf &
+                             "PntAddInt" & vbLf & "1" & vbLf & "2" & vbLf & "Count" & vbLf & "1" & vbLf & vbLf & "EP" & vbLf)
+        Finally
+            MapDefault.Current.PntPmtDes = False
+            MapDefault.Current.PntPmtElv = False
+        End Try
+        AssertAt(PntNow()("5"), 50, 50, 99.5)
+        Assert.Equal("MH 12", PntNow()("5").RawDescription)
+        AssertAt(PntNow()("6"), 50, 0, 15)
+        Assert.Equal("EP", PntNow()("6").RawDescription)
+    End Sub
+
     ' ------------------------------------------------------------------ intersections
 
     <Fact>
