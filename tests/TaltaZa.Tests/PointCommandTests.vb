@@ -333,8 +333,14 @@ Public Class PointCommandTests
 
     <Fact>
     Public Sub PntInqInvReportsBearingDistancesAndSlopeFromPointToPoint()
+        Dim OldAzi As Boolean = MapDefault.Current.GenUseAzi
         MapDefault.Current.GenUseAzi = False
-        Dim CmdOut As String = RunPnt("PntInqInv|1|3|4|")
+        Dim CmdOut As String
+        Try
+            CmdOut = RunPnt("PntInqInv|1|3|4|")
+        Finally
+            MapDefault.Current.GenUseAzi = OldAzi
+        End Try
         Assert.Contains("DS> Bearing: N 45°00'00"" E  Distance: 141.421  Slope Distance: 142.829  Elev Diff: 20.000  Slope: 14.14%", CmdOut)
         Assert.Contains("DS> Bearing: S 90°00'00"" W  Distance: 100.000", CmdOut)
     End Sub
