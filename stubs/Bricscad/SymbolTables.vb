@@ -482,6 +482,15 @@ Namespace Teigha.DatabaseServices
             EntTbl.Remove(KeyVal)
         End Sub
 
+        ''' <summary>Gives an entry a new key; the object stays the same.</summary>
+        Public Sub SetName(oldName As String, newName As String)
+            Dim EntIdn As ObjectId = GetAt(oldName)
+            If Contains(newName) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateKey)
+            TouchMe()
+            EntTbl.Remove(oldName)
+            EntTbl(newName) = EntIdn
+        End Sub
+
         Friend Function AddEntry(KeyVal As String, ObjVal As DBObject) As ObjectId
             Return SetAt(KeyVal, ObjVal)
         End Function

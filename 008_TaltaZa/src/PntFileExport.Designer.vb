@@ -1,0 +1,161 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class PntFileExport
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.FrmLyo = New System.Windows.Forms.TableLayoutPanel()
+        Me.SrcLbl = New System.Windows.Forms.Label()
+        Me.PntSrc = New System.Windows.Forms.ComboBox()
+        Me.FmtLbl = New System.Windows.Forms.Label()
+        Me.FilFmt = New System.Windows.Forms.ComboBox()
+        Me.DelLbl = New System.Windows.Forms.Label()
+        Me.FilDel = New System.Windows.Forms.ComboBox()
+        Me.BtnLyo = New System.Windows.Forms.FlowLayoutPanel()
+        Me.Accept = New System.Windows.Forms.Button()
+        Me.Cancel = New System.Windows.Forms.Button()
+        Me.FrmLyo.SuspendLayout()
+        Me.BtnLyo.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'FrmLyo
+        '
+        Me.FrmLyo.ColumnCount = 3
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.FrmLyo.Controls.Add(Me.SrcLbl, 0, 0)
+        Me.FrmLyo.Controls.Add(Me.PntSrc, 1, 0)
+        Me.FrmLyo.SetColumnSpan(Me.PntSrc, 2)
+        Me.FrmLyo.Controls.Add(Me.FmtLbl, 0, 1)
+        Me.FrmLyo.Controls.Add(Me.FilFmt, 1, 1)
+        Me.FrmLyo.SetColumnSpan(Me.FilFmt, 2)
+        Me.FrmLyo.Controls.Add(Me.DelLbl, 0, 2)
+        Me.FrmLyo.Controls.Add(Me.FilDel, 1, 2)
+        Me.FrmLyo.SetColumnSpan(Me.FilDel, 2)
+        Me.FrmLyo.Controls.Add(Me.BtnLyo, 0, 3)
+        Me.FrmLyo.SetColumnSpan(Me.BtnLyo, 3)
+        Me.FrmLyo.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FrmLyo.Name = "FrmLyo"
+        Me.FrmLyo.RowCount = 4
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle())
+        '
+        'SrcLbl
+        '
+        Me.SrcLbl.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.SrcLbl.AutoSize = True
+        Me.SrcLbl.Name = "SrcLbl"
+        Me.SrcLbl.Text = "Points:"
+        '
+        'PntSrc
+        '
+        Me.PntSrc.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PntSrc.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PntSrc.Name = "PntSrc"
+        Me.PntSrc.TabIndex = 0
+        '
+        'FmtLbl
+        '
+        Me.FmtLbl.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.FmtLbl.AutoSize = True
+        Me.FmtLbl.Name = "FmtLbl"
+        Me.FmtLbl.Text = "Format:"
+        '
+        'FilFmt
+        '
+        Me.FilFmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.FilFmt.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FilFmt.Name = "FilFmt"
+        Me.FilFmt.TabIndex = 1
+        '
+        'DelLbl
+        '
+        Me.DelLbl.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.DelLbl.AutoSize = True
+        Me.DelLbl.Name = "DelLbl"
+        Me.DelLbl.Text = "Delimiter:"
+        '
+        'FilDel
+        '
+        Me.FilDel.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.FilDel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FilDel.Name = "FilDel"
+        Me.FilDel.TabIndex = 2
+        '
+        'BtnLyo
+        '
+        Me.BtnLyo.AutoSize = True
+        Me.BtnLyo.Controls.AddRange(New System.Windows.Forms.Control() {Me.Cancel, Me.Accept})
+        Me.BtnLyo.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.BtnLyo.FlowDirection = System.Windows.Forms.FlowDirection.RightToLeft
+        Me.BtnLyo.Name = "BtnLyo"
+        '
+        'Accept
+        '
+        Me.Accept.AutoSize = True
+        Me.Accept.Name = "Accept"
+        Me.Accept.TabIndex = 3
+        Me.Accept.Text = "Export..."
+        Me.Accept.UseVisualStyleBackColor = True
+        '
+        'Cancel
+        '
+        Me.Cancel.AutoSize = True
+        Me.Cancel.Name = "Cancel"
+        Me.Cancel.TabIndex = 4
+        Me.Cancel.Text = "Close"
+        Me.Cancel.UseVisualStyleBackColor = True
+        '
+        'PntFileExport
+        '
+        Me.AcceptButton = Me.Accept
+        Me.CancelButton = Me.Cancel
+        Me.ClientSize = New System.Drawing.Size(420, 180)
+        Me.Controls.Add(Me.FrmLyo)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "PntFileExport"
+        Me.Padding = New System.Windows.Forms.Padding(3)
+        Me.ShowIcon = False
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "Export Point File"
+        Me.BtnLyo.ResumeLayout(False)
+        Me.BtnLyo.PerformLayout()
+        Me.FrmLyo.ResumeLayout(False)
+        Me.FrmLyo.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents FrmLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents SrcLbl As System.Windows.Forms.Label
+    Friend WithEvents PntSrc As System.Windows.Forms.ComboBox
+    Friend WithEvents FmtLbl As System.Windows.Forms.Label
+    Friend WithEvents FilFmt As System.Windows.Forms.ComboBox
+    Friend WithEvents DelLbl As System.Windows.Forms.Label
+    Friend WithEvents FilDel As System.Windows.Forms.ComboBox
+    Friend WithEvents BtnLyo As System.Windows.Forms.FlowLayoutPanel
+    Friend WithEvents Accept As System.Windows.Forms.Button
+    Friend WithEvents Cancel As System.Windows.Forms.Button
+End Class
