@@ -54,7 +54,7 @@ Public Class PntFileText
             Exit Sub
         End If
         IO.File.WriteAllText(FilNam.Text, FilTxt.Text)
-        EchoString(ActEdt, "DS> (" & FilTxt.Lines.Length.ToString & ") Lines Saved to [" & FilNam.Text & "]", True)
+        EchoString(ActEdt, "DS> Point File Saved [" & FilNam.Text & "]", True)
     End Sub
 
     Private Sub Cancel_Click(sender As Object, e As EventArgs) Handles Cancel.Click

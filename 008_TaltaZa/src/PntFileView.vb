@@ -60,7 +60,7 @@ Public Class PntFileView
         Next
         WrkGrd.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
         EchoString(ActEdt, "DS> (" & PtsFil.SurveyPoints.Count.ToString & ") Points Read in Format " & PtsFil.ColumnOrder &
-                   If(PtsFil.SurveyPoints.Count > 0, ": " & Points.RangeString(PtsFil.SurveyPoints.Select(Function(SurPnt) SurPnt.Point).ToList), "") &
+                   If(PtsFil.ColumnOrder.Contains("P") AndAlso PtsFil.SurveyPoints.Count > 0, ": " & Points.RangeString(PtsFil.SurveyPoints.Select(Function(SurPnt) SurPnt.Point).ToList), "") &
                    If(SkpCnt > 0, ", (" & SkpCnt.ToString & ") Lines Skipped", ""), True)
     End Sub
 
