@@ -155,7 +155,7 @@ Partial Class PntGroupMgr
         'PntGroupMgr
         '
         Me.CancelButton = Me.Cancel
-        Me.ClientSize = New System.Drawing.Size(520, 320)
+        Me.ClientSize = New System.Drawing.Size(600, 320)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
         Me.MinimizeBox = False

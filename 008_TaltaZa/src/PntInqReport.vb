@@ -8,9 +8,6 @@ Imports Teigha.DatabaseServices
 ''' </summary>
 Public Class PntInqReport
 
-    ''' <summary>Used as the help topic</summary>
-    Private ObjKey As String = "PntInqRep"
-
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If DarkTheme(ActEdt) Then GenForms.SetDark(Me, AppSupport.AppUseBlu)
         If Not Debugger.IsAttached Then Me.Text = "TaltaZa " & Me.Text

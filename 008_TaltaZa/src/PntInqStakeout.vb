@@ -9,9 +9,6 @@ Imports Teigha.DatabaseServices
 ''' </summary>
 Public Class PntInqStakeout
 
-    ''' <summary>Used as the help topic</summary>
-    Private ObjKey As String = "PntInqStk"
-
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If DarkTheme(ActEdt) Then GenForms.SetDark(Me, AppSupport.AppUseBlu)
         If Not Debugger.IsAttached Then Me.Text = "TaltaZa " & Me.Text

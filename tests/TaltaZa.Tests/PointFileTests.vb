@@ -63,7 +63,7 @@ Public Class PointFileTests
         Dim NezFil As String = TmpFil("imp.nez", "1020 5020 98" & vbLf & "1030  5030  97" & vbLf)
         Dim PnzFil As String = TmpFil("imp.pnz", "2,1,1,1,X" & vbLf & "9,1040,5040,96,MH" & vbLf)
         Dim RunOut As String = RunPnt("PntFilImp" & vbLf & "@FilNam=" & NezFil & vbLf & "@FilFmt=NEZ" & vbLf & "@FilDel=Space" & vbLf & "@ChkNum=1" & vbLf & "@Accept" & vbLf &
-                                      "PntFilImp" & vbLf & "@FilNam=" & PnzFil & vbLf & "@FilFmt=PNEZD" & vbLf & "@FilDel=Comma" & vbLf & "@Accept" & vbLf & "DUMP")
+                                      "PntFilImp" & vbLf & "@FilNam=" & PnzFil & vbLf & "@FilFmt=PNEZD" & vbLf & "@FilDel=Comma" & vbLf & "@ChkNum=1" & vbLf & "@Accept" & vbLf & "DUMP")
         Assert.Contains("DS> (2) Points Imported", RunOut)
         Assert.Contains("DS> (1) Points Imported", RunOut)
         Assert.Contains("text=5 tag=POINT", RunOut)
