@@ -49,8 +49,14 @@ Public Class TinSurface
         If AddDwg AndAlso TriLst.Count > 0 Then WriteBlock()
     End Sub
 
+    ''' <summary>Take triangles as they are, without triangulating (for edited or imported surfaces)</summary>
+    Public Sub SetTriangles(NewTri As List(Of Triangle))
+        TriLst = New List(Of Triangle)(NewTri)
+        CelDic = Nothing
+    End Sub
+
     ''' <summary>Write the triangles as the surface block Name and reference it in model space</summary>
-    Private Sub WriteBlock()
+    Public Sub WriteBlock()
         Dim ActDbs As Database = SupExtDatabase.ActDbs
         If GenStrings.IsInvalid(Name) Then Name = GenDateTime.DateTimeKey(Nothing)
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction

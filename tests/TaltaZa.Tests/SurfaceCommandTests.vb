@@ -1,0 +1,102 @@
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports TaltaZa
+
+''' <summary>The SUR commands of AppCommand.5 that SurCmdUtils carries, through their real names.</summary>
+Public Class SurfaceCommandTests
+
+    ''' <summary>A surface block of 3D faces, each given as its three corners.</summary>
+    Private Shared Function SurfaceBlock(BlkHnd As String, SurNam As String, ParamArray FacLst As String()) As String
+        Dim BlkTxt As String = "BLOCK handle=" & BlkHnd & " name=" & SurNam & " comments=""" & AppSupport.AppSurBlk & """" & vbLf
+        For Each FacTxt As String In FacLst
+            Dim CrnLst As String() = FacTxt.Split(" "c)
+            BlkTxt &= "3DFACE owner=" & BlkHnd & " v=" & CrnLst(0) & " v=" & CrnLst(1) & " v=" & CrnLst(2) & " v=" & CrnLst(2) & vbLf
+        Next
+        Return BlkTxt
+    End Function
+
+    ''' <summary>The plane z = x + 2y over 10 x 10 as the surface P, in two triangles</summary>
+    Private Shared ReadOnly PlnSur As String = SurfaceBlock("50", "P", "0,0,0 10,0,10 10,10,30", "0,0,0 10,10,30 0,10,20")
+
+    ''' <summary>The triangles of a drawing surface</summary>
+    Private Shared Function SurTri(SurNam As String) As List(Of Triangle)
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Return Surfaces.Triangles(SurNam)
+        End Using
+    End Function
+
+    ''' <summary>The elevation of a drawing surface under a point</summary>
+    Private Shared Function SurElv(SurNam As String, PntX As Double, PntY As Double) As Double
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Return Surfaces.ElevAtPoint(New Point3d(PntX, PntY, 0), SurNam)
+        End Using
+    End Function
+
+    Private Shared Function TmpFile(FilNam As String) As String
+        Return Path.Combine(Path.GetTempPath, "surcmd_" & FilNam)
+    End Function
+
+    <Fact>
+    Public Sub SurQuiMakTriangulatesPointsInsideATaggedBoundary()
+        Dim DwgTxt As String = "APPID name=DSMW_BOUNDTAG" & vbLf & "POINT position=0,0,10" & vbLf & "POINT position=10,0,20" & vbLf &
+            "POINT position=10,10,30" & vbLf & "POINT position=0,10,20" & vbLf & "POINT position=5,5,15" & vbLf &
+            "POLYLINE3D v=1,1,11 v=9,1,19 v=9,9,27 v=1,9,19 closed=1 x1001=DSMW_BOUNDTAG"
+        Assert.Contains("DS> Surface Q: 4 Triangles", OpenRun(DwgTxt, "SurQuiMak" & vbLf & "ALL" & vbLf & vbLf & "Q"))
+        Assert.All(SurTri("Q"), Sub(CurTri) Assert.All(CurTri.Points, Sub(CrnPnt) Assert.InRange(CrnPnt.X, 1.0, 9.0)))
+    End Sub
+
+    <Fact>
+    Public Sub SurFilImpKeepsTheTrianglesOfASurfaceFile()
+        ' * Four corners but one triangle: a triangulation would make two
+        Dim TinFil As String = TmpFile("one.ts")
+        File.WriteAllText(TinFil, "GOCAD TSURF 1" & vbLf & "VRTX 1 0 0 1" & vbLf & "VRTX 2 10 0 2" & vbLf & "VRTX 3 10 10 3" & vbLf & "VRTX 4 0 10 4" & vbLf & "TRGL 1 2 3" & vbLf & "END" & vbLf)
+        Dim CmdOut As String = OpenRun("", "SurFilImp" & vbLf & "@file=" & TinFil & vbLf & "T1")
+        Assert.True(CmdOut.Contains("DS> Surface Name <surcmd_one>: T1" & vbLf & "DS> Surface T1: 1 Triangles"), CmdOut)
+        Assert.Equal(2.5, SurElv("T1", 10, 5), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurExpPtsWritesEachCornerOnce()
+        Dim XyzFil As String = TmpFile("pts.xyz")
+        Assert.Contains("DS> 4 Points Written To surcmd_pts.xyz", OpenRun(PlnSur, "SurExpPts" & vbLf & "P" & vbLf & "@file=" & XyzFil))
+        Assert.Contains("10.000 10.000 30.000", File.ReadAllLines(XyzFil))
+    End Sub
+
+    <Fact>
+    Public Sub SurCnvMesSplitsQuadFacesIntoTwoTriangles()
+        Dim DwgTxt As String = "3DFACE handle=A1 v=0,0,1 v=10,0,2 v=10,10,3 v=0,10,4" & vbLf & "3DFACE handle=A2 v=10,0,2 v=20,0,3 v=10,10,3 v=10,10,3"
+        Assert.Contains("DS> Surface M: 3 Triangles", OpenRun(DwgTxt, "SurCnvMes" & vbLf & "ALL" & vbLf & vbLf & "M"))
+        Assert.Equal(2.75, SurElv("M", 15, 2.5), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurCnvTypTurnsASurfaceIntoAGridAndBack()
+        Assert.Contains("DS> Surface P: 32 Triangles", OpenRun(PlnSur, "SurCnvTyp" & vbLf & "P" & vbLf & "Grid" & vbLf & "2.5"))
+        Assert.Equal(2.5 + 2 * 7.5, SurElv("P", 2.5, 7.5), 6)
+        ' * Back to a TIN: the 25 grid nodes triangulated again
+        Assert.Contains("DS> Surface P: 32 Triangles", HostRun.Run("SurCnvTyp" & vbLf & "P" & vbLf & "Tin"))
+    End Sub
+
+    <Fact>
+    Public Sub SurTinGrdWritesAGridFileAndRefusesAZeroCellSize()
+        Dim AscFil As String = TmpFile("grd.asc")
+        Assert.Contains("DS> Cell Size Must Be Positive!", OpenRun(PlnSur, "SurTinGrd" & vbLf & "P" & vbLf & "0"))
+        Assert.Contains("DS> Grid 3 x 3 Written To surcmd_grd.asc", HostRun.Run("SurTinGrd" & vbLf & "P" & vbLf & "5" & vbLf & "@file=" & AscFil))
+        ' * North row first: the nodes at y = 10, then 5, then 0; off the lower right triangle nothing
+        Assert.Equal({"20 25 30", "10 15 20", "0 5 10"}, File.ReadAllLines(AscFil).Skip(6).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub SurCnvSecPutsSectionVerticesBackOnTheirSampleLines()
+        ' * Offsets -10, 0, 10 at view heights 10, 20, 10 above the datum, vertical scale 2
+        Dim DwgTxt As String = "LINE handle=B1 start=0,0,0 end=20,0,0" & vbLf & "LINE handle=B2 start=0,30,0 end=20,30,0" & vbLf &
+            "LWPOLYLINE handle=C1 v=90,110 v=100,120 v=110,110" & vbLf & "LWPOLYLINE handle=C2 v=90,210 v=100,220 v=110,210"
+        Dim CmdOut As String = OpenRun(DwgTxt, "SurCnvSec" & vbLf & "#B1" & vbLf & "#C1" & vbLf & "100,100" & vbLf & "50" & vbLf & "2" & vbLf &
+                                       "#B2" & vbLf & "#C2" & vbLf & "100,200" & vbLf & "60" & vbLf & "2" & vbLf & vbLf & "S")
+        Assert.Contains("DS> 2 Sections, 6 Points", CmdOut)
+        Dim CrnLst As List(Of Point3d) = SurTri("S").SelectMany(Function(CurTri) CurTri.Points).ToList
+        Assert.Contains(New Point3d(10, 0, 60), CrnLst)
+        Assert.Contains(New Point3d(20, 30, 65), CrnLst)
+    End Sub
+
+End Class
