@@ -32,6 +32,13 @@ Public Class SurfaceCommandTests
         End Using
     End Function
 
+    ''' <summary>The entities of a type in model space</summary>
+    Private Shared Function AllOf(Of T As Entity)() As List(Of T)
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Return SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForRead).Cast(Of ObjectId).Select(Function(EntOid) TryCast(EntOid.GetObject(OpenMode.ForRead), T)).Where(Function(CurEnt) CurEnt IsNot Nothing).ToList
+        End Using
+    End Function
+
     Private Shared Function TmpFile(FilNam As String) As String
         Return Path.Combine(Path.GetTempPath, "surcmd_" & FilNam)
     End Function
@@ -97,6 +104,82 @@ Public Class SurfaceCommandTests
         Dim CrnLst As List(Of Point3d) = SurTri("S").SelectMany(Function(CurTri) CurTri.Points).ToList
         Assert.Contains(New Point3d(10, 0, 60), CrnLst)
         Assert.Contains(New Point3d(20, 30, 65), CrnLst)
+    End Sub
+
+    <Fact>
+    Public Sub SurDrwBndDrawsTheOutlineAsAClosed3dPolyline()
+        Assert.Contains("DS> 1 Surface Boundaries Drawn", OpenRun(PlnSur, "SurDrwBnd" & vbLf & "P"))
+        Dim BndPl3 As Polyline3d = Assert.Single(AllOf(Of Polyline3d))
+        Assert.True(BndPl3.Closed)
+        Assert.Equal(4, SupExtEntity.Points(BndPl3, New PointParms(-1.0#)).Count)
+    End Sub
+
+    <Fact>
+    Public Sub SurConLabPutsTheElevationAlongEachContourCrossed()
+        Dim DwgTxt As String = "HEADER TEXTSIZE=2.5" & vbLf & "LWPOLYLINE handle=C1 v=0,0 v=50,50 elevation=5" & vbLf & "LWPOLYLINE handle=C2 v=0,10 v=50,60 elevation=10"
+        Assert.Contains("DS> 2 Contour Labels Placed", OpenRun(DwgTxt, "SurConLab" & vbLf & "ALL" & vbLf & vbLf & "0,20" & vbLf & "20,0"))
+        Dim LabTxt As List(Of DBText) = AllOf(Of DBText).OrderBy(Function(CurTxt) CurTxt.AlignmentPoint.X).ToList
+        Assert.Equal({"10", "5"}, LabTxt.Select(Function(CurTxt) CurTxt.TextString).ToArray)
+        Assert.Equal(New Point3d(5, 15, 10), LabTxt(0).AlignmentPoint)
+        Assert.Equal(Math.PI / 4, LabTxt(1).Rotation, 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurFacCmdFlipsTheSharedEdgeNearestThePick()
+        ' * A flat half and a raised corner: across the other diagonal (8,8) lies on z = 10 - x
+        Dim DwgTxt As String = SurfaceBlock("50", "R", "0,0,0 10,0,0 10,10,0", "0,0,0 10,10,0 0,10,10")
+        Assert.Contains("DS> Surface R: 2 Triangles", OpenRun(DwgTxt, "SurFacCmd" & vbLf & "R" & vbLf & "Flip" & vbLf & "6,4" & vbLf & vbLf))
+        Assert.Equal(2.0, SurElv("R", 8, 8), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurPntEdtMovesTheNearestCornerInEveryTriangle()
+        Assert.Contains("DS> Point 10.000,10.000: 30.000 To 40.000", OpenRun(PlnSur, "SurPntEdt" & vbLf & "P" & vbLf & "9.9,9.9" & vbLf & "40" & vbLf & vbLf))
+        Assert.Equal(25.0, SurElv("P", 10, 5), 6)
+        Assert.Equal(20.0, SurElv("P", 5, 5), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurOfsAvgAveragesTwoSurfacesWhereBothHaveElevations()
+        Dim DwgTxt As String = PlnSur & SurfaceBlock("60", "Q", "0,0,4 20,0,24 20,10,44", "0,0,4 20,10,44 0,10,24")
+        Assert.Contains("DS> Surface A: 2 Triangles", OpenRun(DwgTxt, "SurOfsAvg" & vbLf & "Average" & vbLf & "P" & vbLf & "Q" & vbLf & "A"))
+        Assert.Equal(5 + 4 + 2, SurElv("A", 5, 2), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurPndSplFindsWhereTheBowlOverflowsItsRim()
+        ' * A bowl: rim 10 with a notch of 6 at (40,20), inner ring 5, low point 1 in the middle
+        Dim XyzFil As String = TmpFile("pond.xyz")
+        Dim XyzLst As New List(Of String)
+        For PntX As Integer = 0 To 40 Step 10
+            For PntY As Integer = 0 To 40 Step 10
+                Dim PntZ As Integer = If(PntX Mod 40 = 0 OrElse PntY Mod 40 = 0, If(PntX = 40 AndAlso PntY = 20, 6, 10), If(PntX = 20 AndAlso PntY = 20, 1, 5))
+                XyzLst.Add(PntX & " " & PntY & " " & PntZ)
+            Next
+        Next
+        File.WriteAllLines(XyzFil, XyzLst)
+        OpenRun("", "SurFilImp" & vbLf & "@file=" & XyzFil & vbLf & "B")
+        Assert.Contains("DS> Spill Point: 40.000,20.000,6.000, Pond Depth: 5.000", HostRun.Run("SurPndSpl" & vbLf & "B" & vbLf & "19,19"))
+        Assert.Equal(New Point3d(40, 20, 6), Assert.Single(AllOf(Of DBPoint)).Position)
+        Assert.Contains("DS> Point Is Off The Surface!", HostRun.Run("SurPndSpl" & vbLf & "B" & vbLf & "50,50"))
+    End Sub
+
+    <Fact>
+    Public Sub SurTagBrkMakesAFigureABreakLineOfSurQuiMak()
+        ' * A flat rhombus: Delaunay joins the near corners (5,-1) and (5,1) at 10; the break line runs low
+        Dim DwgTxt As String = "POINT position=5,-1,10" & vbLf & "POINT position=5,1,10" & vbLf & "LINE handle=F1 start=0,0,0 end=10,0,0"
+        Assert.Contains("DS> 1 Figures Tagged As Break Lines", OpenRun(DwgTxt, "SurTagBrk" & vbLf & "#F1" & vbLf & vbLf))
+        HostRun.Run("SurQuiMak" & vbLf & "ALL" & vbLf & vbLf & "K")
+        Assert.Equal(0.0, SurElv("K", 5, 0), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurTagBndReplacesABreakLineTag()
+        OpenRun("LINE handle=F1 start=0,0,0 end=10,0,0", "SurTagBrk" & vbLf & "#F1" & vbLf & vbLf)
+        Assert.Contains("DS> 1 Figures Tagged As Boundaries", HostRun.Run("SurTagBnd" & vbLf & "#F1" & vbLf & vbLf))
+        Dim FigLin As Line = Obj(Of Line)("F1")
+        Assert.NotNull(FigLin.GetXDataForApplication(AppSupport.AidBndTag))
+        Assert.Null(FigLin.GetXDataForApplication(AppSupport.AidBrkTag))
     End Sub
 
 End Class
