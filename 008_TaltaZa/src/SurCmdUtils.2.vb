@@ -346,6 +346,55 @@ Partial Public Module SurCmdUtils
     End Sub
 
     ''' <summary>
+    ''' SurSolSpl: 3D solids split where a surface passes through them: the surface becomes a
+    ''' mesh and the mesh a surface object that slices each solid; a solid keeps its part above
+    ''' the surface, the part below is added as a new solid with the same properties.
+    ''' </summary>
+    Public Sub SplitSolid()
+
+        SupExtEditor.SetCommandHelp(ActEdt, "")
+
+        Dim SurNam As String = SelectSurface()
+        If GenStrings.IsInvalid(SurNam) Then Exit Sub
+        ActEdt.WriteMessage(vbLf & "DS> Select 3D Solids: ")
+        Dim SelFlt As New SelectionFilter({New TypedValue(DxfCode.Start, "3DSOLID")})
+        Dim SelRes As PromptSelectionResult = ActEdt.GetSelection(SelFlt)
+        If SelRes.Status <> PromptStatus.OK Then Exit Sub
+
+        ' * The surface triangles as mesh faces over its corners
+        Dim VtxDic As New Dictionary(Of Point3d, Integer)
+        Dim IdxCol As New Int32Collection
+        For Each CurTri As Triangle In SurfaceTriangles(SurNam)
+            IdxCol.Add(3)
+            For Each CrnPnt As Point3d In CurTri.Points
+                If Not VtxDic.ContainsKey(CrnPnt) Then VtxDic.Add(CrnPnt, VtxDic.Count)
+                IdxCol.Add(VtxDic(CrnPnt))
+            Next
+        Next
+        Dim SplCnt As Integer = 0
+        Using SurMsh As New SubDMesh
+            SurMsh.SetSubDMesh(SupExtPntCollection.ToCollection(VtxDic.Keys.ToList), IdxCol, 0)
+            Using SlcSur As Surface = SurMsh.ConvertToSurface(False, False)
+                Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+                    Dim MdlSpc As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
+                    For Each SolOid As ObjectId In SelRes.Value.GetObjectIds
+                        Dim CurSol As Solid3d = SolOid.GetObject(OpenMode.ForWrite)
+                        Dim LowSol As Solid3d = CurSol.Slice(SlcSur, True)
+                        If LowSol Is Nothing Then Continue For
+                        LowSol.SetPropertiesFrom(CurSol)
+                        MdlSpc.AppendEntity(LowSol)
+                        ActTrn.AddNewlyCreatedDBObject(LowSol, True)
+                        SplCnt += 1
+                    Next
+                    ActTrn.Commit()
+                End Using
+            End Using
+        End Using
+        SupExtEditor.EchoString(ActEdt, "DS> " & SplCnt & " Of " & SelRes.Value.Count & " Solids Split", True)
+
+    End Sub
+
+    ''' <summary>
     ''' SurTagBnd, SurTagBrk: selected figures tagged as surface boundaries ("BND") or break lines
     ''' ("BRK"), which SurQuiMak honours; a figure carries one of the two tags only.
     ''' </summary>

@@ -125,6 +125,27 @@ Namespace Teigha.DatabaseServices
             End If
         End Sub
 
+        ''' <summary>Cuts the solid where a surface passes through it: each side from a bottom outline point to
+        ''' its top outline point is cut at the surface (vertically below or above the bottom point). The solid
+        ''' keeps the part above the surface; the part below is returned when negativeHalfToo (Nothing when the
+        ''' surface misses the solid, which then stays as it was).</summary>
+        Public Function Slice(surface As Surface, negativeHalfToo As Boolean) As Solid3d
+            Dim PntCnt As Integer = HulPts.Count \ 2
+            Dim CutPts As New List(Of Point3d)
+            For PntIdx As Integer = 0 To PntCnt - 1
+                Dim BotPnt As Point3d = HulPts(PntIdx), TopPnt As Point3d = HulPts(PntCnt + PntIdx)
+                Dim SurElv As Double = surface.ElevationAt(BotPnt)
+                Dim CutFac As Double = If(Double.IsNaN(SurElv) OrElse TopPnt.Z = BotPnt.Z, 1.0, Math.Min(1.0, Math.Max(0.0, (SurElv - BotPnt.Z) / (TopPnt.Z - BotPnt.Z))))
+                CutPts.Add(BotPnt + (TopPnt - BotPnt) * CutFac)
+            Next
+            If CutPts.Select(Function(P, I) P.IsEqualTo(HulPts(I))).All(Function(B) B) OrElse CutPts.Select(Function(P, I) P.IsEqualTo(HulPts(PntCnt + I))).All(Function(B) B) Then Return Nothing
+            TouchMe()
+            Dim LowSol As New Solid3d
+            LowSol.HulPts = HulPts.Take(PntCnt).Concat(CutPts).ToList()
+            HulPts = CutPts.Concat(HulPts.Skip(PntCnt)).ToList()
+            Return If(negativeHalfToo, LowSol, Nothing)
+        End Function
+
         Friend Overrides Function ComputeExtents() As Extents3d
             Dim ExtVal As New Extents3d
             For Each HulPnt As Point3d In HulPts
@@ -500,6 +521,27 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>Sets the vertices and the face list (per face a count, then that many vertex indices).</summary>
+        Public Sub SetSubDMesh(vertexArray As Point3dCollection, indexArray As Int32Collection, smoothLevel As Integer)
+            TouchMe()
+            VtxLst = vertexArray.Cast(Of Point3d).ToList()
+            FacLst = indexArray.Cast(Of Integer).ToList()
+        End Sub
+
+        ''' <summary>A surface made of the mesh faces (not smoothed), each face as a fan of triangles.</summary>
+        Public Function ConvertToSurface(bConvertAsSmooth As Boolean, optimize As Boolean) As Surface
+            Dim NewSur As New Surface
+            Dim ArrIdx As Integer = 0
+            While ArrIdx < FacLst.Count
+                Dim CrnCnt As Integer = FacLst(ArrIdx)
+                For CrnIdx As Integer = 2 To CrnCnt - 1
+                    NewSur.TriLst.Add({VtxLst(FacLst(ArrIdx + 1)), VtxLst(FacLst(ArrIdx + CrnIdx)), VtxLst(FacLst(ArrIdx + CrnIdx + 1))})
+                Next
+                ArrIdx += CrnCnt + 1
+            End While
+            Return NewSur
+        End Function
+
         ''' <summary>A copy of the vertex points: changing it leaves the mesh as it is.</summary>
         Public ReadOnly Property Vertices As Point3dCollection
             Get
@@ -517,6 +559,40 @@ Namespace Teigha.DatabaseServices
 
         Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
             VtxLst = VtxLst.Select(Function(P) Mat.Apply(P)).ToList()
+        End Sub
+    End Class
+
+    ''' <summary>A surface entity; holds the triangles it was made of (see SubDMesh.ConvertToSurface).</summary>
+    Public Class Surface
+        Inherits Entity
+
+        Friend TriLst As New List(Of Point3d())
+
+        ''' <summary>Elevation of the triangle under a point in plan, NaN off the surface (stand-in helper for Slice).</summary>
+        Friend Function ElevationAt(ChkPnt As Point3d) As Double
+            For Each CurTri As Point3d() In TriLst
+                Dim DetVal As Double = (CurTri(1).X - CurTri(0).X) * (CurTri(2).Y - CurTri(0).Y) - (CurTri(2).X - CurTri(0).X) * (CurTri(1).Y - CurTri(0).Y)
+                If DetVal = 0 Then Continue For
+                Dim WgtOne As Double = ((ChkPnt.X - CurTri(0).X) * (CurTri(2).Y - CurTri(0).Y) - (CurTri(2).X - CurTri(0).X) * (ChkPnt.Y - CurTri(0).Y)) / DetVal
+                Dim WgtTwo As Double = ((CurTri(1).X - CurTri(0).X) * (ChkPnt.Y - CurTri(0).Y) - (ChkPnt.X - CurTri(0).X) * (CurTri(1).Y - CurTri(0).Y)) / DetVal
+                If WgtOne < -0.000000001 OrElse WgtTwo < -0.000000001 OrElse WgtOne + WgtTwo > 1.000000001 Then Continue For
+                Return CurTri(0).Z + WgtOne * (CurTri(1).Z - CurTri(0).Z) + WgtTwo * (CurTri(2).Z - CurTri(0).Z)
+            Next
+            Return Double.NaN
+        End Function
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each CurTri As Point3d() In TriLst
+                For Each CrnPnt As Point3d In CurTri
+                    ExtVal.AddPoint(CrnPnt)
+                Next
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            TriLst = TriLst.Select(Function(T) T.Select(Function(P) Mat.Apply(P)).ToArray()).ToList()
         End Sub
     End Class
 

@@ -165,6 +165,23 @@ Public Class SurfaceCommandTests
     End Sub
 
     <Fact>
+    Public Sub SurSolSplCutsASolidAtTheSurface()
+        ' * A block 6 x 6 x 10 standing on 0 through the level surface at 5
+        OpenRun(SurfaceBlock("50", "F", "0,0,5 10,0,5 10,10,5", "0,0,5 10,10,5 0,10,5") & "LWPOLYLINE handle=70 v=2,2 v=8,2 v=8,8 v=2,8 closed=1", "")
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Dim BndPln As Polyline = SupExtDatabase.ActDbs.GetObjectId(False, New Handle(&H70), 0).GetObject(OpenMode.ForRead)
+            Dim NewSol As New Solid3d
+            NewSol.Extrude(Region.CreateFromCurves(New DBObjectCollection From {BndPln})(0), 10, 0)
+            SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite).AppendEntity(NewSol)
+            ActTrn.AddNewlyCreatedDBObject(NewSol, True)
+            ActTrn.Commit()
+        End Using
+        Assert.Contains("DS> 1 Of 1 Solids Split", HostRun.Run("SurSolSpl" & vbLf & "F" & vbLf & "ALL" & vbLf & vbLf))
+        Dim SolExt As List(Of Extents3d) = AllOf(Of Solid3d).Select(Function(CurSol) CurSol.GeometricExtents).OrderBy(Function(CurExt) CurExt.MinPoint.Z).ToList
+        Assert.Equal({0.0, 5.0, 5.0, 10.0}, SolExt.SelectMany(Function(CurExt) {CurExt.MinPoint.Z, CurExt.MaxPoint.Z}).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub SurTagBrkMakesAFigureABreakLineOfSurQuiMak()
         ' * A flat rhombus: Delaunay joins the near corners (5,-1) and (5,1) at 10; the break line runs low
         Dim DwgTxt As String = "POINT position=5,-1,10" & vbLf & "POINT position=5,1,10" & vbLf & "LINE handle=F1 start=0,0,0 end=10,0,0"
