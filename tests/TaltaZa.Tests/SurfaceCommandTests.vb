@@ -133,6 +133,16 @@ Public Class SurfaceCommandTests
     End Sub
 
     <Fact>
+    Public Sub SurFacCmdKeepsOuterAndNonConvexEdges()
+        ' * The other diagonal of the two triangles, (10,0)-(0,10), passes beside their shared edge
+        Dim DwgTxt As String = SurfaceBlock("50", "N", "0,0,0 10,0,0 3,3,0", "0,0,0 3,3,0 0,10,0")
+        Dim CmdOut As String = OpenRun(DwgTxt, "SurFacCmd" & vbLf & "N" & vbLf & "Flip" & vbLf & "3,1.5" & vbLf & "5,0.5" & vbLf & vbLf)
+        Assert.Contains("DS> Edge Can Not Be Flipped!", CmdOut)
+        Assert.Contains("DS> Edge Has No Neighbor Triangle!", CmdOut)
+        Assert.DoesNotContain("DS> Surface N:", CmdOut)
+    End Sub
+
+    <Fact>
     Public Sub SurPntEdtMovesTheNearestCornerInEveryTriangle()
         Assert.Contains("DS> Point 10.000,10.000: 30.000 To 40.000", OpenRun(PlnSur, "SurPntEdt" & vbLf & "P" & vbLf & "9.9,9.9" & vbLf & "40" & vbLf & vbLf))
         Assert.Equal(25.0, SurElv("P", 10, 5), 6)
