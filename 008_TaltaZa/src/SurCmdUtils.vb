@@ -225,6 +225,8 @@ Partial Public Module SurCmdUtils
                     For CrnIdx As Integer = 1 To CrnLst.Count - 2
                         TriLst.Add(New Triangle(CrnLst(0), CrnLst(CrnIdx), CrnLst(CrnIdx + 1)))
                     Next
+                    ' * The faces of a mesh are made for the purpose
+                    If CurFac IsNot CurEnt Then CurFac.Dispose()
                 Next
             Next
             ActTrn.Commit()
