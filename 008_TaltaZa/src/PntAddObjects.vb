@@ -83,7 +83,7 @@ Public Class PntAddObjects
               PntLst.Add(SupExtExtents3d.Center(Ent.GeometricExtents))
 
               ' if using a defined length
-            ElseIf PrcVtx.Checked = True Then
+            ElseIf GenStrings.ToDouble(IntDis.Text) > 0 Then
               Dim TmpPrm As PointParms = New PointParms
               TmpPrm.TarSeg = GenStrings.ToDouble(IntDis.Text)
               TmpPrm.BalPts = BalPts.Checked

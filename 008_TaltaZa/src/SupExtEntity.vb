@@ -118,12 +118,14 @@ Public Module SupExtEntity
             Case TypeOf CurEnt Is MText : PntLst.Add(CType(CurEnt, MText).Location)
             Case TypeOf CurEnt Is Line
                 PntLst.Add(CType(CurEnt, Line).StartPoint)
+                PntLst.AddRange(DivideSegment(CType(CurEnt, Line).StartPoint, CType(CurEnt, Line).EndPoint, PntPrm))
                 PntLst.Add(CType(CurEnt, Line).EndPoint)
             Case TypeOf CurEnt Is Polyline
                 Dim CurPln As Polyline = CurEnt
                 Dim SegCnt As Integer = If(CurPln.Closed, CurPln.NumberOfVertices, CurPln.NumberOfVertices - 1)
                 For VtxIdx As Integer = 0 To CurPln.NumberOfVertices - 1
                     PntLst.Add(CurPln.GetPoint3dAt(VtxIdx))
+                    If VtxIdx < SegCnt AndAlso CurPln.GetBulgeAt(VtxIdx) = 0 Then PntLst.AddRange(DivideSegment(CurPln.GetPoint3dAt(VtxIdx), CurPln.GetPoint3dAt((VtxIdx + 1) Mod CurPln.NumberOfVertices), PntPrm))
                     ' * Points inside an arc segment
                     If VtxIdx < SegCnt AndAlso CurPln.GetBulgeAt(VtxIdx) <> 0 AndAlso PntPrm.MaxDist >= 0 Then
                         Dim BegPar As Double = VtxIdx
@@ -154,6 +156,17 @@ Public Module SupExtEntity
                 Next
         End Select
         Return PntLst
+    End Function
+
+    ''' <summary>The points dividing a straight segment into parts of TarSeg (equal parts near it with BalPts), its ends left out</summary>
+    Private Function DivideSegment(BegPnt As Point3d, EndPnt As Point3d, PntPrm As PointParms) As List(Of Point3d)
+        DivideSegment = New List(Of Point3d)
+        Dim SegLen As Double = BegPnt.DistanceTo(EndPnt)
+        If PntPrm.TarSeg <= 0 OrElse SegLen <= PntPrm.TarSeg Then Exit Function
+        Dim PrtLen As Double = If(PntPrm.BalPts, SegLen / Math.Max(1, Math.Round(SegLen / PntPrm.TarSeg)), PntPrm.TarSeg)
+        For PrtIdx As Integer = 1 To CInt(Math.Ceiling(SegLen / PrtLen - 0.000000001)) - 1
+            DivideSegment.Add(BegPnt + (EndPnt - BegPnt) * (PrtIdx * PrtLen / SegLen))
+        Next
     End Function
 
     ''' <summary>Number of chords along an arc: none longer than MaxDst, or one every 10 degrees for 0</summary>

@@ -233,6 +233,10 @@ Namespace Bricscad.StandIn
                 Do While GrdVal.AllowUserToAddRows = False AndAlso GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count <= RowIdx
                     GrdVal.Rows.Add()
                 Loop
+                ' * Typing into the new row of a grid that lets users add rows makes it a row of its own
+                Do While GrdVal.AllowUserToAddRows AndAlso GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count - 1 <= RowIdx
+                    GrdVal.Rows.Add()
+                Loop
                 GrdVal.Rows(RowIdx).Cells(ColIdx).Value = ValTxt
                 Exit Sub
             End If
