@@ -10,15 +10,6 @@ Imports Teigha.Geometry
 ''' </summary>
 Partial Public Class PntAddRadial
 
-#Region " Class Members "
-
-    ''' <summary>
-    ''' Used as the registry key for saved settings and as the help topic.
-    ''' </summary>
-    Dim ObjKey As String = "PntAddRad"
-
-#End Region ' Class Members
-
 #Region " AutoCAD Procedures "
 
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click

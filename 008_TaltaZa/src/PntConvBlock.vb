@@ -15,10 +15,6 @@ Partial Public Class PntConvBlock
 
     ''' <summary>The blocks selected</summary>
     Dim OidLst As New List(Of ObjectId)
-    ''' <summary>
-    ''' Used as the registry key for saved settings and as the help topic.
-    ''' </summary>
-    Dim ObjKey As String = "PntCnvBlk"
     ''' <summary>Entry of the tag lists for no tag</summary>
     Const NonTag As String = "(None)"
 

@@ -62,6 +62,7 @@ Partial Public Class PntShapeRead
     Private Sub FilSel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FilSel.Click
         Using OpnDlg As New OpenFileDialog
             OpnDlg.Filter = "Shapefiles (*.shp)|*.shp"
+            OpnDlg.InitialDirectory = CStr(GenRegistry.RegGetValue("TaltaZa", ObjKey, "ShpFol", ""))
             If OpnDlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
             ' * Only point shapefiles hold survey points
             Using ShpDat As New ShapeFile

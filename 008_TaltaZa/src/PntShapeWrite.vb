@@ -53,7 +53,9 @@ Partial Public Class PntShapeWrite
     Private Sub FilSel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FilSel.Click
         Using SavDlg As New SaveFileDialog
             SavDlg.Filter = "Shapefiles (*.shp)|*.shp"
+            SavDlg.InitialDirectory = CStr(GenRegistry.RegGetValue("TaltaZa", ObjKey, "ShpFol", ""))
             If SavDlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            GenRegistry.RegPutValue("TaltaZa", ObjKey, "ShpFol", Path.GetDirectoryName(SavDlg.FileName))
             ShpFil.Text = SavDlg.FileName
             Accept.Enabled = True
         End Using
