@@ -36,7 +36,12 @@ Public Class GridSurface
 
     ''' <summary>Set every node under the TIN to the TIN's elevation there</summary>
     Public Sub ApplyTriangulation(TinSur As TinSurface)
-        For Each CurTri As Triangle In TinSur.Triangles(0.0)
+        ApplyTriangulation(TinSur.Triangles(0.0))
+    End Sub
+
+    ''' <summary>Set every node under the triangles (those of a surface) to their elevation there</summary>
+    Public Sub ApplyTriangulation(TriLst As List(Of Triangle))
+        For Each CurTri As Triangle In TriLst
             ' * Only the nodes inside the triangle's extents are tested
             Dim ColBeg As Integer = Math.Max(0, CInt(Math.Ceiling((Math.Min(CurTri.PointA.X, Math.Min(CurTri.PointB.X, CurTri.PointC.X)) - GrdOrg.X) / GrdSiz)))
             Dim ColEnd As Integer = Math.Min(_ColumnCount - 1, CInt(Math.Floor((Math.Max(CurTri.PointA.X, Math.Max(CurTri.PointB.X, CurTri.PointC.X)) - GrdOrg.X) / GrdSiz)))
@@ -104,5 +109,10 @@ Public Class GridSurface
     Public Function NodeValue(ColIdx As Integer, RowIdx As Integer) As Double
         Return GrdVal(ColIdx, RowIdx)
     End Function
+
+    ''' <summary>Set the value of a node (NoData clears it)</summary>
+    Public Sub SetNodeValue(ColIdx As Integer, RowIdx As Integer, NodVal As Double)
+        GrdVal(ColIdx, RowIdx) = NodVal
+    End Sub
 
 End Class
