@@ -181,6 +181,71 @@ Friend Module SurFormUtils
         Return GrdSur
     End Function
 
+    ''' <summary>
+    ''' A surface file of triangles: the corners as points (each once), the triangles and their
+    ''' edges as indices into them, the extents, and a description.
+    ''' </summary>
+    Public Function TinFileOf(TriLst As List(Of Triangle), DesStr As String) As TinFile
+        Dim TinFil As New TinFile
+        Dim PntLst As New List(Of Point3d), IdxDic As New Dictionary(Of String, Integer)
+        Dim TriIdx As New List(Of TinSupport.TinTriangle), EdgLst As New List(Of TinSupport.TinEdge), EdgSet As New HashSet(Of Long)
+        Dim PntIdx = Function(CurPnt As Point3d) As Integer
+                         Dim CurKey As String = CurPnt.X.ToString("R") & "," & CurPnt.Y.ToString("R")
+                         If Not IdxDic.ContainsKey(CurKey) Then IdxDic.Add(CurKey, PntLst.Count) : PntLst.Add(CurPnt)
+                         Return IdxDic(CurKey)
+                     End Function
+        For Each CurTri As Triangle In TriLst
+            Dim NewTri As New TinSupport.TinTriangle With {.Id1 = PntIdx(CurTri.PointA), .Id2 = PntIdx(CurTri.PointB), .Id3 = PntIdx(CurTri.PointC)}
+            TriIdx.Add(NewTri)
+            For Each EdgEnd As Integer() In {New Integer() {NewTri.Id1, NewTri.Id2}, New Integer() {NewTri.Id2, NewTri.Id3}, New Integer() {NewTri.Id3, NewTri.Id1}}
+                If EdgSet.Add(CLng(Math.Min(EdgEnd(0), EdgEnd(1))) << 32 Or CLng(Math.Max(EdgEnd(0), EdgEnd(1)))) Then
+                    EdgLst.Add(New TinSupport.TinEdge With {.Id1 = EdgEnd(0), .Id2 = EdgEnd(1)})
+                End If
+            Next
+        Next
+        TinFil.Points = PntLst
+        TinFil.Triangles = TriIdx
+        TinFil.Edges = EdgLst
+        If PntLst.Count > 0 Then TinFil.Extents = SupExtPoint3d.Extents(PntLst)
+        TinFil.Description = DesStr
+        Return TinFil
+    End Function
+
+    ''' <summary>The triangles of a surface file, read through TinFile</summary>
+    Public Function TinFileTriangles(FilNam As String) As List(Of Triangle)
+        Dim TinFil As New TinFile
+        TinFil.EchoOutput = False
+        TinFil.Import(FilNam, False)
+        Dim PntLst As List(Of Point3d) = TinFil.Points
+        Return TinFil.Triangles.Select(Function(CurTri) New Triangle(PntLst(CurTri.Id1), PntLst(CurTri.Id2), PntLst(CurTri.Id3))).ToList
+    End Function
+
+    ''' <summary>
+    ''' Write triangles to a file of the type its extension names: a grid file sampled every cell
+    ''' size, a point cloud of the corners, or a surface (TIN) file. False for another type.
+    ''' </summary>
+    Public Function WriteSurface(TriLst As List(Of Triangle), OutFil As String, CelSiz As Double, DesStr As String) As Boolean
+        Select Case GridSupport.GrdOutputOption(OutFil)
+            Case 1
+                Dim GrdSur As New GridSurface(DesStr, TriangleList.Extents(TriLst), CelSiz)
+                GrdSur.ApplyTriangulation(TriLst)
+                GridFile.Export(OutFil, GrdSur)
+            Case 2
+                Using CldFil As New CloudFile
+                    CldFil.AddList(TinFileOf(TriLst, DesStr).Points)
+                    CldFil.Export(OutFil)
+                End Using
+            Case 3
+                Dim TinFil As TinFile = TinFileOf(TriLst, DesStr)
+                TinFil.EchoOutput = False
+                Return TinFil.Export(OutFil)
+            Case Else
+                EchoString(ActEdt, "DS> File Type Not Supported [" & IO.Path.GetExtension(OutFil) & "]", True)
+                Return False
+        End Select
+        Return True
+    End Function
+
     ''' <summary>The surface file of a name: True when the name is filled in and, when it must exist, exists</summary>
     Public Function FileValid(FilNam As String, MstExi As Boolean) As Boolean
         If GenStrings.IsInvalid(FilNam) Then
