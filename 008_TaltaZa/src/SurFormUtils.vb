@@ -81,6 +81,14 @@ Friend Module SurFormUtils
         Return TinSur
     End Function
 
+    ''' <summary>A surface of the drawing as a TIN of its own triangles, for fast elevations and triangles under points</summary>
+    Public Function SurfaceTin(SurNam As String) As TinSurface
+        Dim TinSur As New TinSurface
+        TinSur.Name = SurNam
+        TinSur.SetTriangles(Surfaces.Triangles(SurNam))
+        Return TinSur
+    End Function
+
     ''' <summary>A layer's ObjectId, the layer made with a colour index when the drawing lacks it</summary>
     Public Function LayerId(ActTrn As Transaction, LayNam As String, ColIdx As Integer) As ObjectId
         Return SupExtDatabase.LayerAdd(ActDbs, LayNam, If(ColIdx > 0 AndAlso ColIdx < 256, ColIdx, -1))
@@ -139,12 +147,16 @@ Friend Module SurFormUtils
         Return ConCnt
     End Function
 
-    ''' <summary>Draw the outlines of triangles as closed polylines on a layer; returns the number drawn</summary>
+    ''' <summary>Draw the outlines of triangles as closed 3D polylines on a layer; returns the number drawn</summary>
     Public Function DrawOutline(ActTrn As Transaction, TriLst As List(Of Triangle), LayNam As String) As Integer
         If TriLst.Count = 0 Then Return 0
         Dim BndLst As List(Of List(Of Point3d)) = ComSupport.WrapTriangles(TriLst, Double.MaxValue)
+        Dim TinSur As New TinSurface
+        TinSur.SetTriangles(TriLst)
         For Each BndPts As List(Of Point3d) In BndLst
-            AddPoly3d(ActTrn, BndPts, True, LayNam)
+            ' * The outline comes flat; its corners take the surface elevation
+            Dim ElvPts As List(Of Point3d) = BndPts.Select(Function(BndPnt) New Point3d(BndPnt.X, BndPnt.Y, TinSur.ElevationAt(BndPnt))).ToList
+            AddPoly3d(ActTrn, ElvPts, True, LayNam)
         Next
         Return BndLst.Count
     End Function
@@ -244,6 +256,16 @@ Friend Module SurFormUtils
                 Return False
         End Select
         Return True
+    End Function
+
+    ''' <summary>
+    ''' The downhill direction of a triangle in plan, its length the fall per unit of distance;
+    ''' zero on a level triangle.
+    ''' </summary>
+    Public Function Downhill(CurTri As Triangle) As Vector3d
+        Dim CtrPnt As New Point3d((CurTri.PointA.X + CurTri.PointB.X + CurTri.PointC.X) / 3, (CurTri.PointA.Y + CurTri.PointB.Y + CurTri.PointC.Y) / 3, 0)
+        Dim CtrElv As Double = CurTri.ElevationAt(CtrPnt)
+        Return New Vector3d(CtrElv - CurTri.ElevationAt(CtrPnt + Vector3d.XAxis), CtrElv - CurTri.ElevationAt(CtrPnt + Vector3d.YAxis), 0)
     End Function
 
     ''' <summary>The surface file of a name: True when the name is filled in and, when it must exist, exists</summary>

@@ -27,6 +27,12 @@ Public Class TinSurface
         Points = PntLst
     End Sub
 
+    ''' <summary>Take triangles as they are (those of a surface of the drawing) instead of building them</summary>
+    Public Sub SetTriangles(NewLst As List(Of Triangle))
+        TriLst = New List(Of Triangle)(NewLst)
+        CelDic = Nothing
+    End Sub
+
     ''' <summary>Echo progress messages while building (on by default)</summary>
     Public Sub ShowPrompt(PrmOnn As Boolean)
         ShwPrm = PrmOnn
