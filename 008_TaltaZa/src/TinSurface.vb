@@ -130,6 +130,8 @@ Public Class TinSurface
     Public Function TriangleAt(ChkPnt As Point3d) As Triangle
         If CelDic Is Nothing Then IndexCells()
         If TriLst.Count = 0 Then Return Nothing
+        ' * A point below or left of the triangles lies in no cell (and would not fit the key)
+        If ChkPnt.X < CelMin.X OrElse ChkPnt.Y < CelMin.Y Then Return Nothing
         Dim CelKey As Long = CLng(CellOf(ChkPnt.X - CelMin.X)) << 32 Or CLng(CUInt(CellOf(ChkPnt.Y - CelMin.Y)))
         If Not CelDic.ContainsKey(CelKey) Then Return Nothing
         For Each TriIdx As Integer In CelDic(CelKey)
