@@ -57,6 +57,10 @@ Namespace Teigha.DatabaseServices
         End Sub
     End Class
 
+    ''' <summary>Options of a lofted solid (none are used).</summary>
+    Public Class LoftOptions
+    End Class
+
     ''' <summary>A 3D solid; holds the points of its bottom outline, then those of its top outline.</summary>
     Public Class Solid3d
         Inherits Entity
@@ -69,6 +73,22 @@ Namespace Teigha.DatabaseServices
             Dim SwpVec As Vector3d = region.NrmVec.MultiplyBy(height)
             HulPts = New List(Of Point3d)(region.OutPts)
             HulPts.AddRange(region.OutPts.Select(Function(P) P.Add(SwpVec)))
+        End Sub
+
+        ''' <summary>A solid lofted through closed sections (guides and path ignored): holds the vertices
+        ''' (points at whole parameters) of the first section and then those of the last.</summary>
+        Public Sub CreateLoftedSolid(crossSectionCurves As Entity(), guideCurves As Entity(), pathCurve As Entity, loftOptions As LoftOptions)
+            TouchMe()
+            Dim SecPts = Function(SecEnt As Entity) As List(Of Point3d)
+                             Dim SecCrv As Curve = DirectCast(SecEnt, Curve)
+                             Dim PntLst As New List(Of Point3d)
+                             For ParVal As Double = SecCrv.StartParam To SecCrv.EndParam - 0.5
+                                 PntLst.Add(SecCrv.GetPointAtParameter(ParVal))
+                             Next
+                             Return PntLst
+                         End Function
+            HulPts = SecPts(crossSectionCurves.First())
+            HulPts.AddRange(SecPts(crossSectionCurves.Last()))
         End Sub
 
         ''' <summary>A frustum centred on the origin with its axis on Z: bottom radii xRadius and

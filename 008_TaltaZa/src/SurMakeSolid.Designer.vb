@@ -1,0 +1,107 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class SurMakeSolid
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.SurLab = New System.Windows.Forms.Label()
+        Me.SurNam = New System.Windows.Forms.ComboBox()
+        Me.DatLab = New System.Windows.Forms.Label()
+        Me.DatElv = New System.Windows.Forms.TextBox()
+        Me.Accept = New System.Windows.Forms.Button()
+        Me.Cancel = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'SurLab
+        '
+        Me.SurLab.AutoSize = True
+        Me.SurLab.Location = New System.Drawing.Point(12, 15)
+        Me.SurLab.Name = "SurLab"
+        Me.SurLab.Text = "Surface:"
+        '
+        'SurNam
+        '
+        Me.SurNam.Location = New System.Drawing.Point(120, 12)
+        Me.SurNam.Name = "SurNam"
+        Me.SurNam.Size = New System.Drawing.Size(200, 21)
+        Me.SurNam.TabIndex = 0
+        Me.SurNam.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        '
+        'DatLab
+        '
+        Me.DatLab.AutoSize = True
+        Me.DatLab.Location = New System.Drawing.Point(12, 45)
+        Me.DatLab.Name = "DatLab"
+        Me.DatLab.Text = "Datum Elevation:"
+        '
+        'DatElv
+        '
+        Me.DatElv.Location = New System.Drawing.Point(120, 42)
+        Me.DatElv.Name = "DatElv"
+        Me.DatElv.Size = New System.Drawing.Size(100, 20)
+        Me.DatElv.TabIndex = 1
+        '
+        'Accept
+        '
+        Me.Accept.Location = New System.Drawing.Point(164, 80)
+        Me.Accept.Name = "Accept"
+        Me.Accept.Size = New System.Drawing.Size(75, 23)
+        Me.Accept.TabIndex = 2
+        Me.Accept.Text = "OK"
+        '
+        'Cancel
+        '
+        Me.Cancel.Location = New System.Drawing.Point(245, 80)
+        Me.Cancel.Name = "Cancel"
+        Me.Cancel.Size = New System.Drawing.Size(75, 23)
+        Me.Cancel.TabIndex = 3
+        Me.Cancel.Text = "Cancel"
+        '
+        'SurMakeSolid
+        '
+        Me.AcceptButton = Me.Accept
+        Me.CancelButton = Me.Cancel
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(332, 115)
+        Me.Controls.Add(Me.Cancel)
+        Me.Controls.Add(Me.Accept)
+        Me.Controls.Add(Me.DatElv)
+        Me.Controls.Add(Me.DatLab)
+        Me.Controls.Add(Me.SurNam)
+        Me.Controls.Add(Me.SurLab)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "SurMakeSolid"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Surface Solid"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents SurLab As System.Windows.Forms.Label
+    Friend WithEvents SurNam As System.Windows.Forms.ComboBox
+    Friend WithEvents DatLab As System.Windows.Forms.Label
+    Friend WithEvents DatElv As System.Windows.Forms.TextBox
+    Friend WithEvents Accept As System.Windows.Forms.Button
+    Friend WithEvents Cancel As System.Windows.Forms.Button
+
+End Class
