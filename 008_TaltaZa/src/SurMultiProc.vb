@@ -5,7 +5,8 @@ Imports Teigha.Geometry
 ''' <summary>
 ''' Two surfaces combined into a new one: merged (the second replaces the first where it lies),
 ''' or the lower (minimum) or higher (maximum) of the two wherever both lie. The new surface is
-''' triangulated from the points of both, their elevations taken by the process.
+''' triangulated from the points of both, their elevations taken by the process (a merge keeps
+''' the second surface's triangles).
 ''' </summary>
 Partial Public Class SurMultiProc
 
@@ -33,6 +34,8 @@ Partial Public Class SurMultiProc
         Dim TinSur As New TinSurface
         TinSur.Name = NewNam.Text.Trim
         TinSur.SetPoints(PntLst)
+        ' * A merge keeps the second surface as it is: its triangles' sides are break lines
+        If PrcMth.SelectedIndex = 0 Then TinSur.BreakLines = SurFormUtils.SurfaceTin(TwoNam.Text).Triangles(0.0).Select(Function(CurTri) CurTri.Points.Concat({CurTri.PointA}).ToList).ToList
         TinSur.Build(True)
         SurFormUtils.DrawSettings(TinSur.Name)
         Me.Close()

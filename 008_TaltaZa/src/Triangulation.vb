@@ -213,11 +213,17 @@ Public Module Triangulation
             TinMsh.Insert(VtxIdx)
         Next
         If BrkLst Is Nothing Then Return TinMsh
-        For Each BrkPnt As List(Of Point3d) In BrkLst
-            For SegIdx As Integer = 0 To BrkPnt.Count - 2
-                InsertSegment(TinMsh, BrkPnt(SegIdx), BrkPnt(SegIdx + 1), 0)
+        ' * A vertex split into a later break line can flip an earlier one away: pass again until none is added
+        Dim OldCnt As Integer, PasIdx As Integer = 0
+        Do
+            OldCnt = TinMsh.PntX.Count
+            For Each BrkPnt As List(Of Point3d) In BrkLst
+                For SegIdx As Integer = 0 To BrkPnt.Count - 2
+                    InsertSegment(TinMsh, BrkPnt(SegIdx), BrkPnt(SegIdx + 1), 0)
+                Next
             Next
-        Next
+            PasIdx += 1
+        Loop While TinMsh.PntX.Count > OldCnt AndAlso PasIdx < 8
         Return TinMsh
     End Function
 

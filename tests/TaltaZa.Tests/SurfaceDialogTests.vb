@@ -228,6 +228,23 @@ Public Class SurfaceDialogTests
     End Sub
 
     <Fact>
+    Public Sub SurMulPrcMergeKeepsTheSecondSurfaceWhole()
+        ' * A pad designed on flat ground, merged back onto it: the pad's triangle sides stay break
+        ' * lines, so the merged surface holds the pad's fill and no more
+        Dim DwgTxt As String = Lf("BLOCK handle=70 name=EG comments=""TaltaZa Surface Geometry Block""",
+                                  "3DFACE owner=70 v=0,0,10 v=100,0,10 v=100,100,10 v=100,100,10",
+                                  "3DFACE owner=70 v=0,0,10 v=100,100,10 v=0,100,10 v=0,100,10",
+                                  "LWPOLYLINE handle=B1 v=40,40 v=60,40 v=60,60 v=40,60 closed=1")
+        SpineRun.OpenRun(DwgTxt, Lf("SurPadDes", "@SurNam=EG", "@SelPad", "#B1", "@PadElv=12", "@FilSlp=2", "@NewNam=PAD", "@Accept",
+                                    "SurMulPrc", "@OneNam=EG", "@TwoNam=PAD", "@PrcMth=Merge (Second Over First)", "@NewNam=MRG", "@Accept"))
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Dim CutVol As Double, FilVol As Double, AreVal As Double
+            SurVolumes.Calculate(Surfaces.Triangles("EG"), Surfaces.Triangles("MRG"), 0, Nothing, CutVol, FilVol, AreVal)
+            Assert.Equal(1047.608, FilVol, 3)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SurPadDesDaylightsAPadAndReportsTheFill()
         Dim DwgTxt As String = Lf("BLOCK handle=70 name=EG comments=""TaltaZa Surface Geometry Block""",
                                   "3DFACE owner=70 v=0,0,10 v=100,0,10 v=100,100,10 v=100,100,10",
