@@ -71,12 +71,11 @@ Friend Module SurFormUtils
         Return CrnLst
     End Function
 
-    ''' <summary>A TIN of points and break lines, built quietly and kept out of the drawing</summary>
-    Public Function MakeTin(PntLst As List(Of Point3d), Optional BrkLst As List(Of List(Of Point3d)) = Nothing) As TinSurface
+    ''' <summary>A TIN of points, built quietly and kept out of the drawing</summary>
+    Public Function MakeTin(PntLst As List(Of Point3d)) As TinSurface
         Dim TinSur As New TinSurface
         TinSur.ShowPrompt(False)
         TinSur.SetPoints(PntLst)
-        If BrkLst IsNot Nothing Then TinSur.BreakLines = BrkLst
         TinSur.Build(False)
         Return TinSur
     End Function
@@ -107,9 +106,9 @@ Friend Module SurFormUtils
     End Function
 
     ''' <summary>A 3D polyline through points, open or closed, appended on a layer</summary>
-    Public Function AddPoly3d(ActTrn As Transaction, PntLst As List(Of Point3d), IsClosed As Boolean, LayNam As String, Optional ColIdx As Integer = -1) As ObjectId
+    Public Function AddPoly3d(ActTrn As Transaction, PntLst As List(Of Point3d), IsClosed As Boolean, LayNam As String) As ObjectId
         Dim NewPly As New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection(PntLst.ToArray), IsClosed)
-        Return AddEntity(ActTrn, NewPly, LayNam, ColIdx)
+        Return AddEntity(ActTrn, NewPly, LayNam)
     End Function
 
     ''' <summary>
