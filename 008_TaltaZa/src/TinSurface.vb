@@ -27,6 +27,12 @@ Public Class TinSurface
         Points = PntLst
     End Sub
 
+    ''' <summary>Take triangles as they are (those of a surface of the drawing) instead of building them</summary>
+    Public Sub SetTriangles(NewLst As List(Of Triangle))
+        TriLst = New List(Of Triangle)(NewLst)
+        CelDic = Nothing
+    End Sub
+
     ''' <summary>Echo progress messages while building (on by default)</summary>
     Public Sub ShowPrompt(PrmOnn As Boolean)
         ShwPrm = PrmOnn
@@ -47,12 +53,6 @@ Public Class TinSurface
         If ShwPrm Then SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Building Surface ... " & TriLst.Count & " Triangles, " &
             Now.Subtract(BegTim).TotalSeconds.ToString("0.00 Seconds"), True)
         If AddDwg AndAlso TriLst.Count > 0 Then WriteBlock()
-    End Sub
-
-    ''' <summary>Take triangles as they are, without triangulating (for edited or imported surfaces)</summary>
-    Public Sub SetTriangles(NewTri As List(Of Triangle))
-        TriLst = New List(Of Triangle)(NewTri)
-        CelDic = Nothing
     End Sub
 
     ''' <summary>Write the triangles as the surface block Name and reference it in model space</summary>
@@ -130,6 +130,8 @@ Public Class TinSurface
     Public Function TriangleAt(ChkPnt As Point3d) As Triangle
         If CelDic Is Nothing Then IndexCells()
         If TriLst.Count = 0 Then Return Nothing
+        ' * A point below or left of the triangles lies in no cell (and would not fit the key)
+        If ChkPnt.X < CelMin.X OrElse ChkPnt.Y < CelMin.Y Then Return Nothing
         Dim CelKey As Long = CLng(CellOf(ChkPnt.X - CelMin.X)) << 32 Or CLng(CUInt(CellOf(ChkPnt.Y - CelMin.Y)))
         If Not CelDic.ContainsKey(CelKey) Then Return Nothing
         For Each TriIdx As Integer In CelDic(CelKey)
