@@ -1,5 +1,6 @@
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
+Imports DotNetSupp
 
 ''' <summary>
 ''' Parcels: each is a named group "DSPG_" + parcel name (its description is the group's) holding
@@ -13,6 +14,20 @@ Public Module Parcels
     ''' <summary>A parcel's boundary as a polyline</summary>
     Public Structure ParcelInfo
         Dim PlnObj As Polyline
+    End Structure
+
+    ''' <summary>
+    ''' One course of a parcel's boundary: a line (Radius 0) or a curve with its radius, delta
+    ''' (degrees, negative turning right) and arc length. Azimuth and Distance are the chord's.
+    ''' </summary>
+    Public Structure ParcelCourse
+        Dim BegPnt As Point3d
+        Dim EndPnt As Point3d
+        Dim Azimuth As Double
+        Dim Distance As Double
+        Dim Radius As Double
+        Dim Delta As Double
+        Dim ArcLen As Double
     End Structure
 
     ''' <summary>Return the names of the drawing's parcels</summary>
@@ -62,6 +77,58 @@ Public Module Parcels
         Dim BndPln As Polyline = BndOid.GetObject(If(OpnWrt, OpenMode.ForWrite, OpenMode.ForRead))
         ParInf.PlnObj = If(OpnWrt, BndPln, CType(BndPln.Clone, Polyline))
         Return ParInf
+    End Function
+
+    ''' <summary>Return a parcel's description (its group's), "" for an unknown parcel</summary>
+    Public Function Description(ParNam As String) As String
+        Dim ParGrp As Group = SupExtGroup.GroupByName(GrpPfx & ParNam)
+        Return If(ParGrp Is Nothing, "", ParGrp.Description)
+    End Function
+
+    ''' <summary>Give a parcel a new name; False when the parcel is unknown or the new name in use</summary>
+    Public Function Rename(ParNam As String, NewNam As String) As Boolean
+        If Not List.Contains(ParNam) OrElse List.Contains(NewNam) OrElse Not GenStrings.IsValid(NewNam) Then Return False
+        Dim GrpDic As DBDictionary = SupExtDatabase.ActDbs.GroupDictionaryId.GetObject(OpenMode.ForWrite)
+        Dim ParGrp As Group = GrpDic.GetAt(GrpPfx & ParNam).GetObject(OpenMode.ForWrite)
+        GrpDic.Remove(GrpPfx & ParNam)
+        GrpDic.SetAt(GrpPfx & NewNam, ParGrp)
+        Return True
+    End Function
+
+    ''' <summary>Delete a parcel: its group goes, its boundary and other objects stay in the drawing</summary>
+    Public Sub Delete(ParNam As String)
+        Dim ParGrp As Group = SupExtGroup.GroupByName(GrpPfx & ParNam)
+        If ParGrp Is Nothing Then Exit Sub
+        ParGrp.UpgradeOpen()
+        ParGrp.Erase()
+    End Sub
+
+    ''' <summary>Return the courses of a parcel's boundary in its vertex order, closing course last</summary>
+    Public Function Courses(ParNam As String) As List(Of ParcelCourse)
+        Dim CrsLst As New List(Of ParcelCourse)
+        Dim ParInf As ParcelInfo = GetData(ParNam, False)
+        If ParInf.PlnObj Is Nothing Then Return CrsLst
+        Using ParInf.PlnObj
+            Dim VtxLst As List(Of Vertex3d) = GenFigures.GetData(ParInf.PlnObj)
+            For VtxIdx As Integer = 0 To VtxLst.Count - 1
+                ' * Every course runs to the next vertex, the last one back to the first
+                Dim CurCrs As New ParcelCourse
+                CurCrs.BegPnt = VtxLst(VtxIdx).Point
+                CurCrs.EndPnt = VtxLst((VtxIdx + 1) Mod VtxLst.Count).Point
+                CurCrs.Azimuth = ExtMath.Azimuth(CurCrs.BegPnt, CurCrs.EndPnt)
+                CurCrs.Distance = SupExtPoint3d.To2D(CurCrs.BegPnt).GetDistanceTo(SupExtPoint3d.To2D(CurCrs.EndPnt))
+                Dim CurBul As Double = VtxLst(VtxIdx).Bulge
+                If CurBul <> 0 AndAlso CurCrs.Distance > 0 Then
+                    ' * The bulge is the tangent of a quarter of the included angle
+                    Dim IncAng As Double = 4 * Math.Atan(CurBul)
+                    CurCrs.Radius = CurCrs.Distance / (2 * Math.Sin(Math.Abs(IncAng) / 2))
+                    CurCrs.Delta = IncAng * 180.0 / Math.PI
+                    CurCrs.ArcLen = CurCrs.Radius * Math.Abs(IncAng)
+                End If
+                CrsLst.Add(CurCrs)
+            Next
+        End Using
+        Return CrsLst
     End Function
 
     ''' <summary>The id of a parcel's boundary polyline, Null for an unknown parcel</summary>

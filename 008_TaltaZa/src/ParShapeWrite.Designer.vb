@@ -1,0 +1,102 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ParShapeWrite
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.FilLab = New System.Windows.Forms.Label()
+        Me.ShpFil = New System.Windows.Forms.TextBox()
+        Me.ShpBrw = New System.Windows.Forms.Button()
+        Me.ShpWrt = New System.Windows.Forms.Button()
+        Me.ShpCls = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'FilLab
+        '
+        Me.FilLab.AutoSize = True
+        Me.FilLab.Location = New System.Drawing.Point(12, 15)
+        Me.FilLab.Name = "FilLab"
+        Me.FilLab.Size = New System.Drawing.Size(40, 13)
+        Me.FilLab.TabIndex = 0
+        Me.FilLab.Text = "File:"
+        '
+        'ShpFil
+        '
+        Me.ShpFil.Location = New System.Drawing.Point(60, 12)
+        Me.ShpFil.Name = "ShpFil"
+        Me.ShpFil.Size = New System.Drawing.Size(290, 20)
+        Me.ShpFil.TabIndex = 1
+        '
+        'ShpBrw
+        '
+        Me.ShpBrw.Location = New System.Drawing.Point(356, 10)
+        Me.ShpBrw.Name = "ShpBrw"
+        Me.ShpBrw.Size = New System.Drawing.Size(32, 23)
+        Me.ShpBrw.TabIndex = 2
+        Me.ShpBrw.Text = "..."
+        Me.ShpBrw.UseVisualStyleBackColor = True
+        '
+        'ShpWrt
+        '
+        Me.ShpWrt.Location = New System.Drawing.Point(220, 48)
+        Me.ShpWrt.Name = "ShpWrt"
+        Me.ShpWrt.Size = New System.Drawing.Size(80, 23)
+        Me.ShpWrt.TabIndex = 3
+        Me.ShpWrt.Text = "Write"
+        Me.ShpWrt.UseVisualStyleBackColor = True
+        '
+        'ShpCls
+        '
+        Me.ShpCls.Location = New System.Drawing.Point(308, 48)
+        Me.ShpCls.Name = "ShpCls"
+        Me.ShpCls.Size = New System.Drawing.Size(80, 23)
+        Me.ShpCls.TabIndex = 4
+        Me.ShpCls.Text = "Close"
+        Me.ShpCls.UseVisualStyleBackColor = True
+        '
+        'ParShapeWrite
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(400, 80)
+        Me.Controls.Add(Me.FilLab)
+        Me.Controls.Add(Me.ShpFil)
+        Me.Controls.Add(Me.ShpBrw)
+        Me.Controls.Add(Me.ShpWrt)
+        Me.Controls.Add(Me.ShpCls)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "ParShapeWrite"
+        Me.ShowIcon = False
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "Parcels To Shapefile"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents FilLab As System.Windows.Forms.Label
+    Friend WithEvents ShpFil As System.Windows.Forms.TextBox
+    Friend WithEvents ShpBrw As System.Windows.Forms.Button
+    Friend WithEvents ShpWrt As System.Windows.Forms.Button
+    Friend WithEvents ShpCls As System.Windows.Forms.Button
+End Class
