@@ -307,4 +307,23 @@ Public Module PlcCmdUtils
     Loop
   End Sub
 
+  ''' <summary>
+  ''' Selection of contour polylines for the contour dialogs: the dialog steps aside while the
+  ''' user selects and comes back after; an empty list when the selection is cancelled.
+  ''' </summary>
+  Public Function ContourSelect(CurFrm As Form) As List(Of ObjectId)
+    SupExtEditor.FormHide(ActEdt, CurFrm, False)
+    ActEdt.WriteMessage(vbLf & "DS> Select Contours ...")
+    Dim SelRes As PromptSelectionResult = ActEdt.GetSelection(New SelectionFilter({New TypedValue(DxfCode.Start, "LWPOLYLINE")}))
+    SupExtEditor.FormShow(ActEdt, CurFrm, False)
+    If SelRes.Status <> PromptStatus.OK Then Return New List(Of ObjectId)
+    Return New List(Of ObjectId)(SelRes.Value.GetObjectIds)
+  End Function
+
+  ''' <summary>True when an elevation is a whole multiple of an interval (an index contour)</summary>
+  Public Function OnInterval(ElvVal As Double, IntVal As Double) As Boolean
+    If IntVal <= 0 Then Return False
+    Return Math.Abs(ElvVal / IntVal - Math.Round(ElvVal / IntVal)) < 0.000001
+  End Function
+
 End Module
