@@ -194,10 +194,14 @@ Module ProCmdUtils
                                         For Each objId As ObjectId In pSelRes.Value.GetObjectIds
 
                                             Dim dblCurSta As Double = 0.0 : Dim bolFst As Boolean = False : Dim pCurPntLst As New List(Of Point2d) : Dim pCurLnkExt As New Extents3d
+                                            ' The profile's points are its vertices (X station, Y elevation), collected with its extents.
+                                            Dim pCurEnt As Entity = pTrans.GetObject(objId, OpenMode.ForRead)
+                                            pCurPntLst = GenFigures.GetData(pCurEnt).Select(Function(pVtx) SupExtPoint3d.To2D(pVtx.Point)).ToList : pCurLnkExt = pCurEnt.GeometricExtents
 
                                             ' An object with fewer than three collected points is
                                             ' reported and skipped rather than exported.
                                             If pCurPntLst.Count > 2 Then
+                                                pGrdPntLst.Add(pCurPntLst)
 
                                                 Select Case strTypOpt
                                                     Case "Csv"
