@@ -270,6 +270,11 @@ Namespace Bricscad.StandIn
                     If ItmIdx < 0 Then Host.PrintLine("No item " & ValTxt & " in " & LstVal.Name & ".") : Exit Sub
                     If TypeOf LstVal Is CheckedListBox Then CType(LstVal, CheckedListBox).SetItemChecked(ItmIdx, True)
                     If LstVal.SelectionMode = SelectionMode.MultiSimple OrElse LstVal.SelectionMode = SelectionMode.MultiExtended Then LstVal.SetSelected(ItmIdx, True) Else LstVal.SelectedIndex = ItmIdx
+                Case TypeOf CtlVal Is ListView
+                    Dim LvwVal As ListView = CType(CtlVal, ListView)
+                    Dim LvwItm As ListViewItem = LvwVal.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(I) String.Equals(I.Text, ValTxt, StringComparison.OrdinalIgnoreCase))
+                    If LvwItm Is Nothing Then Host.PrintLine("No item " & ValTxt & " in " & LvwVal.Name & ".") : Exit Sub
+                    LvwItm.Selected = True
                 Case TypeOf CtlVal Is TabControl
                     Dim TabCtl As TabControl = CType(CtlVal, TabControl)
                     For Each TabPag As TabPage In TabCtl.TabPages

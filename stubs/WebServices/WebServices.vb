@@ -5,6 +5,8 @@
 '                         colour taken from them; also /tile/Z/X/Y?order=xy
 '   /terrarium/Z/X/Y.png  a terrain tile in the Terrarium encoding (elevation = R*256 + G + B/256
 '                         - 32768), each pixel's elevation computed from its position by Elevation
+'   /wms?REQUEST=GetMap&BBOX=minx,miny,maxx,maxy&WIDTH=W&HEIGHT=H  a WMS map (png) of that size
+'                         drawn for the box: its numbers on a colour taken from them
 ' Start: "mono WebServices.exe [PORT]" (prints the base address, runs until end of input), or
 ' StubServer.Start() in a test (a free port).
 
@@ -72,6 +74,14 @@ Namespace WebServices
                         End Using
                     End Using
                     ResTyp = If(ExtNam = "jpg" OrElse ExtNam = "jpeg", "image/jpeg", "image/png")
+                ElseIf PthLst(0) = "wms" AndAlso String.Equals(WebCtx.Request.QueryString("REQUEST"), "GetMap", StringComparison.OrdinalIgnoreCase) Then
+                    Using MapBmp As Bitmap = WmsMap(WebCtx.Request.QueryString("BBOX"), Integer.Parse(WebCtx.Request.QueryString("WIDTH")), Integer.Parse(WebCtx.Request.QueryString("HEIGHT")))
+                        Using MemStm As New IO.MemoryStream
+                            MapBmp.Save(MemStm, ImageFormat.Png)
+                            ResByt = MemStm.ToArray
+                        End Using
+                    End Using
+                    ResTyp = "image/png"
                 End If
                 If ResByt Is Nothing Then
                     WebCtx.Response.StatusCode = 404
@@ -98,6 +108,20 @@ Namespace WebServices
                 End Using
             End Using
             Return TilBmp
+        End Function
+
+        ''' <summary>A WMS map of a size showing its box on a colour from it.</summary>
+        Private Shared Function WmsMap(BoxTxt As String, PixWid As Integer, PixHgt As Integer) As Bitmap
+            Dim MapBmp As New Bitmap(PixWid, PixHgt)
+            Using MapGrf As Graphics = Graphics.FromImage(MapBmp)
+                Dim BoxHsh As Integer = Math.Abs(If(BoxTxt, "").GetHashCode)
+                MapGrf.Clear(Color.FromArgb(255, BoxHsh Mod 256, (BoxHsh \ 256) Mod 256, (BoxHsh \ 65536) Mod 256))
+                MapGrf.DrawRectangle(Pens.Black, 0, 0, PixWid - 1, PixHgt - 1)
+                Using TxtFnt As New Font(FontFamily.GenericSansSerif, 10)
+                    MapGrf.DrawString(BoxTxt, TxtFnt, Brushes.Black, 4, 4)
+                End Using
+            End Using
+            Return MapBmp
         End Function
 
         ''' <summary>A terrain tile in the Terrarium encoding.</summary>
