@@ -174,7 +174,7 @@ Public Class ImgSymReport
         ' ReportSize is an HTML font size from 1 to 7, and HtmSiz starts at "1 (8 pt)", so size 3
         ' selects index 2.
         HtmSiz.SelectedIndex = GenBrowser.ReportSize(WebWin) - 1
-        HtmPad.SelectedIndex = GenBrowser.ReportPadding(WebWin) - 1
+        HtmPad.SelectedIndex = GenBrowser.ReportPadding(WebWin)
         ' NumDec items start at "0", so the index equals the number of decimals.
         NumDec.SelectedIndex = GenBrowser.ReportDecimals(WebWin)
         UseCom.Checked = GenBrowser.ReportCommas(WebWin)

@@ -615,13 +615,14 @@ Public Module MapLabels
                     ' Placeholder text for the user to replace.
                     MTxt.Contents = "???"
                     ' Text goes to the right of the end when the leader runs rightward, otherwise
-                    ' to its left. It is attached at its middle so it lines up with the end point.
+                    ' to its left (azimuth 90 or 270 degrees, half a text height off). It is attached
+                    ' at its middle so it lines up with the end point.
                     If prr.Value.X > ppr.Value.X Then
                         MTxt.Attachment = AttachmentPoint.MiddleLeft
-                        MTxt.Location = ExtMath.PntPolar(prr.Value, 0.0, MTxt.TextHeight * 0.5, Double.MinValue)
+                        MTxt.Location = ExtMath.PntPolar(prr.Value, 90.0, MTxt.TextHeight * 0.5, Double.MinValue)
                     Else
                         MTxt.Attachment = AttachmentPoint.MiddleRight
-                        MTxt.Location = ExtMath.PntPolar(prr.Value, Math.PI / 2, MTxt.TextHeight * 0.5, Double.MinValue)
+                        MTxt.Location = ExtMath.PntPolar(prr.Value, 270.0, MTxt.TextHeight * 0.5, Double.MinValue)
                     End If
                     ' Width 0 means the text does not wrap.
                     MTxt.Width = 0.0

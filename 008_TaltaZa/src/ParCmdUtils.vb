@@ -324,8 +324,9 @@ Module ParCmdUtils
                                                                                            dubOn1, dubOn2, ExtCircularArc.TurnFromString(strTur))
                                                     Case "DT"
                                                         dubOn1 = GenConvert.Dms2DD(dubOn1.ToString)
-                                                        carArc = CircularArcBy.DeltaLength(vxeBeg, vxeMid,
-                                                                                           dubOn1, dubOn2, ExtCircularArc.TurnFromString(strTur))
+                                                        ' The tangent gives the radius: R = T / tan(delta / 2).
+                                                        carArc = CircularArcBy.DeltaRadius(vxeBeg, vxeMid,
+                                                                                           dubOn1, dubOn2 / Math.Tan(dubOn1 * Math.PI / 360), ExtCircularArc.TurnFromString(strTur))
                                                     Case "LR"
                                                         carArc = CircularArcBy.LengthRadius(vxeBeg, vxeMid,
                                                                                             dubOn1, dubOn2, ExtCircularArc.TurnFromString(strTur))
@@ -474,21 +475,21 @@ Module ParCmdUtils
                                                     strTmp += strDif
                                             End Select
                                         Next
-                                        ' Each present component is scaled by
-                                        ' SupExtUnits.UnitScale for the project unit and added.
-                                        ' Empty components add nothing.
+                                        ' Each present component, chains (20.1168 m), links
+                                        ' (0.201168 m) and rods (5.0292 m), is scaled from meters
+                                        ' to the project unit and added. Empty components add nothing.
                                         dubDis = 0.0
                                         If GenStrings.IsValid(strOn1) = True Then
                                             dubDis += GenStrings.ToDouble(strOn1) *
-                                            SupExtUnits.UnitScale(DxfCode.XDataStart, intUnt)
+                                            20.1168 * SupExtUnits.UnitScale(6, intUnt)
                                         End If
                                         If GenStrings.IsValid(strOn2) = True Then
                                             dubDis += GenStrings.ToDouble(strOn2) *
-                                            SupExtUnits.UnitScale(DxfCode.Operator, intUnt)
+                                            0.201168 * SupExtUnits.UnitScale(6, intUnt)
                                         End If
                                         If GenStrings.IsValid(strOn3) = True Then
                                             dubDis += GenStrings.ToDouble(strOn3) *
-                                            SupExtUnits.UnitScale(DxfCode.PReactors, intUnt)
+                                            5.0292 * SupExtUnits.UnitScale(6, intUnt)
                                         End If
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt,
                                                          "DS> Converted Distance: " & dubDis.ToString("0.000"), True)
