@@ -89,9 +89,7 @@ Public Module Parcels
     Public Function Rename(ParNam As String, NewNam As String) As Boolean
         If Not List.Contains(ParNam) OrElse List.Contains(NewNam) OrElse Not GenStrings.IsValid(NewNam) Then Return False
         Dim GrpDic As DBDictionary = SupExtDatabase.ActDbs.GroupDictionaryId.GetObject(OpenMode.ForWrite)
-        Dim ParGrp As Group = GrpDic.GetAt(GrpPfx & ParNam).GetObject(OpenMode.ForWrite)
-        GrpDic.Remove(GrpPfx & ParNam)
-        GrpDic.SetAt(GrpPfx & NewNam, ParGrp)
+        GrpDic.SetName(GrpPfx & ParNam, GrpPfx & NewNam)
         Return True
     End Function
 

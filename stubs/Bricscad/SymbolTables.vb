@@ -475,6 +475,15 @@ Namespace Teigha.DatabaseServices
             Return EntIdn
         End Function
 
+        ''' <summary>Renames an entry; the new name must be free.</summary>
+        Public Sub SetName(oldName As String, newName As String)
+            Dim EntIdn As ObjectId = GetAt(oldName)
+            If Contains(newName) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateKey)
+            TouchMe()
+            EntTbl.Remove(oldName)
+            EntTbl(newName) = EntIdn
+        End Sub
+
         Public Sub Remove(id As ObjectId)
             Dim KeyVal As String = EntTbl.FirstOrDefault(Function(K) K.Value = id).Key
             If KeyVal Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound)
