@@ -166,7 +166,8 @@ Namespace Teigha.Runtime
             {"Group", {"AcDbGroup", "GROUP"}}, {"Face", {"AcDbFace", "3DFACE"}}, {"Layout", {"AcDbLayout", "LAYOUT"}}, {"Entity", {"AcDbEntity", ""}}, {"Curve", {"AcDbCurve", ""}},
             {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}},
             {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}},
-            {"SubDMesh", {"AcDbSubDMesh", "MESH"}}}
+            {"SubDMesh", {"AcDbSubDMesh", "MESH"}},
+            {"Mline", {"AcDbMline", "MLINE"}}}
 
         Private Shared ReadOnly ClsCch As New Dictionary(Of Type, RXClass)
 

@@ -475,20 +475,20 @@ Namespace Teigha.DatabaseServices
             Return EntIdn
         End Function
 
-        Public Sub Remove(id As ObjectId)
-            Dim KeyVal As String = EntTbl.FirstOrDefault(Function(K) K.Value = id).Key
-            If KeyVal Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound)
-            TouchMe()
-            EntTbl.Remove(KeyVal)
-        End Sub
-
-        ''' <summary>Gives an entry a new key; the object stays the same.</summary>
+        ''' <summary>Renames an entry; the new name must be free.</summary>
         Public Sub SetName(oldName As String, newName As String)
             Dim EntIdn As ObjectId = GetAt(oldName)
             If Contains(newName) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateKey)
             TouchMe()
             EntTbl.Remove(oldName)
             EntTbl(newName) = EntIdn
+        End Sub
+
+        Public Sub Remove(id As ObjectId)
+            Dim KeyVal As String = EntTbl.FirstOrDefault(Function(K) K.Value = id).Key
+            If KeyVal Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound)
+            TouchMe()
+            EntTbl.Remove(KeyVal)
         End Sub
 
         Friend Function AddEntry(KeyVal As String, ObjVal As DBObject) As ObjectId
