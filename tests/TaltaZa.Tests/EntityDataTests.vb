@@ -46,11 +46,6 @@ Public Class EntPipCommands
         EntDataCmds.Highlight()
     End Sub
 
-    <CommandMethod("TzPipNetImp")>
-    Public Shared Sub PipNetImp()
-        NetCmdUtils.Import()
-    End Sub
-
 End Class
 
 Public Class EntityDataTests
@@ -171,7 +166,7 @@ Public Class EntityDataTests
     <Fact>
     Public Sub SwmmFileImportsAsPipeNetwork()
         OpenDrawing("")
-        Assert.Contains("Network two_nodes: (2) Structures, (1) Pipes Imported.", Run("@file=" & DataFile("two_nodes.inp") & vbLf & "TzPipNetImp"))
+        Assert.Contains("Network two_nodes: (2) Structures, (1) Pipes Imported.", Run("@file=" & DataFile("two_nodes.inp") & vbLf & "PipNetImp"))
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim NetDic As Dictionary(Of String, ObjectId) = ComPipes.NetworkDictionary()
             Assert.Equal({"DSPN_two_nodes"}, NetDic.Keys.ToArray)

@@ -59,7 +59,7 @@ Public Class EpaSwmmTests
     <Fact>
     Public Sub InputMadeFromPipeNetworkKeepsInvertsOffsetsAndSizes()
         OpenDrawing("")
-        Run("@file=" & DataFile("two_nodes.inp") & vbLf & "TzPipNetImp")
+        Run("@file=" & DataFile("two_nodes.inp") & vbLf & "PipNetImp")
         Dim InpLin As String() = MakeInput("swmm_net.inp")
         ' * J2 ends the conduit but stays a junction: its section is kept with the structure
         Assert.Equal({"J1 100 5 0 0 0", "J2 98 4 0 0 0"}, Rows(InpLin, "[JUNCTIONS]"))

@@ -15,49 +15,9 @@ Imports TaltaZa
 ''' </summary>
 Public Class LabParCommands
 
-    <CommandMethod("TzPlcGrpCmd")>
-    Public Shared Sub PlcGrpCmd()
-        PlcCmdUtils.ContourGroup()
-    End Sub
-
-    <CommandMethod("TzPlcSetElv")>
-    Public Shared Sub PlcSetElv()
-        PlcCmdUtils.SetElevations()
-    End Sub
-
     <CommandMethod("TzFigDetRep")>
     Public Shared Sub FigDetRep()
         Application.ShowModalDialog(New FigDetReport())
-    End Sub
-
-    <CommandMethod("TzLabCrdPnt")>
-    Public Shared Sub LabCrdPnt()
-        MapLabels.CoordBlock()
-    End Sub
-
-    <CommandMethod("TzLabSlpPrm")>
-    Public Shared Sub LabSlpPrm()
-        MapLabels.SlopeLabel()
-    End Sub
-
-    <CommandMethod("TzParBrkAll")>
-    Public Shared Sub ParBrkAll()
-        ParCmdUtils.BreakAll()
-    End Sub
-
-    <CommandMethod("TzParCnvObj")>
-    Public Shared Sub ParCnvObj()
-        ParCmdUtils.Convert()
-    End Sub
-
-    <CommandMethod("TzParDedEnt")>
-    Public Shared Sub ParDedEnt()
-        ParCmdUtils.DeedEntry()
-    End Sub
-
-    <CommandMethod("TzProExpFil")>
-    Public Shared Sub ProExpFil()
-        ProCmdUtils.ExportFile()
     End Sub
 
 End Class
@@ -87,14 +47,14 @@ Public Class LabelParcelTests
         RegPutValue("TaltaZa", "PlcSetElv", "LayMaj", "CONTMAJ")
         RegPutValue("TaltaZa", "PlcSetElv", "LayMin", "CONTMIN")
         ' * Picked from the top down: the first contour crossed takes the first elevation
-        OpenRun(CntDwg, "TzPlcSetElv" & vbLf & "Interval" & vbLf & "2" & vbLf & "50,40" & vbLf & "50,0" & vbLf & "100")
+        OpenRun(CntDwg, "PlcSetElv" & vbLf & "Interval" & vbLf & "2" & vbLf & "50,40" & vbLf & "50,0" & vbLf & "100")
         Dim TopPly As Polyline = SpineRun.Obj(Of Polyline)("2C"), MidPly As Polyline = SpineRun.Obj(Of Polyline)("2B"), LowPly As Polyline = SpineRun.Obj(Of Polyline)("2A")
         Assert.Equal({100.0, 102.0, 104.0}, {TopPly.Elevation, MidPly.Elevation, LowPly.Elevation})
         ' * Every fifth interval is major
         Assert.Equal({"CONTMAJ", "CONTMIN", "CONTMIN"}, {TopPly.Layer, MidPly.Layer, LowPly.Layer})
         ' * Down counts the other way; a run ends with its settings saved
         RegPutValue("TaltaZa", "PlcSetElv", "PrcDir", "Down")
-        OpenRun(CntDwg, "TzPlcSetElv" & vbLf & "50,0" & vbLf & "50,40" & vbLf & "110")
+        OpenRun(CntDwg, "PlcSetElv" & vbLf & "50,0" & vbLf & "50,40" & vbLf & "110")
         Assert.Equal({110.0, 108.0, 106.0}, {SpineRun.Obj(Of Polyline)("2A").Elevation, SpineRun.Obj(Of Polyline)("2B").Elevation, SpineRun.Obj(Of Polyline)("2C").Elevation})
         Assert.Equal("2.00", CDbl(RegGetValue("TaltaZa", "PlcSetElv", "PrcInt", 0.0)).ToString("0.00"))
     End Sub
@@ -105,7 +65,7 @@ Public Class LabelParcelTests
         RegPutValue("TaltaZa", "PlcSetElv", "LayMaj", "CONTMAJ")
         RegPutValue("TaltaZa", "PlcSetElv", "LayMin", "CONTMIN")
         OpenRun(CntDwg & vbLf & "TEXT handle=30 position=40,19 height=2 text=110" & vbLf & "MTEXT handle=31 location=60,31 height=2 width=8 contents=""\\A1;{\\C1;112}""",
-                "TzPlcSetElv" & vbLf & "Text" & vbLf & "#30 #31" & vbLf & vbLf & "*CANCEL*")
+                "PlcSetElv" & vbLf & "Text" & vbLf & "#30 #31" & vbLf & vbLf & "*CANCEL*")
         Assert.Equal(110.0, SpineRun.Obj(Of Polyline)("2B").Elevation)
         Assert.Equal("CONTMAJ", SpineRun.Obj(Of Polyline)("2B").Layer)
         ' * An mtext label is read without its format codes
@@ -117,17 +77,17 @@ Public Class LabelParcelTests
     <Fact>
     Public Sub ContourGroupAddReportAndUngroup()
         Dim RunOut As String = OpenRun(CntDwg.Replace("v=0,10", "elevation=5 v=0,10").Replace("v=0,30", "elevation=9 v=0,30"),
-                                       "TzPlcGrpCmd" & vbLf & "Add" & vbLf & "Hill" & vbLf & "#2A #2C" & vbLf & vbLf &
-                                       "TzPlcGrpCmd" & vbLf & "Report" & vbLf & "Hill")
+                                       "PlcGrpCmd" & vbLf & "Add" & vbLf & "Hill" & vbLf & "#2A #2C" & vbLf & vbLf &
+                                       "PlcGrpCmd" & vbLf & "Report" & vbLf & "Hill")
         ' * Kept under the DSCG_ prefix; the report lists the highest contour first
         Assert.Contains("DSCG_Hill", SupExtGroup.GroupList(""))
         Dim RptIdx As Integer = RunOut.IndexOf("Handle,Elevation,Area")
         Assert.True(RptIdx >= 0, RunOut)
         Assert.True(RunOut.IndexOf("2C,9", RptIdx) < RunOut.IndexOf("2A,5", RptIdx), RunOut)
         ' * A name without the prefix is unknown to the command
-        Run("TzPlcGrpCmd" & vbLf & "Ungroup" & vbLf & "DSCG_Hill")
+        Run("PlcGrpCmd" & vbLf & "Ungroup" & vbLf & "DSCG_Hill")
         Assert.Contains("DSCG_Hill", SupExtGroup.GroupList(""))
-        Run("TzPlcGrpCmd" & vbLf & "Ungroup" & vbLf & "hill")
+        Run("PlcGrpCmd" & vbLf & "Ungroup" & vbLf & "hill")
         Assert.DoesNotContain("DSCG_Hill", SupExtGroup.GroupList(""))
         Assert.Equal(5.0, SpineRun.Obj(Of Polyline)("2A").Elevation)
     End Sub
@@ -142,7 +102,7 @@ Public Class LabelParcelTests
         Dim OldFol As String = MapDefault.GenDatFol
         Try
             MapDefault.GenDatFol = DataFolder()
-            OpenRun("APPID name=DSMW_UPDATE", "TzLabCrdPnt" & vbLf & "123.456,78.9" & vbLf & vbLf)
+            OpenRun("APPID name=DSMW_UPDATE", "LabCrdPnt" & vbLf & "123.456,78.9" & vbLf & vbLf)
         Finally
             MapDefault.GenDatFol = OldFol
         End Try
@@ -170,7 +130,7 @@ Public Class LabelParcelTests
             MapDefault.LblSlpTpl = "[SP,1]% [HD,2] [SR,0]:1"
             OpenRun("APPID name=DSMW_UPDATE" & vbLf & "POLYLINE3D handle=2A v=0,0,0 v=100,0,2 v=100,50,2" & vbLf &
                     "LWPOLYLINE handle=2B v=0,80,0.5 v=20,80 elevation=3",
-                    "TzLabSlpPrm" & vbLf & "All" & vbLf & "#2A #2B" & vbLf & vbLf)
+                    "LabSlpPrm" & vbLf & "All" & vbLf & "#2A #2B" & vbLf & vbLf)
         Finally
             MapDefault.LblSlpTpl = OldTpl
         End Try
@@ -191,7 +151,7 @@ Public Class LabelParcelTests
         Try
             MapDefault.GenUseAzi = True
             ' * North 100, a right curve of 90 degrees and radius 50, east 50, south 150, west 99.99
-            RunOut = OpenRun("", "TzParDedEnt" & vbLf & "LotA" & vbLf & "0,0" & vbLf & "0" & vbLf & "100" & vbLf &
+            RunOut = OpenRun("", "ParDedInp" & vbLf & "LotA" & vbLf & "0,0" & vbLf & "0" & vbLf & "100" & vbLf &
                              "Curve" & vbLf & "Right" & vbLf & "DR" & vbLf & "90" & vbLf & "50" & vbLf &
                              "90" & vbLf & "50" & vbLf & "180" & vbLf & "150" & vbLf & "270" & vbLf & "99.99" & vbLf & "End")
         Finally
@@ -218,7 +178,7 @@ Public Class LabelParcelTests
                 "LWPOLYLINE handle=2B v=50,0 v=90,0 v=90,40 v=50,40 closed=1" & vbLf &
                 "LWPOLYLINE handle=2C v=0,60 v=20,60" & vbLf &
                 "TEXT handle=30 position=20,20 height=2 text=""LOT 1""",
-                "TzParCnvObj" & vbLf & "ALL" & vbLf & vbLf)
+                "ParCnvObj" & vbLf & "ALL" & vbLf & vbLf)
         Using ActTrn As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
             ' * A label's text without blanks names its parcel; an unlabelled one takes its id
             Assert.Equal({"2B", "LOT1"}, Parcels.List.OrderBy(Function(ParNam) ParNam).ToArray)
@@ -235,7 +195,7 @@ Public Class LabelParcelTests
     <Fact>
     Public Sub BreakAllSplitsCrossingCurvesIntoPieces()
         Dim RunOut As String = OpenRun("LINE handle=2A start=0,0 end=10,10" & vbLf & "LINE handle=2B start=0,10 end=10,0" & vbLf & "LINE handle=2C start=20,0 end=30,0",
-                                       "TzParBrkAll" & vbLf & "ALL" & vbLf & vbLf)
+                                       "ParBrkAll" & vbLf & "ALL" & vbLf & vbLf)
         Assert.Contains("DS> Total of (5) Objects Remain", RunOut)
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
@@ -263,7 +223,7 @@ Public Class LabelParcelTests
         Dim OutFil As String = Path.Combine(Path.GetTempPath, "labpar_profile.csv")
         If File.Exists(OutFil) Then File.Delete(OutFil)
         RegPutValue("TaltaZa", "ProExpFil", "FilTyp", "dXf")
-        Dim RunOut As String = OpenRun(CntDwg, "TzProExpFil" & vbLf & "Type" & vbLf & "Csv" & vbLf & "Type" & vbLf & vbLf &
+        Dim RunOut As String = OpenRun(CntDwg, "ProExpFil" & vbLf & "Type" & vbLf & "Csv" & vbLf & "Type" & vbLf & vbLf &
                                        "Proceed" & vbLf & "#2A" & vbLf & vbLf & "@file=" & OutFil)
         ' * The format prompt offers the saved format, so Enter keeps Csv
         Assert.Equal("Csv", RegGetValue("TaltaZa", "ProExpFil", "FilTyp", ""))

@@ -16,16 +16,6 @@ Public Class ImgMapCommands
         ImgCmdUtils.Resolution()
     End Sub
 
-    <CommandMethod("TzImgWldCmd")>
-    Public Shared Sub ImgWldCmd()
-        ImgCmdUtils.WorldCommand()
-    End Sub
-
-    <CommandMethod("TzImgTmsTil")>
-    Public Shared Sub ImgTmsTil()
-        Application.ShowModalDialog(New ImgTmsTiles())
-    End Sub
-
 End Class
 
 ''' <summary>
@@ -125,7 +115,7 @@ Public Class ProjectionTests
         Dim LodOut As String = ""
         Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
         ' * The designer fills the icon list from the form's resources and names each icon
-        Dim DlgOut As String = Run("TzImgTmsTil" & vbLf)
+        Dim DlgOut As String = Run("ImgTmsTil" & vbLf)
         Assert.False(DlgOut.Contains("Error"), DlgOut)
     End Sub
 
@@ -158,25 +148,25 @@ Public Class ProjectionTests
         Dim ImgFil As String = OpenImageDrawing("taltaza_world")
         Dim WldFil As String = Path.ChangeExtension(ImgFil, ".pgw")
         ' * Write: 2 units a pixel, rows downwards from the top-left corner
-        Assert.Contains("(1) Images Written", Run("TzImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf))
+        Assert.Contains("(1) Images Written", Run("ImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf))
         Dim WldVal As Double() = File.ReadAllLines(WldFil).Select(Function(L) Double.Parse(L, Globalization.CultureInfo.InvariantCulture)).ToArray
         Assert.Equal({2.0, 0, 0, -2.0, 100.0, 208.0}, WldVal)
         ' * Read: a world file of half a unit a pixel, turned a quarter, places the image by it
         File.WriteAllText(WldFil, "0" & vbCrLf & "0.5" & vbCrLf & "0.5" & vbCrLf & "0" & vbCrLf & "1000" & vbCrLf & "2000" & vbCrLf)
-        Assert.Contains("(1) Images Placed", Run("TzImgWldCmd" & vbLf & "Read" & vbLf & "#A3" & vbLf & vbLf))
+        Assert.Contains("(1) Images Placed", Run("ImgWldCmd" & vbLf & "Read" & vbLf & "#A3" & vbLf & vbLf))
         Dim ImgOri As CoordinateSystem3d = Image.Orientation
         Assert.True(ImgOri.Origin.IsEqualTo(New Point3d(1002, 2000, 0)), ImgOri.Origin.ToString)
         Assert.True(ImgOri.Xaxis.IsEqualTo(New Vector3d(0, 4, 0)), ImgOri.Xaxis.ToString)
         Assert.True(ImgOri.Yaxis.IsEqualTo(New Vector3d(-2, 0, 0)), ImgOri.Yaxis.ToString)
         ' * No world file: the image stays
         File.Delete(WldFil)
-        Assert.Contains("No World File", Run("TzImgWldCmd" & vbLf & "Read" & vbLf & "#A3" & vbLf & vbLf))
+        Assert.Contains("No World File", Run("ImgWldCmd" & vbLf & "Read" & vbLf & "#A3" & vbLf & vbLf))
     End Sub
 
     <Fact>
     Public Sub ImageResampledKeepsPlaceAndWorldFile()
         Dim ImgFil As String = OpenImageDrawing("taltaza_resample")
-        Run("TzImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf)
+        Run("ImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf)
         Assert.Contains("(1) Images Resampled", Run("TzImgChgRes" & vbLf & "#A3" & vbLf & vbLf & "0.5"))
         Using ImgBmp As System.Drawing.Image = System.Drawing.Image.FromFile(ImgFil)
             Assert.Equal(New System.Drawing.Size(4, 2), ImgBmp.Size)

@@ -9,16 +9,6 @@ Imports TaltaZa
 ' elevations and contours, surface, grid, LAS and point index files, and the point and surface
 ' dialogs run in the host.
 
-''' <summary>The PNT and SUR dialogs as AppCommand.4/5 open them (those files are not built yet).</summary>
-Public Class SurPntCommands
-
-    <CommandMethod("TzPntEdtClu")>
-    Public Shared Sub PntEdtClu()
-        Application.ShowModalDialog(New PntEditClusters)
-    End Sub
-
-End Class
-
 Public Class SurfaceTests
 
     ''' <summary>A temporary file path with an extension</summary>
@@ -253,8 +243,6 @@ Public Class SurfaceTests
     ''' <summary>Loads TaltaZa and the test commands, opens a drawing of the given object lines</summary>
     Private Shared Sub OpenDrawing(ObjLin As String)
         SpineRun.LoadTaltaZa()
-        Dim LodOut As String = ""
-        Assert.True(HostRun.Load(GetType(SurPntCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "surface_test.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
         HostRun.Run("OPEN " & DwgFil)
@@ -274,7 +262,7 @@ Public Class SurfaceTests
             SupExtGroup.AddObjectIds(SupExtGroup.GroupAdd("G1", ""), Points.GetAll.Select(Function(SurPnt) SurPnt.ObjectId).ToList)
             ActTrn.Commit()
         End Using
-        HostRun.Run("TzPntEdtClu" & vbLf & "@FndRad=1.0" & vbLf & "@PntLow=1" & vbLf & "@Accept")
+        HostRun.Run("PntEdtClu" & vbLf & "@FndRad=1.0" & vbLf & "@PntLow=1" & vbLf & "@Accept")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim PntLst As List(Of SurveyPoint) = Points.GetAll
             Assert.Equal({"101", "103"}, PntLst.Select(Function(SurPnt) SurPnt.Point).OrderBy(Function(PntNam) PntNam))
