@@ -42,12 +42,23 @@ Namespace Bricscad.StandIn
             ModLst.Add(FrmVal)
             Try
                 FrmVal.StartPosition = FormStartPosition.CenterScreen
+                KeepGroupSizes(FrmVal)
                 If OwnWin Is Nothing Then Return FrmVal.ShowDialog()
                 Return FrmVal.ShowDialog(OwnWin)
             Finally
                 ModLst.Remove(FrmVal)
             End Try
         End Function
+
+        ''' <summary>Mono sizes an auto-sized group box that an auto-sized child fills from its present
+        ''' height plus its caption, so it grows at every layout without end (an auto-sized form with it,
+        ''' until painting fails): such a group box keeps its designer size.</summary>
+        Private Sub KeepGroupSizes(CtlVal As Control)
+            For Each ChdVal As Control In CtlVal.Controls
+                If TypeOf ChdVal Is GroupBox AndAlso ChdVal.AutoSize AndAlso ChdVal.Controls.Cast(Of Control)().Any(Function(C) C.Dock = DockStyle.Fill AndAlso C.AutoSize) Then ChdVal.AutoSize = False
+                KeepGroupSizes(ChdVal)
+            Next
+        End Sub
 
         Friend Sub AddPalette(FrmVal As Form)
             EnsureTimer()
