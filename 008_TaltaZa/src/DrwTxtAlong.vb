@@ -1,5 +1,7 @@
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
+Imports Bricscad.EditorInput
+Imports DotNetSupp
 
 ''' <summary>
 ''' Text drawn along a curve, one text object per character. A class with shared members rather
@@ -54,5 +56,83 @@ Public NotInheritable Class DrwTxtAlong
             Text.Add(NewTxt)
         Next
     End Function
+
+    ''' <summary>
+    ''' Text along a picked curve, centred where the curve was picked: the characters go into an
+    ''' anonymous block inserted on the curve, whose DSMW_UPDATE "TAO" data keeps the text
+    ''' parameters, so the text is laid out again along the curve when the block is moved.
+    ''' </summary>
+    Public Shared Sub ObjectText()
+
+        SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
+
+        Dim EntOpt As New PromptEntityOptions(vbCrLf & "DS> Select Curve at Text Center:")
+        EntOpt.SetRejectMessage(vbCrLf & "DS> Must be a Curve !")
+        EntOpt.AddAllowedClass(GetType(Curve), False)
+        Dim EntRes As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntOpt)
+        If EntRes.Status <> PromptStatus.OK Then Exit Sub
+        Dim StrOpt As New PromptStringOptions(vbCrLf & "DS> Text:")
+        StrOpt.AllowSpaces = True
+        Dim StrRes As PromptResult = SupExtEditor.ActEdt.GetString(StrOpt)
+        If StrRes.Status <> PromptStatus.OK Then Exit Sub
+        If GenStrings.IsValid(StrRes.StringResult) = False Then
+            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> No Text Given !", True)
+            Exit Sub
+        End If
+        Dim HgtOpt As New PromptDistanceOptions(vbCrLf & "DS> Text Height:")
+        HgtOpt.AllowNegative = False
+        HgtOpt.AllowZero = False
+        HgtOpt.DefaultValue = SupExtEditor.TextSize(SupExtEditor.ActEdt)
+        HgtOpt.UseDefaultValue = True
+        Dim HgtRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDistance(HgtOpt)
+        If HgtRes.Status <> PromptStatus.OK Then Exit Sub
+        Dim KeyOpt As New PromptKeywordOptions(vbCrLf & "DS> Text Position:")
+        KeyOpt.Keywords.Add("Above")
+        KeyOpt.Keywords.Add("On")
+        KeyOpt.Keywords.Add("Below")
+        KeyOpt.Keywords.Default = "Above"
+        Dim KeyRes As PromptResult = SupExtEditor.ActEdt.GetKeywords(KeyOpt)
+        If KeyRes.Status <> PromptStatus.OK Then Exit Sub
+
+        Dim TxtPrm As New TextParameters
+        TxtPrm.DrwStr = StrRes.StringResult
+        TxtPrm.LinPos = Array.IndexOf({"Above", "On", "Below"}, KeyRes.StringResult)
+        TxtPrm.SpcFac = 1.0
+        TxtPrm.TxtHgt = HgtRes.Value
+        TxtPrm.TxtSty = SupExtDatabase.ActDbs.Textstyle
+        TxtPrm.TxtRev = False
+        TxtPrm.VerOfs = 0.0
+
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Dim CurCrv As Curve = EntRes.ObjectId.GetObject(OpenMode.ForRead)
+            ' * The block goes on the curve point nearest the pick; its texts are kept relative to it
+            Dim CtrPnt As Point3d = CurCrv.GetClosestPointTo(EntRes.PickedPoint, False)
+            Dim BlkTbl As BlockTable = SupExtDatabase.ActDbs.BlockTableId.GetObject(OpenMode.ForWrite)
+            Dim TxtBtr As New BlockTableRecord
+            TxtBtr.Name = "*U"
+            BlkTbl.Add(TxtBtr)
+            ActTrn.AddNewlyCreatedDBObject(TxtBtr, True)
+            Dim VecTrs As Vector3d = CtrPnt.GetVectorTo(New Point3d)
+            For Each CurTxt As DBText In Text(CurCrv, CtrPnt, TxtPrm)
+                CurTxt.TransformBy(Matrix3d.Displacement(VecTrs))
+                TxtBtr.AppendEntity(CurTxt)
+                ActTrn.AddNewlyCreatedDBObject(CurTxt, True)
+            Next
+            Dim MdlSpc As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
+            Dim TxtRef As New BlockReference(CtrPnt, TxtBtr.ObjectId)
+            MdlSpc.AppendEntity(TxtRef)
+            ActTrn.AddNewlyCreatedDBObject(TxtRef, True)
+            ' * The parameters at indices 2 to 8, in the order ObjectUpdate reads them back
+            SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs, "DSMW_UPDATE")
+            TxtRef.XData = New ResultBuffer(New TypedValue(1001, "DSMW_UPDATE"), New TypedValue(1000, "TAO"),
+                                            New TypedValue(1000, TxtPrm.DrwStr), New TypedValue(1070, CShort(TxtPrm.LinPos)),
+                                            New TypedValue(1040, TxtPrm.SpcFac), New TypedValue(1040, TxtPrm.TxtHgt),
+                                            New TypedValue(1000, TxtPrm.TxtSty.Handle.Value.ToString("X")),
+                                            New TypedValue(1070, CShort(If(TxtPrm.TxtRev, 1, 0))), New TypedValue(1040, TxtPrm.VerOfs))
+            ActTrn.Commit()
+        End Using
+        SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Text Placed along Curve.", True)
+
+    End Sub
 
 End Class

@@ -321,8 +321,10 @@ Public Module EntityData
 			Case "XD"
 				Dim XdaDic As Dictionary(Of String, String) = SupExtEntity.GetExtended(EntOne, "DSMW_XDATA")
 				' Values are merged: keys in DatDic are added or overwritten, and keys already on
-				' the object that DatDic lacks are kept.
+				' the object that DatDic lacks are kept. The Handle entry GetDataDict returns names
+				' the source object and is not a field, as in SetDataTable.
 				For Each Dat As KeyValuePair(Of String, String) In DatDic
+					If Dat.Key.Equals("Handle") Then Continue For
 					If XdaDic.ContainsKey(Dat.Key) = False Then
 						XdaDic.Add(Dat.Key, Dat.Value)
 					Else

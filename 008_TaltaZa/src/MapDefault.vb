@@ -138,6 +138,51 @@ Public Module MapDefault
         End Set
     End Property
 
+    Public Property GeoBorBlk As String
+        Get
+            Return Current.GeoBorBlk
+        End Get
+        Set(value As String)
+            Current.GeoBorBlk = value : Store("GeoBorBlk", value)
+        End Set
+    End Property
+
+    Public Property GeoBorLay As String
+        Get
+            Return Current.GeoBorLay
+        End Get
+        Set(value As String)
+            Current.GeoBorLay = value : Store("GeoBorLay", value)
+        End Set
+    End Property
+
+    Public Property GeoBorScl As Single
+        Get
+            Return Current.GeoBorScl
+        End Get
+        Set(value As Single)
+            Current.GeoBorScl = value : Store("GeoBorScl", value)
+        End Set
+    End Property
+
+    Public Property GeoBorTag As String
+        Get
+            Return Current.GeoBorTag
+        End Get
+        Set(value As String)
+            Current.GeoBorTag = value : Store("GeoBorTag", value)
+        End Set
+    End Property
+
+    Public Property GeoCstFil As String
+        Get
+            Return Current.GeoCstFil
+        End Get
+        Set(value As String)
+            Current.GeoCstFil = value : Store("GeoCstFil", value)
+        End Set
+    End Property
+
     Public Property HtmBakCol As String
         Get
             Return Current.HtmBakCol

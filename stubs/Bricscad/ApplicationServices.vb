@@ -102,6 +102,11 @@ Namespace Bricscad.ApplicationServices
             Return Dialogs.ShowModal(owner, formToShow)
         End Function
 
+        ''' <summary>Shows a form modeless: the command goes on, and @ lines at the prompt act on the form as on a palette.</summary>
+        Public Shared Sub ShowModelessDialog(formToShow As Form)
+            Dialogs.ShowModeless(formToShow)
+        End Sub
+
         ''' <summary>Whether the text window is shown; the stand-in's command line is its only text screen.</summary>
         Public Shared Property DisplayTextScreen As Boolean
 

@@ -12,7 +12,8 @@
 '   @file=PATH         answers the next Open/Save/Folder dialog (also at the command prompt, for a
 '                      file dialog the next command opens)
 ' A line without @ closes the topmost dialog as Cancel and is then read as usual; at the end of the
-' input every open dialog is cancelled, so a run always ends. While a palette is shown, @ lines at
+' input every open dialog is cancelled, so a run always ends. While a palette (or a modeless dialog,
+' Application.ShowModelessDialog) is shown, @ lines at
 ' the command prompt act on it. Dialogs need an X display (xvfb-run).
 
 Imports System.Globalization
@@ -56,6 +57,13 @@ Namespace Bricscad.StandIn
 
         Friend Sub RemovePalette(FrmVal As Form)
             PalLst.Remove(FrmVal)
+        End Sub
+
+        ''' <summary>A modeless dialog is driven as a palette until it closes.</summary>
+        Friend Sub ShowModeless(FrmVal As Form)
+            AddPalette(FrmVal)
+            AddHandler FrmVal.FormClosed, Sub(S, E) RemovePalette(FrmVal)
+            FrmVal.Show()
         End Sub
 
         Friend Sub CloseAll()
@@ -230,7 +238,8 @@ Namespace Bricscad.StandIn
                 If GrdVal Is Nothing Then Host.PrintLine(NamTxt & " is not a grid.") : Exit Sub
                 Dim ColIdx As Integer
                 If Not Integer.TryParse(ColTxt, ColIdx) Then ColIdx = GrdVal.Columns(ColTxt).Index
-                Do While GrdVal.AllowUserToAddRows = False AndAlso GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count <= RowIdx
+                ' * Rows are added as a user types into the new row (kept last when the grid has one)
+                Do While GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count - If(GrdVal.AllowUserToAddRows, 1, 0) <= RowIdx
                     GrdVal.Rows.Add()
                 Loop
                 GrdVal.Rows(RowIdx).Cells(ColIdx).Value = ValTxt
