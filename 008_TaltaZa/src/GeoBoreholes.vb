@@ -75,13 +75,12 @@ Public Module GeoBoreholes
         Return BorLog
     End Function
 
-    ''' <summary>Write a log onto its borehole insert: tag attribute, collar elevation and strata</summary>
+    ''' <summary>Write a log onto its borehole insert: tag attribute, collar position and strata</summary>
     Public Sub SetLog(BlkRef As BlockReference, BorLog As BoreLog)
         If Not BlkRef.IsWriteEnabled Then BlkRef.UpgradeOpen()
         SupExtBlockRef.SetAttributes(BlkRef, New Dictionary(Of String, String) From {{TagName, BorLog.Tag}})
-        If BlkRef.Position.Z <> BorLog.Location.Z Then
-            BlkRef.Position = New Point3d(BlkRef.Position.X, BlkRef.Position.Y, BorLog.Location.Z)
-        End If
+        ' * Moved, not placed, so its attributes go along
+        If BlkRef.Position <> BorLog.Location Then BlkRef.TransformBy(Matrix3d.Displacement(BlkRef.Position.GetVectorTo(BorLog.Location)))
         SupExtDatabase.RegAppAdd(BlkRef.Database, LogApp)
         Using XdaBuf As New ResultBuffer(New TypedValue(1001, LogApp))
             For Each CurStr As BoreLog.Stratum In BorLog.Strata
@@ -114,9 +113,7 @@ Public Module GeoBoreholes
         If Not SupExtBlockRec.LoadFromPath(MapDefault.GenDatFol, BlockName) Then Return False
         For Each OldLog As BoreLog In GetAll()
             If OldLog.Tag.Equals(BorLog.Tag, StringComparison.OrdinalIgnoreCase) Then
-                Dim OldRef As BlockReference = OldLog.ObjectId.GetObject(OpenMode.ForWrite)
-                OldRef.Position = BorLog.Location
-                SetLog(OldRef, BorLog)
+                SetLog(OldLog.ObjectId.GetObject(OpenMode.ForWrite), BorLog)
                 BorLog.ObjectId = OldLog.ObjectId
                 Return True
             End If
@@ -138,14 +135,15 @@ Public Module GeoBoreholes
 
     ''' <summary>
     ''' Read a log file: one stratum per line Tag,X,Y,Z,Top,Bottom,Code, the lines of a tag making
-    ''' its log. Lines that do not read (a header, a blank or bad number) are counted in BadCnt.
+    ''' its log, after an optional header line (Tag,...). Lines that do not read (a missing field
+    ''' or tag, a bad number, a bottom not below the top) are counted in BadCnt.
     ''' </summary>
     Public Function FileRead(FilNam As String, ByRef BadCnt As Integer) As List(Of BoreLog)
         FileRead = New List(Of BoreLog)
         BadCnt = 0
         Dim LogDic As New Dictionary(Of String, BoreLog)(StringComparer.OrdinalIgnoreCase)
         For Each FilLin As String In IO.File.ReadAllLines(FilNam)
-            If FilLin.Trim = "" Then Continue For
+            If FilLin.Trim = "" OrElse FilLin.StartsWith("Tag,", StringComparison.OrdinalIgnoreCase) Then Continue For
             Dim FldArr As String() = FilLin.Split(","c)
             Dim XvaVal, YvaVal, ZvaVal, TopVal, BotVal As Double
             If FldArr.Length < 7 OrElse FldArr(0).Trim = "" OrElse Not (ReadNum(FldArr(1), XvaVal) AndAlso ReadNum(FldArr(2), YvaVal) AndAlso ReadNum(FldArr(3), ZvaVal) AndAlso

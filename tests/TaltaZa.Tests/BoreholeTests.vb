@@ -31,8 +31,7 @@ Public Class BoreholeTests
         File.WriteAllText(TmpFile("bore_strata.csv"), "CLAY,Clay,30" & vbLf & "SAND,Sand,2")
         MapDefault.GeoCstFil = TmpFile("bore_strata.csv")
         File.WriteAllText(TmpFile("bore_logs.csv"), LogTxt)
-        SpineRun.OpenRun(BorDwg, "GeoBorImp" & vbLf & "@FilNam=" & TmpFile("bore_logs.csv") & vbLf & "@Accept")
-        Return HostRun.Run(Lines)
+        Return SpineRun.OpenRun(BorDwg, "GeoBorImp" & vbLf & "@FilNam=" & TmpFile("bore_logs.csv") & vbLf & "@Accept") & HostRun.Run(Lines)
     End Function
 
     ''' <summary>The drawing's boreholes.</summary>
@@ -52,14 +51,24 @@ Public Class BoreholeTests
 
     <Fact>
     Public Sub GeoBorImpInsertsBoreholesWithLogsAndUpdatesTagsItHas()
-        ' * The header and the bad line are skipped; a second import updates BH1 and BH2 in place
-        Assert.Contains("DS> 2 Boreholes Imported, 2 Lines Skipped.", RunBores("GeoBorImp" & vbLf & "@FilNam=" & TmpFile("bore_logs.csv") & vbLf & "@Accept"))
+        ' * The bad line is skipped (RunBores imports the file); a second import updates BH1 in place
+        File.WriteAllText(TmpFile("bore_logs2.csv"), "BH1,12,21,101,0,3,FILL")
+        Dim CmdOut As String = RunBores("GeoBorImp" & vbLf & "@FilNam=" & TmpFile("bore_logs2.csv") & vbLf & "@Accept")
+        Assert.Contains("DS> 2 Boreholes Imported, 1 Lines Skipped.", CmdOut)
+        Assert.Contains("DS> 1 Boreholes Imported, 0 Lines Skipped.", CmdOut)
         Dim LogLst As List(Of BoreLog) = Bores()
         Assert.Equal({"BH1", "BH2"}, LogLst.Select(Function(BorLog) BorLog.Tag).ToArray)
         Assert.Equal(New Point3d(40, 25, 98), LogLst(1).Location)
         Assert.Equal({"TOP", "SAND", "CLAY"}, LogLst(1).Strata.Select(Function(CurStr) CurStr.StrCod).ToArray)
         Assert.Equal(4.0, LogLst(1).Strata(2).TopDep)
+        Assert.Equal(New Point3d(12, 21, 101), LogLst(0).Location)
+        Assert.Equal("FILL", LogLst(0).Strata.Single.StrCod)
         Assert.All(Ents(Of BlockReference)(), Sub(BlkRef) Assert.Equal("BOREHOLES", BlkRef.Layer))
+        ' * The tag moved with its borehole
+        Using ActTrn As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
+            Dim TagAtr As AttributeReference = CType(LogLst(0).ObjectId.GetObject(OpenMode.ForRead), BlockReference).AttributeCollection(0).GetObject(OpenMode.ForRead)
+            Assert.Equal(New Point3d(12.6, 21.6, 101), TagAtr.Position)
+        End Using
     End Sub
 
     <Fact>
