@@ -57,7 +57,7 @@ Partial Class GeoBoreEditor
         Me.FrmLyo.RowCount = 4
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100!))
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
         '
         'BorLstLbl

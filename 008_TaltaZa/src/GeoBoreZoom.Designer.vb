@@ -43,7 +43,7 @@ Partial Class GeoBoreZoom
         Me.FrmLyo.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FrmLyo.Name = "FrmLyo"
         Me.FrmLyo.RowCount = 2
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100!))
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
         '
         'BorLst

@@ -54,7 +54,7 @@ Partial Class GeoStrataEditor
         Me.FrmLyo.Name = "FrmLyo"
         Me.FrmLyo.RowCount = 3
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
-        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100!))
         Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle)
         '
         'FilNamLbl
