@@ -253,10 +253,6 @@ Namespace Bricscad.StandIn
                 Do While GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count - If(GrdVal.AllowUserToAddRows, 1, 0) <= RowIdx
                     GrdVal.Rows.Add()
                 Loop
-                ' * Typing into the new row of a grid that lets users add rows makes it a row of its own
-                Do While GrdVal.AllowUserToAddRows AndAlso GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count - 1 <= RowIdx
-                    GrdVal.Rows.Add()
-                Loop
                 GrdVal.Rows(RowIdx).Cells(ColIdx).Value = ValTxt
                 Exit Sub
             End If

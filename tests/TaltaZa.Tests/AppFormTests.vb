@@ -6,36 +6,11 @@ Imports Teigha.Runtime
 Imports TaltaZa
 
 ''' <summary>
-''' The settings and XML commands as AppCommand.3 calls them (that file is not built yet), so the
-''' host can run them with their dialogs.
-''' </summary>
-Public Class AppFormCommands
-
-    <CommandMethod("TzDwgXmlExp")>
-    Public Shared Sub DwgXmlExp()
-        If VersionValid() Then Application.ShowModalDialog(New AppXmlExport())
-    End Sub
-
-    <CommandMethod("TzDwgXmlImp")>
-    Public Shared Sub DwgXmlImp()
-        If VersionValid() Then Application.ShowModalDialog(New AppXmlImport())
-    End Sub
-
-    <CommandMethod("TzAppSetDia")>
-    Public Shared Sub AppSetDia()
-        Application.ShowModalDialog(New AppSetForm())
-    End Sub
-
-End Class
-
-''' <summary>
 ''' The application settings dialog and the LandXML export and import of survey points and figures.
 ''' </summary>
 Public Class AppFormTests
 
     Private Sub LoadCommands()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(AppFormCommands).Assembly.Location, True, LodOut))
         SpineRun.LoadTaltaZa()
     End Sub
 
@@ -52,10 +27,10 @@ Public Class AppFormTests
         Dim OldSpc As String = MapDefault.GenBrgSpc
         Dim OldReg As Object = DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "Settings", "GenBrgSpc", Nothing)
         Try
-            Run("TzAppSetDia" & vbLf & "@SetGrd[GenBrgSpc]=~" & vbLf & "@Cancel" & vbLf)
+            Run("AppSetDia" & vbLf & "@SetGrd[GenBrgSpc]=~" & vbLf & "@Cancel" & vbLf)
             Assert.Equal(OldSpc, MapDefault.GenBrgSpc)
             Assert.Equal(OldReg, DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "Settings", "GenBrgSpc", Nothing))
-            Dim RunOut As String = Run("TzAppSetDia" & vbLf & "@SetGrd[GenBrgSpc]=~" & vbLf & "@SetGrd[UpdChkNow]=True" & vbLf & "@Accept" & vbLf)
+            Dim RunOut As String = Run("AppSetDia" & vbLf & "@SetGrd[GenBrgSpc]=~" & vbLf & "@SetGrd[UpdChkNow]=True" & vbLf & "@Accept" & vbLf)
             Assert.Contains("DS> Application Settings Saved", RunOut)
             Assert.Equal("~", MapDefault.GenBrgSpc)
             Assert.Equal("~", DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "Settings", "GenBrgSpc", Nothing))
@@ -81,7 +56,7 @@ Public Class AppFormTests
                     "LINE start=0,0,0 end=5,5,0")
         Dim XmlFil As String = Path.Combine(Path.GetTempPath, "appform_export.xml")
         File.Delete(XmlFil)
-        Dim RunOut As String = Run("TzDwgXmlExp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@ExpPnt=1" & vbLf & "@ExpFig=1" & vbLf & "@Accept" & vbLf)
+        Dim RunOut As String = Run("DwgXmlExp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@ExpPnt=1" & vbLf & "@ExpFig=1" & vbLf & "@Accept" & vbLf)
         Assert.Contains("DS> 1 Points, 1 Figures Exported", RunOut)
         Dim XmlDoc As XDocument = XDocument.Load(XmlFil)
         Dim LxmNsp As XNamespace = "http://www.landxml.org/schema/LandXML-1.2"
@@ -105,9 +80,9 @@ Public Class AppFormTests
                           "<CgPoint name=""12"" desc=""TREE"">50 40</CgPoint><CgPoint name=""13"" pntRef=""12""/></CgPoints>" &
                           "<PlanFeatures><PlanFeature name=""B1"" desc=""Bldg""><CoordGeom><IrregularLine>" &
                           "<PntList3D>0 0 5 0 8 5 6 8 5 0 0 5</PntList3D></IrregularLine></CoordGeom></PlanFeature></PlanFeatures></LandXML>")
-        Assert.Contains("DS> 1 Points, 1 Figures Imported", Run("TzDwgXmlImp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
+        Assert.Contains("DS> 1 Points, 1 Figures Imported", Run("DwgXmlImp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
         ' * A point number the drawing has is not added again
-        Assert.Contains("DS> 0 Points, 1 Figures Imported", Run("TzDwgXmlImp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
+        Assert.Contains("DS> 0 Points, 1 Figures Imported", Run("DwgXmlImp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
             Dim SurPnt As SurveyPoint = Points.GetAll().Single

@@ -6,23 +6,6 @@ Imports Teigha.Runtime
 Imports TaltaZa
 
 ''' <summary>
-''' The drawing commands of AppCommand.3 that open a form, as that file calls them (it is not built yet).
-''' </summary>
-Public Class DrwToolCommands
-
-    <CommandMethod("TzDrwMapGrd")>
-    Public Shared Sub DrwMapGrd()
-        Application.ShowModalDialog(New DrwMapGrid())
-    End Sub
-
-    <CommandMethod("TzDrwSlpLin")>
-    Public Shared Sub DrwSlpLin()
-        Application.ShowModalDialog(New DrwSlopeLines())
-    End Sub
-
-End Class
-
-''' <summary>
 ''' Map grids (lines or ticks with coordinate labels) and slope lines between a top and a bottom line.
 ''' </summary>
 Public Class DrawingToolTests
@@ -30,8 +13,6 @@ Public Class DrawingToolTests
     ''' <summary>Opens a drawing of the given object lines, runs the lines, returns the new lines and texts.</summary>
     Private Shared Function RunNew(DwgTxt As String, Lines As String, ByRef NewLin As List(Of Line), ByRef NewTxt As List(Of MText)) As String
         SpineRun.LoadTaltaZa()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(DrwToolCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "drwtool_test.dwg")
         File.WriteAllText(DwgFil, DwgTxt & vbLf)
         Run("OPEN " & DwgFil)
@@ -56,7 +37,7 @@ Public Class DrawingToolTests
     Public Sub MapGridDrawsLinesOrTicksAtTheIntervalWithLabels()
         Dim NewLin As List(Of Line) = Nothing, NewTxt As List(Of MText) = Nothing
         ' * Lines: eastings 0, 100, 200 and northings 0, 100 inside 0,0 - 250,150
-        Dim CmdOut As String = RunNew("", "TzDrwMapGrd" & vbLf & "@MinX=0" & vbLf & "@MinY=0" & vbLf & "@MaxX=250" & vbLf & "@MaxY=150" & vbLf &
+        Dim CmdOut As String = RunNew("", "DrwMapGrd" & vbLf & "@MinX=0" & vbLf & "@MinY=0" & vbLf & "@MaxX=250" & vbLf & "@MaxY=150" & vbLf &
                                       "@IntVal=100" & vbLf & "@GrdLin=1" & vbLf & "@TxtHgt=5" & vbLf & "@DecNum=0" & vbLf & "@Accept", NewLin, NewTxt)
         Assert.Equal(5, NewLin.Count)
         AssertLine(NewLin(2), 200, 0, 200, 150)
@@ -67,7 +48,7 @@ Public Class DrawingToolTests
         Assert.Equal(New Point3d(-2.5, 100, 0), NewTxt(4).Location)
         Assert.Equal(5.0, NewTxt(4).TextHeight)
         ' * Ticks: a cross of size 4 where 100 and 200 meet 100 inside 10,10 - 210,110
-        CmdOut = RunNew("", "TzDrwMapGrd" & vbLf & "@MinX=210" & vbLf & "@MinY=110" & vbLf & "@MaxX=10" & vbLf & "@MaxY=10" & vbLf &
+        CmdOut = RunNew("", "DrwMapGrd" & vbLf & "@MinX=210" & vbLf & "@MinY=110" & vbLf & "@MaxX=10" & vbLf & "@MaxY=10" & vbLf &
                         "@IntVal=100" & vbLf & "@GrdTic=1" & vbLf & "@TicSiz=4" & vbLf & "@DecNum=1" & vbLf & "@Accept", NewLin, NewTxt)
         Assert.Equal(4, NewLin.Count)
         AssertLine(NewLin(0), 98, 100, 102, 100)
@@ -80,7 +61,7 @@ Public Class DrawingToolTests
         Dim NewLin As List(Of Line) = Nothing, NewTxt As List(Of MText) = Nothing
         ' * Top along y=10, bottom rising from 0,0 to 10,4: long lines at 0, 5, 10, half ones at 2.5, 7.5
         Dim CmdOut As String = RunNew("LINE handle=2B start=0,10,0 end=10,10,0" & vbLf & "LINE handle=2C start=0,0,0 end=10,4,0",
-                                      "TzDrwSlpLin" & vbLf & "@SelTop" & vbLf & "#2B" & vbLf & "@SelBot" & vbLf & "#2C" & vbLf &
+                                      "DrwSlpLin" & vbLf & "@SelTop" & vbLf & "#2B" & vbLf & "@SelBot" & vbLf & "#2C" & vbLf &
                                       "@SpcVal=2.5" & vbLf & "@ShtPct=50" & vbLf & "@Accept", NewLin, NewTxt)
         Assert.Equal(5, NewLin.Count)
         AssertLine(NewLin(0), 0, 10, 0, 0)

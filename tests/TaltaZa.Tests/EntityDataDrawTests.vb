@@ -6,46 +6,13 @@ Imports Teigha.Runtime
 Imports TaltaZa
 
 ''' <summary>
-''' EntDatDrw and EntDatFlt as AppCommand.3 calls them (that file is not built yet), so the host can
-''' run them with their dialog and palette.
-''' </summary>
-Public Class EntDrawCommands
-
-    Private Shared FltEdt As PaletteSet = Nothing
-
-    <CommandMethod("TzEntDatDrw")>
-    Public Shared Sub EntDatDrw()
-        Dim p As EntDataDraw
-        p = New EntDataDraw()
-        Bricscad.ApplicationServices.Application.ShowModalDialog(p)
-    End Sub
-
-    <CommandMethod("TzEntDatFlt")>
-    Public Shared Sub EntDatFlt()
-        If FltEdt Is Nothing Then
-            FltEdt = New PaletteSet("EntDatFlt", "EntDatFlt", New System.Guid("196CBE4C-D1AE-4042-924A-693AC7542B5C"))
-            FltEdt.Style = PaletteSetStyles.ShowPropertiesMenu Or PaletteSetStyles.ShowAutoHideButton Or PaletteSetStyles.ShowCloseButton Or PaletteSetStyles.Snappable
-            FltEdt.MinimumSize = New System.Drawing.Size(175, 75)
-            FltEdt.Visible = True
-            Dim FltCtl As EntDataFloat = New EntDataFloat
-            FltEdt.Add("EntDatFlt", FltCtl)
-            FltCtl.Dock = System.Windows.Forms.DockStyle.Fill
-            FltEdt.KeepFocus = True
-        End If
-    End Sub
-
-End Class
-
-''' <summary>
 ''' Drawing objects by the values of an entity-data field, and the floating viewer of one
 ''' object's data.
 ''' </summary>
 Public Class EntityDataDrawTests
 
     Private Shared Sub OpenDrawing(ObjLin As String)
-        Dim LodOut As String = ""
         SpineRun.LoadTaltaZa()
-        Assert.True(Load(GetType(EntDrawCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "entdatadraw_test.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
         Run("OPEN " & DwgFil)
@@ -68,7 +35,7 @@ Public Class EntityDataDrawTests
                     "BLOCK handle=30 name=GATE" & vbLf & "CIRCLE owner=30 center=0,0 radius=1" & vbLf & "HEADER TEXTSIZE=2")
         ' * Values sorted: road gets colour 1, track colour 2; track is also put on a new layer, and
         ' * the object without the field is left alone; the one-point object gets the GATE symbol
-        Dim CmdOut As String = Run("TzEntDatDrw" & vbLf & "@FldNam=KIND" & vbLf & "@ValLod" & vbLf & "@ValGrd[1,LayNam]=TRACKS" & vbLf & "@ValGrd[1,SymNam]=GATE" & vbLf & "@Accept" & vbLf & "DUMP")
+        Dim CmdOut As String = Run("EntDatDrw" & vbLf & "@FldNam=KIND" & vbLf & "@ValLod" & vbLf & "@ValGrd[1,LayNam]=TRACKS" & vbLf & "@ValGrd[1,SymNam]=GATE" & vbLf & "@Accept" & vbLf & "DUMP")
         Assert.Contains("DS> Total of (4) Objects Drawn.", CmdOut)
         Assert.Equal(1, Ent("2A").ColorIndex)
         Assert.Equal(2, Ent("2B").ColorIndex)
@@ -87,7 +54,7 @@ Public Class EntityDataDrawTests
     Public Sub PaletteShowsPickedObjectsData()
         OpenDrawing("LINE handle=2A start=0,0 end=10,0 x1001=DSMW_XDATA x1000=NAME¦Main x1000=LANES¦2" & vbLf &
                     "LINE handle=2B start=0,5 end=10,5")
-        Run("TzEntDatFlt")
+        Run("EntDatFlt")
         Dim PalFrm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).First(Function(F) F.Name = "EntDatFlt")
         Try
             Run("@ObjSel" & vbLf & "#2A")

@@ -10,52 +10,12 @@ Imports TaltaZa
 ' carried through copy, break and explode; EPA SWMM input files drawn and imported as pipe
 ' networks; 3D pipes as solids or thick circles.
 
-''' <summary>
-''' The ENT and PIP commands as AppCommand.3/4/6 call them (those files are not built yet), so the
-''' host can run them with their prompts.
-''' </summary>
-Public Class EntPipCommands
-
-    <CommandMethod("TzEntDatBrk")>
-    Public Shared Sub EntDatBrk()
-        EntDataCmds.Break()
-    End Sub
-
-    <CommandMethod("TzEntDatCpy")>
-    Public Shared Sub EntDatCpy()
-        EntDataCmds.Copy()
-    End Sub
-
-    <CommandMethod("TzEntDatDel")>
-    Public Shared Sub EntDatDel()
-        EntDataCmds.Delete()
-    End Sub
-
-    <CommandMethod("TzEntDatExp")>
-    Public Shared Sub EntDatExp()
-        EntDataCmds.Explode()
-    End Sub
-
-    <CommandMethod("TzEntDatFnd")>
-    Public Shared Sub EntDatFnd()
-        EntDataCmds.FindValue()
-    End Sub
-
-    <CommandMethod("TzEntDatLit")>
-    Public Shared Sub EntDatLit()
-        EntDataCmds.Highlight()
-    End Sub
-
-End Class
-
 Public Class EntityDataTests
 
     Private Const DatKey As String = "XD¦DSMW_XDATA"
 
     ''' <summary>Loads the commands and opens a drawing of the given object lines (DSMW_XDATA registered).</summary>
     Private Shared Sub OpenDrawing(ObjLin As String)
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(EntPipCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "entdata_test.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
         Run("OPEN " & DwgFil)
@@ -118,12 +78,12 @@ Public Class EntityDataTests
         Assert.Equal("Main", Fields("2A")("NAME"))
         Assert.Equal("4", Fields("2A")("LANES"))
         ' Copy to a second object
-        Run("TzEntDatCpy" & vbLf & "#2A" & vbLf & "#2B" & vbLf & vbLf)
+        Run("EntDatCpy" & vbLf & "#2A" & vbLf & "#2B" & vbLf & vbLf)
         Assert.Equal("4", Fields("2B")("LANES"))
         ' Delete: "No" keeps the field names with empty values, "Yes" detaches the data
-        Assert.Contains("modified on 1 objects", Run("TzEntDatDel" & vbLf & "#2B" & vbLf & vbLf & "No"))
+        Assert.Contains("modified on 1 objects", Run("EntDatDel" & vbLf & "#2B" & vbLf & vbLf & "No"))
         Assert.Equal("", Fields("2B")("NAME"))
-        Run("TzEntDatDel" & vbLf & "#2A" & vbLf & vbLf & "Yes")
+        Run("EntDatDel" & vbLf & "#2A" & vbLf & vbLf & "Yes")
         Assert.Empty(Fields("2A"))
         Assert.True(Fields("2B").ContainsKey("LANES"))
     End Sub
@@ -131,20 +91,20 @@ Public Class EntityDataTests
     <Fact>
     Public Sub BreakGivesEveryPieceTheData()
         OpenDrawing("LINE handle=2A start=0,0 end=10,0 x1001=DSMW_XDATA x1000=NAME¦Main" & vbLf & "POINT handle=2B position=5,5")
-        Run("TzEntDatBrk" & vbLf & "#2A" & vbLf & "3,1" & vbLf & "6,-1")
+        Run("EntDatBrk" & vbLf & "#2A" & vbLf & "3,1" & vbLf & "6,-1")
         Dim LinLst As List(Of Tuple(Of Line, String)) = Named(Of Line)()
         Assert.Equal(3, LinLst.Count)
         Assert.All(LinLst, Sub(L) Assert.Equal("Main", L.Item2))
         Assert.Equal(10.0, LinLst.Sum(Function(L) L.Item1.GetDistanceAtParameter(L.Item1.EndParam)), 6)
         Assert.Contains(LinLst, Function(L) L.Item1.StartPoint.IsEqualTo(New Point3d(3, 0, 0)) AndAlso L.Item1.EndPoint.IsEqualTo(New Point3d(6, 0, 0)))
-        Assert.Contains("not linear", Run("TzEntDatBrk" & vbLf & "#2B"))
+        Assert.Contains("not linear", Run("EntDatBrk" & vbLf & "#2B"))
     End Sub
 
     <Fact>
     Public Sub ExplodeGivesEveryPieceTheDataAndLeavesOthers()
         OpenDrawing("LWPOLYLINE handle=2A v=0,0 v=10,0,1 v=10,10 x1001=DSMW_XDATA x1000=NAME¦Fence" & vbLf &
                     "LINE handle=2B start=0,20 end=10,20 x1001=DSMW_XDATA x1000=NAME¦Road")
-        Run("TzEntDatExp" & vbLf & "ALL" & vbLf & vbLf)
+        Run("EntDatExp" & vbLf & "ALL" & vbLf & vbLf)
         Assert.Empty(Named(Of Polyline)())
         Assert.Equal({"Fence"}, Named(Of Arc)().Select(Function(A) A.Item2).ToArray)
         Assert.Equal({"Fence", "Road"}, Named(Of Line)().Select(Function(L) L.Item2).OrderBy(Function(N) N).ToArray)
@@ -156,11 +116,11 @@ Public Class EntityDataTests
                     "LINE handle=2B start=0,5 end=10,5 x1001=DSMW_XDATA x1000=NAME¦Side" & vbLf &
                     "LINE handle=2C start=0,9 end=10,9")
         ' The stored value is upper-cased before the search
-        Assert.Contains("Total of (1) Figures Selected", Run("TzEntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "MAI"))
+        Assert.Contains("Total of (1) Figures Selected", Run("EntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "MAI"))
         Assert.Equal({Oid("2A")}, Application.DocumentManager.MdiActiveDocument.Editor.SelectImplied().Value.GetObjectIds())
-        Assert.Contains("No Qualifying Figures Found", Run("TzEntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "Main"))
-        Assert.Contains("DS> 2 Qualifying Objects Found.", Run("TzEntDatLit" & vbLf & "Present" & vbLf & "ALL" & vbLf & vbLf))
-        Assert.Contains("DS> 1 Qualifying Objects Found.", Run("TzEntDatLit" & vbLf & "Absent" & vbLf & "ALL" & vbLf & vbLf))
+        Assert.Contains("No Qualifying Figures Found", Run("EntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "Main"))
+        Assert.Contains("DS> 2 Qualifying Objects Found.", Run("EntDatLit" & vbLf & "Present" & vbLf & "ALL" & vbLf & vbLf))
+        Assert.Contains("DS> 1 Qualifying Objects Found.", Run("EntDatLit" & vbLf & "Absent" & vbLf & "ALL" & vbLf & vbLf))
     End Sub
 
     <Fact>

@@ -10,9 +10,7 @@ Public Class EpaSwmmTests
 
     ''' <summary>Loads TaltaZa and the test commands and opens a drawing of the given object lines (DSMW_XDATA registered).</summary>
     Private Shared Sub OpenDrawing(ObjLin As String)
-        Dim LodOut As String = ""
         SpineRun.LoadTaltaZa()
-        Assert.True(Load(GetType(EntPipCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "swmm_test.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_UPDATE" & vbLf & "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
         Run("OPEN " & DwgFil)

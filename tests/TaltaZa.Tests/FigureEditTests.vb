@@ -8,31 +8,6 @@ Imports TaltaZa
 ' the point transfer of SupExtTransform (defining points out, moved points back) that drape and
 ' figure commands rest on.
 
-''' <summary>The FIG commands as AppCommand.3 calls them (that file is not built yet).</summary>
-Public Class FigEditCommands
-
-    <CommandMethod("TzFigSetClk")>
-    Public Shared Sub FigSetClk()
-        FigCmdUtils.SetClkWise()
-    End Sub
-
-    <CommandMethod("TzFigDrwMid")>
-    Public Shared Sub FigDrwMid()
-        FigCmdUtils.Draw.Midway()
-    End Sub
-
-    <CommandMethod("TzFigResArc")>
-    Public Shared Sub FigResArc()
-        FigCmdUtils.RestoreArcs()
-    End Sub
-
-    <CommandMethod("TzFigStats")>
-    Public Shared Sub FigStats()
-        FigCmdUtils.Statistics()
-    End Sub
-
-End Class
-
 Public Class FigureEditTests
 
     Private Shared Function ActDbs() As Database
@@ -44,7 +19,7 @@ Public Class FigureEditTests
         ' * A counter-clockwise square with an arc on its closing side, and a line running west
         Dim RunOut As String = FigureTests.OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,10,0.5 closed=1" & vbLf &
                                        "LINE handle=2B start=20,0,0 end=5,0,0",
-                                       "TzFigSetClk" & vbLf & "ALL" & vbLf & vbLf & "clockWise")
+                                       "FigSetClk" & vbLf & "ALL" & vbLf & vbLf & "clockWise")
         Assert.Contains("DS> Processed (1) Closed Figures, (1) Open Figures.", RunOut)
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim FigPln As Polyline = SpineRun.Obj(Of Polyline)("2A")
@@ -59,7 +34,7 @@ Public Class FigureEditTests
         End Using
         ' * A figure already clockwise is left and not counted
         RunOut = FigureTests.OpenRun("LWPOLYLINE handle=2A v=0,0 v=0,10 v=10,10 v=10,0 closed=1",
-                         "TzFigSetClk" & vbLf & "ALL" & vbLf & vbLf & "clockWise")
+                         "FigSetClk" & vbLf & "ALL" & vbLf & vbLf & "clockWise")
         Assert.Contains("DS> Processed (0) Closed Figures, (0) Open Figures.", RunOut)
     End Sub
 
@@ -67,7 +42,7 @@ Public Class FigureEditTests
     Public Sub MidwaySamplingPairsStationsOfOppositeFigures()
         ' * Two 100 long lines 10 apart, the second drawn the other way: 4 divisions give 5 stations
         FigureTests.OpenRun("LINE handle=2A start=0,0,0 end=100,0,0" & vbLf & "LINE handle=2B start=100,10,0 end=0,10,0",
-                "TzFigDrwMid" & vbLf & "ALL" & vbLf & vbLf & "Sampling" & vbLf & "4")
+                "FigDrwMid" & vbLf & "ALL" & vbLf & vbLf & "Sampling" & vbLf & "4")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim MidPln As Polyline = SupExtDatabase.ModelSpace(ActDbs, OpenMode.ForRead).Cast(Of ObjectId).
                 Select(Function(O) O.GetObject(OpenMode.ForRead)).OfType(Of Polyline).Single
@@ -86,7 +61,7 @@ Public Class FigureEditTests
             PlnLin &= " v=" & (10 * Math.Cos(AngRad)).ToString("0.############", Globalization.CultureInfo.InvariantCulture) & "," &
                               (10 * Math.Sin(AngRad)).ToString("0.############", Globalization.CultureInfo.InvariantCulture)
         Next
-        Dim RunOut As String = FigureTests.OpenRun(PlnLin & " v=40,0", "TzFigResArc" & vbLf & "ALL" & vbLf & vbLf)
+        Dim RunOut As String = FigureTests.OpenRun(PlnLin & " v=40,0", "FigResArc" & vbLf & "ALL" & vbLf & vbLf)
         Assert.Contains("DS> Restored (1) Arcs on (1) Figures.", RunOut)
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim FigPln As Polyline = SpineRun.Obj(Of Polyline)("2A")
@@ -104,7 +79,7 @@ Public Class FigureEditTests
         ' * Sides 10, 4, 7 (and 5 closing); across: 0-2 10.770, 1-3 8.062, 0-3 5.000 only when open
         Dim RunOut As String = FigureTests.OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,4 v=3,4" & vbLf &
                                        "LWPOLYLINE handle=2B v=0,0 v=10,0 v=10,4 v=3,4 closed=1",
-                                       "TzFigStats" & vbLf & "ALL" & vbLf & vbLf & "Report")
+                                       "FigExtInf" & vbLf & "ALL" & vbLf & vbLf & "Report")
         Assert.Contains("FigNam,VtxCnt,ClkWis,BoxWid,BoxHgt,GapMin,GapMax,SegMin,SegMax,CtrPnt", RunOut)
         Assert.Contains(",4,False,10.000,4.000,5.000,10.770,4.000,10.000,", RunOut)
         Assert.Contains(",4,False,10.000,4.000,8.062,10.770,4.000,10.000,", RunOut)

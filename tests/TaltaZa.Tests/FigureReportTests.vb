@@ -3,24 +3,6 @@ Imports Teigha.Runtime
 Imports TaltaZa
 
 ''' <summary>
-''' The figure count and summary dialogs as AppCommand.3 calls them (that file is not built yet),
-''' so the host can run them with their prompts.
-''' </summary>
-Public Class FigReportCommands
-
-    <CommandMethod("TzFigConCnt")>
-    Public Shared Sub FigConCnt()
-        Application.ShowModalDialog(New FigContentCount())
-    End Sub
-
-    <CommandMethod("TzFigSumRep")>
-    Public Shared Sub FigSumRep()
-        Application.ShowModalDialog(New FigSumReport())
-    End Sub
-
-End Class
-
-''' <summary>
 ''' Figure reports: vertices, segments and arcs counted per figure; lengths, areas and elevations
 ''' summed over figures.
 ''' </summary>
@@ -33,8 +15,6 @@ Public Class FigureReportTests
         "LINE handle=A2 start=0,0,5 end=30,40,9"
 
     Private Shared Function OpenRun(Lines As String) As String
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(FigReportCommands).Assembly.Location, True, LodOut))
         SpineRun.LoadTaltaZa()
         Return SpineRun.OpenRun(FigDwg, Lines)
     End Function
@@ -46,7 +26,7 @@ Public Class FigureReportTests
 
     <Fact>
     Public Sub ContentCountCountsClosingLegAndArcs()
-        Dim RunOut As String = OpenRun("TzFigConCnt" & vbLf & "@FigSel" & vbLf & "ALL" & vbLf & vbLf & "@TbrTbl" & vbLf & "200,0" & vbLf)
+        Dim RunOut As String = OpenRun("FigConCnt" & vbLf & "@FigSel" & vbLf & "ALL" & vbLf & vbLf & "@TbrTbl" & vbLf & "200,0" & vbLf)
         ' * The closed lot has 4 segments from 4 vertices; the half circle is the only arc
         Assert.Contains("DS> Figures: 3  Vertices: 9  Segments: 7  Lines: 6  Arcs: 1", RunOut)
         ' * The grid goes to a drawing table, one row per figure
@@ -57,7 +37,7 @@ Public Class FigureReportTests
 
     <Fact>
     Public Sub SummaryReportSumsLengthsAreasAndElevations()
-        OpenRun("TzFigSumRep" & vbLf & "@RepGen" & vbLf & "@TbrTbl" & vbLf & "200,0" & vbLf)
+        OpenRun("FigSumRep" & vbLf & "@RepGen" & vbLf & "@TbrTbl" & vbLf & "200,0" & vbLf)
         Dim TblLin As String = TableLine()
         ' * Listed by name, by handle without one; plan length 50 + 25 pi; only the closed lot has an area
         Assert.Contains("cell.1.0=A1 cell.1.1=0 cell.1.2=3 cell.1.3=128.5398", TblLin)

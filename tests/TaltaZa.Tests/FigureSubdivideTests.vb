@@ -5,31 +5,11 @@ Imports Teigha.Runtime
 Imports TaltaZa
 
 ''' <summary>
-''' The figure dialogs as AppCommand.3 calls them (that file is not built yet), so the host can run
-''' them with their prompts.
-''' </summary>
-Public Class FigDialogCommands
-
-    <CommandMethod("TzFigSubDiv")>
-    Public Shared Sub FigSubDiv()
-        Application.ShowModalDialog(New FigSubdivide())
-    End Sub
-
-    <CommandMethod("TzFigLnkOfs")>
-    Public Shared Sub FigLnkOfs()
-        Application.ShowModalDialog(New FigLinkOffsets())
-    End Sub
-
-End Class
-
-''' <summary>
 ''' Figure subdivision by parallel cuts and offset figures linked to their base figure.
 ''' </summary>
 Public Class FigureSubdivideTests
 
     Private Shared Sub LoadCommands()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(FigDialogCommands).Assembly.Location, True, LodOut))
         SpineRun.LoadTaltaZa()
     End Sub
 
@@ -44,7 +24,7 @@ Public Class FigureSubdivideTests
         ' * Triangle of area 5000; cuts run north (azimuth 0), so two equal parts meet at
         ' * x = 100 - sqrt(5000) = 29.2893 (100x - x²/2 = 2500)
         Dim RunOut As String = SpineRun.OpenRun("LWPOLYLINE handle=A0 v=0,0 v=100,0 v=0,100 closed=1 layer=LOTS",
-            "TzFigSubDiv" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@DivNum=1" & vbLf & "@CntVal=2" & vbLf & "@CutAzi=0" & vbLf & "@Accept" & vbLf)
+            "FigSubDiv" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@DivNum=1" & vbLf & "@CntVal=2" & vbLf & "@CutAzi=0" & vbLf & "@Accept" & vbLf)
         Assert.Contains("DS> Part 2 Area: 2500.0000", RunOut)
         Dim PrtLst As List(Of String) = PartLines()
         Assert.Equal(2, PrtLst.Count)
@@ -52,7 +32,7 @@ Public Class FigureSubdivideTests
         Assert.Contains("v=29.2893", PrtLst(0))
         ' * By area: parts of 1500 from the west, the last one takes the 500 left
         RunOut = SpineRun.OpenRun("LWPOLYLINE handle=A0 v=0,0 v=100,0 v=0,100 closed=1",
-            "TzFigSubDiv" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@DivAre=1" & vbLf & "@AreVal=1500" & vbLf & "@Accept" & vbLf)
+            "FigSubDiv" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@DivAre=1" & vbLf & "@AreVal=1500" & vbLf & "@Accept" & vbLf)
         Assert.Contains("DS> Part 3 Area: 1500.0000", RunOut)
         Assert.Contains("DS> Part 4 Area: 500.0000", RunOut)
         Assert.Equal(4, PartLines().Count)
@@ -64,7 +44,7 @@ Public Class FigureSubdivideTests
         DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "FigLnkOfs", "OfsCnt", 0)
         ' * 10 to the left at 2%: z 0.2; -5 to the right at 2%: z 0.1
         Dim RunOut As String = SpineRun.OpenRun("LINE handle=A0 start=0,0,0 end=100,0,0",
-            "TzFigLnkOfs" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@OfsGrd[0,0]=10" & vbLf & "@OfsGrd[0,1]=2" & vbLf &
+            "FigLnkOfs" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@OfsGrd[0,0]=10" & vbLf & "@OfsGrd[0,1]=2" & vbLf &
             "@OfsGrd[1,0]=-5" & vbLf & "@OfsGrd[1,1]=2" & vbLf & "@UseSlp=1" & vbLf & "@FloDir=Normal" & vbLf & "@Accept" & vbLf)
         Dim HndLst As List(Of String) = Text.RegularExpressions.Regex.Matches(RunOut, "Linked: ([0-9A-F]+)").Cast(Of Text.RegularExpressions.Match).Select(Function(M) M.Groups(1).Value).ToList
         Assert.Equal(2, HndLst.Count)
@@ -86,7 +66,7 @@ Public Class FigureSubdivideTests
         ' * Reversed flow puts a positive offset on the right
         DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "FigLnkOfs", "OfsCnt", 0)
         RunOut = SpineRun.OpenRun("LINE handle=A0 start=0,0,0 end=100,0,0",
-            "TzFigLnkOfs" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@OfsGrd[0,0]=4" & vbLf & "@OfsGrd[0,1]=1" & vbLf &
+            "FigLnkOfs" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@OfsGrd[0,0]=4" & vbLf & "@OfsGrd[0,1]=1" & vbLf &
             "@UseSlp=0" & vbLf & "@FloDir=Reversed" & vbLf & "@Accept" & vbLf)
         Dim RevLin As Line = SpineRun.Obj(Of Line)(Text.RegularExpressions.Regex.Match(RunOut, "Linked: ([0-9A-F]+)").Groups(1).Value)
         Assert.Equal(-4.0, RevLin.StartPoint.Y, 6)

@@ -8,48 +8,11 @@ Imports TaltaZa
 ' The figure (FIG) vertex edits of FigCmdUtils: area slide, break, close, audit and join, run in the
 ' host with their prompts as AppCommand.3 calls them.
 
-''' <summary>The FIG commands as AppCommand.3 calls them (that file is not built yet).</summary>
-Public Class FigCommands
-
-    <CommandMethod("TzFigAreSld")>
-    Public Shared Sub FigAreSld()
-        FigCmdUtils.AreaSlide()
-    End Sub
-
-    <CommandMethod("TzFigBrkOpt")>
-    Public Shared Sub FigBrkOpt()
-        FigCmdUtils.Break()
-    End Sub
-
-    <CommandMethod("TzFigClsOpt")>
-    Public Shared Sub FigClsOpt()
-        FigCmdUtils.Close()
-    End Sub
-
-    <CommandMethod("TzFigGeoAud")>
-    Public Shared Sub FigGeoAud()
-        FigCmdUtils.Audit()
-    End Sub
-
-    <CommandMethod("TzFigDrwBat")>
-    Public Shared Sub FigDrwBat()
-        FigCmdUtils.DrawBatch()
-    End Sub
-
-    <CommandMethod("TzFigSegJoi")>
-    Public Shared Sub FigSegJoi()
-        FigCmdUtils.JoinSegments()
-    End Sub
-
-End Class
-
 Public Class FigureTests
 
     ''' <summary>Loads TaltaZa and these commands, opens a drawing of the given object lines and runs script lines.</summary>
     Friend Shared Function OpenRun(ObjLin As String, Lines As String) As String
         SpineRun.LoadTaltaZa()
-        Dim LodOut As String = ""
-        Assert.True(HostRun.Load(GetType(FigCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "figure_test.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
         HostRun.Run("OPEN " & DwgFil)
@@ -74,7 +37,7 @@ Public Class FigureTests
     Public Sub AreaSlideMovesPickedSideAlongItsRailsToTargetArea()
         ' * A 100 x 50 lot; the east side slides along the north and south sides to 6000
         Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=100,0 v=100,50 v=0,50 closed=1",
-                                       "TzFigAreSld" & vbLf & "100,25" & vbLf & "6000")
+                                       "FigAreSld" & vbLf & "100,25" & vbLf & "6000")
         Assert.Contains("DS> Current Area: 5,000.0000", RunOut)
         ' * The slide stops within 0.001 of the target
         Assert.Matches("DS> Final Area (5999\.999|6000\.000)\d \(0\.00% Variance\) in \d+ Iterations", RunOut)
@@ -83,7 +46,7 @@ Public Class FigureTests
         Assert.Equal(120.0, FigPts(1).X, 2) : Assert.Equal(0.0, FigPts(1).Y, 6)
         Assert.Equal(120.0, FigPts(2).X, 2) : Assert.Equal(50.0, FigPts(2).Y, 6)
         ' * An open figure is refused
-        RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=100,0 v=100,50", "TzFigAreSld" & vbLf & "100,25")
+        RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=100,0 v=100,50", "FigAreSld" & vbLf & "100,25")
         Assert.Contains("DS> Selected Object Is Not Closed !!!", RunOut)
     End Sub
 
@@ -91,13 +54,13 @@ Public Class FigureTests
     Public Sub BreakByDistanceAndByElevation()
         ' * Every 100 units along a 250 long figure: three pieces, the original gone
         OpenRun("LWPOLYLINE handle=2A v=0,0 v=250,0 x1001=DSMW_XDATA x1000=NAME¦EP",
-                "TzFigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Distance" & vbLf & "100")
+                "FigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Distance" & vbLf & "100")
         Dim FigLst As List(Of List(Of Point3d)) = Figures()
         Assert.Equal({0.0, 100.0, 200.0}, FigLst.Select(Function(F) F(0).X).OrderBy(Function(X) X).ToArray)
         Assert.Equal({100.0, 200.0, 250.0}, FigLst.Select(Function(F) F.Last.X).OrderBy(Function(X) X).ToArray)
         ' * A grade from 100 to 120 over 100 units crosses 105 a quarter along, the piece ends keeping their grade
         OpenRun("POLYLINE3D handle=2A v=0,0,100 v=100,0,120",
-                "TzFigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Elevation" & vbLf & "105")
+                "FigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Elevation" & vbLf & "105")
         FigLst = Figures()
         Assert.Equal(2, FigLst.Count)
         Dim BrkPnt As Point3d = FigLst.First(Function(F) F(0).X = 0).Last
@@ -108,11 +71,11 @@ Public Class FigureTests
     Public Sub CloseStandardDropsRepeatedEndAndBuildingAddsSquareCorner()
         ' * Standard: a figure ending on its start point becomes closed without the repeated vertex
         OpenRun("POLYLINE3D handle=2A v=0,0,5 v=10,0,5 v=10,5,5 v=0,0,5",
-                "TzFigClsOpt" & vbLf & "ALL" & vbLf & vbLf & "Standard")
+                "FigClsOpt" & vbLf & "ALL" & vbLf & vbLf & "Standard")
         Assert.Equal(3, Figures()(0).Count)
         ' * Building: three corners of a 10 x 5 building get their fourth, square to both end sides
         OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,5",
-                "TzFigClsOpt" & vbLf & "ALL" & vbLf & vbLf & "Building")
+                "FigClsOpt" & vbLf & "ALL" & vbLf & vbLf & "Building")
         Dim FigPts As List(Of Point3d) = Figures()(0)
         Assert.Equal(4, FigPts.Count)
         Assert.True(FigPts(3).IsEqualTo(New Point3d(0, 5, 0)), FigPts(3).ToString)
@@ -127,11 +90,11 @@ Public Class FigureTests
     <Fact>
     Public Sub AuditFindsSelfIntersectionButNotSidesMeetingAtVertices()
         Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,10 closed=1",
-                                       "TzFigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
+                                       "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
         Assert.Contains("DS> No errors detected in selected geometry.", RunOut)
         ' * A bow-tie: its first and third sides cross
         RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,10 v=10,0 v=0,10",
-                         "TzFigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
+                         "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
         Assert.Contains("DS> Use the GMCLEAR command to remove markers.", RunOut)
     End Sub
 
@@ -139,7 +102,7 @@ Public Class FigureTests
     Public Sub DrawBatchTracesNamedFiguresAroundPickedPoints()
         ' * A 20 x 10 outline cut by a line running past it: two 10 x 10 areas, numbered from 7
         Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=20,0 v=20,10 v=0,10 closed=1" & vbLf & "LINE handle=2B start=10,-2 end=10,12",
-                                       "TzFigDrwBat" & vbLf & "Picking" & vbLf & "0" & vbLf & "7" & vbLf & "5,5" & vbLf & "15,5" & vbLf & vbLf)
+                                       "FigDrwBat" & vbLf & "Picking" & vbLf & "0" & vbLf & "7" & vbLf & "5,5" & vbLf & "15,5" & vbLf & vbLf)
         Assert.Contains("DS> Range: 7-8", RunOut)
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
@@ -156,7 +119,7 @@ Public Class FigureTests
         ' * Two lines 0.14 apart end to start join at their average point; a third one far off stays apart
         OpenRun("LINE handle=2A start=0,0 end=10,0" & vbLf & "LINE handle=2B start=20,0 end=10.1,0.1" & vbLf &
                 "LINE handle=2C start=50,50 end=60,50",
-                "TzFigSegJoi" & vbLf & "ALL" & vbLf & vbLf & "0.25" & vbLf & "Average" & vbLf & "No")
+                "FigSegJoi" & vbLf & "ALL" & vbLf & vbLf & "0.25" & vbLf & "Average" & vbLf & "No")
         Dim FigLst As List(Of List(Of Point3d)) = Figures()
         Assert.Equal(2, FigLst.Count)
         Dim JoiPts As List(Of Point3d) = FigLst.First(Function(F) F.Count = 3)

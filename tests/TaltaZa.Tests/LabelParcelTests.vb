@@ -9,19 +9,6 @@ Imports TaltaZa
 ' The label (LAB), parcel (PAR), contour (PLC) and profile (PRO) jobs: contour elevations from a
 ' picked line or from labels, contour groups, the profile export.
 
-''' <summary>
-''' The LAB, PAR, PLC and PRO commands as AppCommand.4 calls them (that file is not built yet), so the host
-''' can run them with their prompts.
-''' </summary>
-Public Class LabParCommands
-
-    <CommandMethod("TzFigDetRep")>
-    Public Shared Sub FigDetRep()
-        Application.ShowModalDialog(New FigDetReport())
-    End Sub
-
-End Class
-
 Public Class LabelParcelTests
 
     ''' <summary>Three contours along X at Y 10, 20 and 30.</summary>
@@ -33,8 +20,6 @@ Public Class LabelParcelTests
     ''' <summary>Loads the commands and opens a drawing of the given object lines, then runs the script lines.</summary>
     Private Shared Function OpenRun(DwgTxt As String, Lines As String) As String
         SpineRun.LoadTaltaZa()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(LabParCommands).Assembly.Location, True, LodOut))
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "labpar_test.dwg")
         File.WriteAllText(DwgFil, DwgTxt & vbLf)
         Run("OPEN " & DwgFil)

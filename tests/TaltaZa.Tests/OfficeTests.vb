@@ -16,16 +16,9 @@ Public Class OfficeTests
         Return RunOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith(PrgNam & ": ")).Substring(PrgNam.Length + 2).Trim
     End Function
 
-    Private Shared Function OpenRun(Lines As String) As String
-        Dim LodOut As String = ""
-        HostRun.Load(GetType(FigReportCommands).Assembly.Location, True, LodOut)
-        Dim RunOut As String = SpineRun.OpenRun(FigDwg, Lines)
-        Return RunOut
-    End Function
-
     <Fact>
     Public Sub GridSentToExcelIsWrittenHeadersFirst()
-        Dim RunOut As String = OpenRun("TzFigConCnt" & vbLf & "@FigSel" & vbLf & "ALL" & vbLf & vbLf & "@TbrExl" & vbLf)
+        Dim RunOut As String = SpineRun.OpenRun(FigDwg, "FigConCnt" & vbLf & "@FigSel" & vbLf & "ALL" & vbLf & vbLf & "@TbrExl" & vbLf)
         Dim CsvLin As String() = File.ReadAllLines(Written(RunOut, "Excel"))
         Assert.Equal(3, CsvLin.Length)
         Assert.StartsWith("Name,", CsvLin(0))
@@ -34,7 +27,7 @@ Public Class OfficeTests
 
     <Fact>
     Public Sub ReportSentToWordIsWritten()
-        Dim RunOut As String = OpenRun("TzFigSumRep" & vbLf & "@RepGen" & vbLf & "@TbrWrd" & vbLf)
+        Dim RunOut As String = SpineRun.OpenRun(FigDwg, "FigSumRep" & vbLf & "@RepGen" & vbLf & "@TbrWrd" & vbLf)
         Dim DocTxt As String = File.ReadAllText(Written(RunOut, "Word"))
         Assert.Contains("Lot1", DocTxt)
         Assert.Contains("5000", DocTxt)

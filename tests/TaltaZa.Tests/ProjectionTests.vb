@@ -6,19 +6,6 @@ Imports TaltaZa
 Imports WebServices
 
 ''' <summary>
-''' The IMG commands as AppCommand.5 calls them (that file is not built yet), so the host can run
-''' them with their prompts.
-''' </summary>
-Public Class ImgMapCommands
-
-    <CommandMethod("TzImgChgRes")>
-    Public Shared Sub ImgChgRes()
-        ImgCmdUtils.Resolution()
-    End Sub
-
-End Class
-
-''' <summary>
 ''' Coordinate systems, map files and images: transformations between systems, system codes read
 ''' from map files, shapefiles, web-map tile numbers and web elevations.
 ''' </summary>
@@ -112,8 +99,6 @@ Public Class ProjectionTests
 
     <Fact>
     Public Sub TileDialogOpensWithItsIcons()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
         ' * The designer fills the icon list from the form's resources and names each icon
         Dim DlgOut As String = Run("ImgTmsTil" & vbLf)
         Assert.False(DlgOut.Contains("Error"), DlgOut)
@@ -121,8 +106,6 @@ Public Class ProjectionTests
 
     ''' <summary>Loads the commands and opens a drawing holding an 8x4 pixel image (handle A3) at 100,200, 16 by 8 units.</summary>
     Private Shared Function OpenImageDrawing(FolNam As String) As String
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
         Dim ImgFol As String = Path.Combine(Path.GetTempPath, FolNam)
         If Directory.Exists(ImgFol) Then Directory.Delete(ImgFol, True)
         Directory.CreateDirectory(ImgFol)
@@ -167,7 +150,7 @@ Public Class ProjectionTests
     Public Sub ImageResampledKeepsPlaceAndWorldFile()
         Dim ImgFil As String = OpenImageDrawing("taltaza_resample")
         Run("ImgWldCmd" & vbLf & "Write" & vbLf & "#A3" & vbLf & vbLf)
-        Assert.Contains("(1) Images Resampled", Run("TzImgChgRes" & vbLf & "#A3" & vbLf & vbLf & "0.5"))
+        Assert.Contains("(1) Images Resampled", Run("ImgChgRes" & vbLf & "#A3" & vbLf & vbLf & "0.5"))
         Using ImgBmp As System.Drawing.Image = System.Drawing.Image.FromFile(ImgFil)
             Assert.Equal(New System.Drawing.Size(4, 2), ImgBmp.Size)
         End Using
@@ -179,8 +162,6 @@ Public Class ProjectionTests
 
     <Fact>
     Public Sub ShapefileExportedByObjectTypeAndImportedBack()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
         Dim ShpFol As String = Path.Combine(Path.GetTempPath, "taltaza_shapes")
         If Directory.Exists(ShpFol) Then Directory.Delete(ShpFol, True)
         Directory.CreateDirectory(ShpFol)
@@ -214,8 +195,6 @@ Public Class ProjectionTests
 
     <Fact>
     Public Sub MapPublishedAsKmlAndLeaflet()
-        Dim LodOut As String = ""
-        Assert.True(Load(GetType(ImgMapCommands).Assembly.Location, True, LodOut))
         Dim PubFol As String = Path.Combine(Path.GetTempPath, "taltaza_publish")
         If Directory.Exists(PubFol) Then Directory.Delete(PubFol, True)
         Directory.CreateDirectory(PubFol)
