@@ -518,9 +518,9 @@ Public Module CrvCmdUtils
                             pntTan = SupExtPoint3d.HalfWayTo(tan1End, tan2End)
                         Else
                             ' Each segment is reoriented so its direction points toward the
-                            ' intersection point pntTan.
-                            If Math.Abs(Azimuth(tan1Int, tan1End) - Azimuth(tan1Int, pntTan)) > 1 Then SwapWith(tan1Int, tan1End)
-                            If Math.Abs(Azimuth(tan2Int, tan2End) - Azimuth(tan2Int, pntTan)) > 1 Then SwapWith(tan2Int, tan2End)
+                            ' intersection point pntTan (a snapped end on pntTan gives no direction).
+                            If Distance(tan1Int, pntTan, False) < 0.000001 OrElse Math.Abs(Azimuth(tan1Int, tan1End) - Azimuth(tan1Int, pntTan)) > 1 Then SwapWith(tan1Int, tan1End)
+                            If Distance(tan2Int, pntTan, False) < 0.000001 OrElse Math.Abs(Azimuth(tan2Int, tan2End) - Azimuth(tan2Int, pntTan)) > 1 Then SwapWith(tan2Int, tan2End)
                         End If
 
                         Dim radCen As Point3d
@@ -596,10 +596,14 @@ Public Module CrvCmdUtils
                             Using objCirArc = New Teigha.DatabaseServices.Arc
                                 objCirArc.SetDatabaseDefaults()
                                 objCirArc.Center = pntCen4
-                                ' The angles come straight from the chosen pair of points and are
-                                ' swept counterclockwise from start to end.
+                                ' The angles come from the chosen pair of points, swept counterclockwise
+                                ' from start to end over the part that holds the pass point.
                                 objCirArc.StartAngle = AngleMath(pntCen4, pntSlo)
                                 objCirArc.EndAngle = AngleMath(pntCen4, pntInt1)
+                                If (AngleMath(pntCen4, pntThr) - objCirArc.StartAngle + 4 * Math.PI) Mod (2 * Math.PI) > objCirArc.TotalAngle Then
+                                    objCirArc.StartAngle = AngleMath(pntCen4, pntInt1)
+                                    objCirArc.EndAngle = AngleMath(pntCen4, pntSlo)
+                                End If
                                 objCirArc.Radius = radDis
                                 objBlkTbl.AppendEntity(objCirArc)
                                 objTrans.AddNewlyCreatedDBObject(objCirArc, True)

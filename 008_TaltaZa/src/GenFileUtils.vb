@@ -527,11 +527,11 @@ Public Module GenFileUtils
                                             Dim cirObj As Circle = CType(cirId.GetObject(OpenMode.ForWrite), Circle)
                                         Else
                                             ' An explicit end angle of 0 counts as missing. From
-                                            ' start 30 and delta 90 the end is 30 + 90 = 120
-                                            ' before SwapWith is applied.
+                                            ' start 30 and delta 90 the end is 30 + 90 = 120; a
+                                            ' clockwise (negative) delta runs from its end.
                                             If arcEnd.Equals(0.0) And Not arcSwp.Equals(0.0) Then
                                                 arcEnd = arcStr + arcSwp
-                                                Call SwapWith(arcEnd, arcStr)
+                                                If arcSwp < 0 Then Call SwapWith(arcEnd, arcStr)
                                             End If
                                             ' Angles in the file are in degrees.
                                             Dim arcObj As Arc = AddArc(bldRec, arcLoc, arcRad, arcStr.ToRadians, arcEnd.ToRadians)

@@ -1,0 +1,64 @@
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports TaltaZa
+
+' Defects seen when the built commands were tried as a new user would (issue 13, plug-in code): one
+' test per mend, each run through the command's real name in the host.
+
+Public Class DefectTests
+
+    Private Shared ReadOnly TstFol As String = Path.Combine(Path.GetTempPath, "taltaza_defects")
+
+    Private Shared Function TmpFil(FilNam As String) As String
+        Directory.CreateDirectory(TstFol)
+        Dim FilPth As String = Path.Combine(TstFol, FilNam)
+        If File.Exists(FilPth) Then File.Delete(FilPth)
+        Return FilPth
+    End Function
+
+    ''' <summary>The entities of model space (or of a named block) of the active drawing of one type.</summary>
+    Private Shared Function Ents(Of T As Entity)(Optional BlkNam As String = "*Model_Space") As List(Of T)
+        Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Dim BlkRec As BlockTableRecord = CType(CType(CurDbs.BlockTableId.GetObject(OpenMode.ForRead), BlockTable)(BlkNam).GetObject(OpenMode.ForRead), BlockTableRecord)
+            Return (From EntId As ObjectId In BlkRec Select EntObj = EntId.GetObject(OpenMode.ForRead) Where TypeOf EntObj Is T Select CType(EntObj, T)).ToList
+        End Using
+    End Function
+
+    ''' <summary>Checks an arc's centre, radius and stored angles in degrees (a turn apart counts as equal).</summary>
+    Private Shared Sub AssertArc(CurArc As Arc, CenX As Double, CenY As Double, RadVal As Double, BegDeg As Double, EndDeg As Double)
+        Assert.Equal(CenX, CurArc.Center.X, 4)
+        Assert.Equal(CenY, CurArc.Center.Y, 4)
+        Assert.Equal(RadVal, CurArc.Radius, 4)
+        Assert.Equal(0.0, Math.IEEERemainder(CurArc.StartAngle - BegDeg * Math.PI / 180, 2 * Math.PI), 4)
+        Assert.Equal(0.0, Math.IEEERemainder(CurArc.EndAngle - EndDeg * Math.PI / 180, 2 * Math.PI), 4)
+    End Sub
+
+    <Fact>
+    Public Sub PointAndTwoTangentsDrawThePartThroughThePassPoint()
+        ' * The circle about 30,30 of radius 30 touches both lines; the pass point at 200° lies on the part from 180 to 270
+        OpenRun("LINE handle=2B start=20,0,0 end=100,0,0" & vbLf & "LINE handle=2C start=0,20,0 end=0,100,0",
+                "CrvGenPtt" & vbLf & "1.809221,19.739396" & vbLf & "50,0" & vbLf & "0,50")
+        AssertArc(Ents(Of Arc).Single, 30, 30, 30, 180, 270)
+    End Sub
+
+    <Fact>
+    Public Sub PointAndTwoTangentsOnLinesMeetingAtTheirEnds()
+        ' * West and north from the origin, through (-4,1): r² - 10r + 17 = 0, the pick nearer the corner takes r = 5 - √8
+        OpenRun("LINE handle=2B start=0,0,0 end=-10,0,0" & vbLf & "LINE handle=2C start=0,0,0 end=0,10,0",
+                "CrvGenPtt" & vbLf & "-4,1" & vbLf & "-2,0" & vbLf & "0,2")
+        Dim RadVal As Double = 5 - Math.Sqrt(8)
+        AssertArc(Ents(Of Arc).Single, -RadVal, RadVal, RadVal, 0, 270)
+    End Sub
+
+    <Fact>
+    Public Sub FxlArcByDeltaRunsFromItsStartAngle()
+        Dim FxlFil As String = TmpFil("delta.fxl")
+        File.WriteAllText(FxlFil, "<FeatureDefinition><SymbolDefinitions><SymbolDefinition Name=""BUSH""><Component><Arc><Location X=""0"" Y=""0""/>" &
+                          "<Radius>1</Radius><StartAngle>30</StartAngle><DeltaAngle>90</DeltaAngle></Arc></Component></SymbolDefinition></SymbolDefinitions></FeatureDefinition>")
+        OpenRun("", "@file=" & FxlFil & vbLf & "TrmFxlCmd")
+        AssertArc(Ents(Of Arc)("BUSH").Single, 0, 0, 1, 30, 120)
+    End Sub
+
+End Class
