@@ -946,15 +946,15 @@ Public Module Project
 
     ''' <summary>
     ''' Matches the projection text against the known systems and returns a system ID, or an empty
-    ''' string when nothing scores above zero. A string containing WGS_1984 anywhere returns GeoSys
-    ''' at once, before any of the word matching below.
+    ''' string when nothing scores above zero. A geographic (not PROJCS) string containing WGS_1984
+    ''' returns GeoSys at once, before any of the word matching below.
     ''' </summary>
     Public Function EvaluatePrjString(ByVal PrjStr As String) As String
         If Debugger.IsAttached Then File.WriteAllText("D:\TEMP\OUT.PRJ", PrjStr)
 
         Dim SrsNam As String = ""
 
-        If PrjStr.Contains("WGS_1984") Then
+        If PrjStr.Contains("WGS_1984") AndAlso Not PrjStr.ToUpper.Contains("PROJCS") Then
             SrsNam = GeoSys
         ElseIf PrjStr.Length = 7 And PrjStr.StartsWith("NAD83") Then
             SrsNam = GeoSys

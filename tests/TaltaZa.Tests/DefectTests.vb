@@ -61,4 +61,19 @@ Public Class DefectTests
         AssertArc(Ents(Of Arc)("BUSH").Single, 0, 0, 1, 30, 120)
     End Sub
 
+    <Fact>
+    Public Sub ProjectedWgs84ShapefileIsNotTakenForLatLong()
+        Dim ShpFil As String = TmpFil("utm.shp")
+        Using ShpObj As New ShapeFile
+            ShpObj.Create(ShpFil, 13)
+            ShpObj.WritePoints(New List(Of List(Of Point3d)) From {New List(Of Point3d) From {New Point3d(500000, 4000000, 0), New Point3d(500300, 4000200, 0)}})
+        End Using
+        File.WriteAllText(Path.ChangeExtension(ShpFil, ".prj"), "PROJCS[""WGS_1984_UTM_Zone_33N"",GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]]," &
+                          "PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Transverse_Mercator""],PARAMETER[""Central_Meridian"",15.0],UNIT[""Meter"",1.0]]")
+        OpenRun("", "@file=" & ShpFil & vbLf & "MapFilExt")
+        Dim LblTxt As String = String.Join("|", Ents(Of MText).Select(Function(M) M.Contents).Concat(Ents(Of DBText).Select(Function(T) T.TextString)))
+        Assert.Contains("(300.00w 200.00h)", LblTxt)
+        Assert.DoesNotContain("LL84", LblTxt)
+    End Sub
+
 End Class
