@@ -154,9 +154,11 @@ Public Class ShapeFile
     ''' <summary>The field values of the record whose shape was written last, and write that record</summary>
     Public Sub WriteData(RecDic As Dictionary(Of String, String))
         OpenWriter()
-        For Each DbfFld As DbfField In ShpWtr.Fields
+        For FldIdx As Integer = 0 To ShpWtr.Fields.Count - 1
+            ' * Looked up by the field list's full name: the file keeps only its first 10 characters
+            Dim DbfFld As DbfField = ShpWtr.Fields(FldIdx)
             Dim ValTxt As String = Nothing
-            If RecDic IsNot Nothing AndAlso RecDic.TryGetValue(DbfFld.Name, ValTxt) AndAlso ValTxt <> "" Then
+            If RecDic IsNot Nothing AndAlso RecDic.TryGetValue(FieldList(FldIdx).FldNam, ValTxt) AndAlso ValTxt <> "" Then
                 DbfFld.Value = FieldValue(DbfFld, ValTxt)
             Else
                 DbfFld.Value = Nothing

@@ -76,4 +76,17 @@ Public Class DefectTests
         Assert.DoesNotContain("LL84", LblTxt)
     End Sub
 
+    <Fact>
+    Public Sub ShapefileExportKeepsLongFieldNames()
+        ' * LinetypeScale (13 letters) is stored as LinetypeSc, with its value
+        Dim ExpFol As String = Path.Combine(TstFol, "ShpExp")
+        If Directory.Exists(ExpFol) Then Directory.Delete(ExpFol, True)
+        OpenRun("LWPOLYLINE v=10,20 v=30,20 ltscale=2.5 layer=ROADS",
+                "MapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf & "@ExpSrc=Object Type" & vbLf & "@ExpCol" & vbLf & "@ExpPrc" & vbLf)
+        Using ShpObj As New ShapeFile
+            ShpObj.Open(Directory.GetFiles(ExpFol, "*.shp").Single)
+            Assert.Equal(2.5, Double.Parse(ShpObj.ReadData(0)("LinetypeSc"), Globalization.CultureInfo.InvariantCulture))
+        End Using
+    End Sub
+
 End Class
