@@ -451,9 +451,8 @@ Partial Public Class AppCommand
                 CurOft = XLst(DifPos + 0).Value
                 CurDif = XLst(DifPos + 1).Value
                 HndStr = XLst(DifPos + 2).Value.ToString
-                ' Integer.Parse limits the handle to 7FFFFFFF. A larger hex handle throws
-                ' OverflowException.
-                CurHnd = Integer.Parse(HndStr, NumberStyles.HexNumber)
+                ' The handle is read as a 64-bit hex number, as handles are.
+                CurHnd = Long.Parse(HndStr, NumberStyles.HexNumber)
                 ' A zero handle has no original curve, so that triplet is skipped.
                 If CurHnd > 0 Then
                   Dim OrgOid As ObjectId, OrgEnt As Entity, OftLst As List(Of ObjectId), OftCrv As Curve
@@ -482,7 +481,7 @@ Partial Public Class AppCommand
           FeaHnd = TV(2).Value.ToString
           ' FL1 only forwards. It updates the object whose hex handle is stored in TV(2), within
           ' the same transaction.
-          FeaNum = Integer.Parse(FeaHnd, NumberStyles.HexNumber)
+          FeaNum = Long.Parse(FeaHnd, NumberStyles.HexNumber)
           CurEnt = SupExtDatabase.ActDbs.GetObjectId(False, New Handle(FeaNum), 0)
           ObjectUpdate(CurEnt)
         Case "FU1"
