@@ -22,7 +22,7 @@ Public Module DrwCmdUtils
         If SelRes.Status <> PromptStatus.OK Then Exit Function
         Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             For Each EntOid As ObjectId In SelRes.Value.GetObjectIds
-                SelectPoints.AddRange(SupExtEntity.Points(EntOid.GetObject(OpenMode.ForRead), New PointParms(-1)))
+                SelectPoints.AddRange(SupExtEntity.Points(EntOid.GetObject(OpenMode.ForRead), New PointParms(-1)).Closed(False, 0.0))
             Next
         End Using
     End Function

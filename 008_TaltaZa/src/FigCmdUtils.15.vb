@@ -120,7 +120,7 @@ Partial Module FigCmdUtils
 
                             ' Repeating the first point makes the loop below also build the
                             ' closing segment of a closed figure.
-                            If SupExtEntity.IsClosed(oEnt) Then oOrg.Add(oOrg(0))
+                            If SupExtEntity.IsClosed(oEnt) AndAlso Not SupExtPoint3d.IsClosed(oOrg) Then oOrg.Add(oOrg(0))
 
                             For ii As Integer = 0 To oOrg.Count - 2
                                 Dim oLine As Line = DirectCast(SupExtBlockRec.AddLine(SupExtEditor.ActSpc, oOrg(ii + 0), oOrg(ii + 1)).GetObject(OpenMode.ForWrite), Line)

@@ -53,7 +53,9 @@ Partial Public Class MapExport
                 If PntLst.Count = 1 Then
                     NewFea.Kind = 1
                 ElseIf SupExtEntity.IsClosed(CurEnt) Then
+                    ' * A ring is kept without its repeated first point: the writers close it
                     NewFea.Kind = 5
+                    PntLst = PntLst.Closed(False, 0.0)
                 End If
                 If GeoFmt Then PntLst = Project.ToLatLon(PntLst)
                 NewFea.Parts.Add(PntLst)

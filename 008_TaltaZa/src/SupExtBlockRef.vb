@@ -87,7 +87,8 @@ Public Module SupExtBlockRef
             If TypeOf EntObj Is BlockReference AndAlso DoNest Then
                 PlnLst.AddRange(ToPolylines(CType(EntObj, BlockReference), True))
             ElseIf TypeOf EntObj Is Curve Then
-                Dim CrvPts As List(Of Teigha.Geometry.Point3d) = SupExtEntity.Points(EntObj, New PointParms)
+                ' * A closed curve's repeated first point is left to the Closed flag
+                Dim CrvPts As List(Of Teigha.Geometry.Point3d) = SupExtEntity.Points(EntObj, New PointParms).Closed(False, 0.0)
                 If CrvPts.Count > 1 Then
                     Dim NewPln As New Polyline
                     NewPln.SetPropertiesFrom(EntObj)

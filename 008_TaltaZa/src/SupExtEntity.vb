@@ -106,7 +106,7 @@ Public Module SupExtEntity
     ''' <summary>
     ''' Return the points of an entity: the insertion or position point of points, texts and
     ''' inserts; the vertices of lines and polylines, with points along their arcs as PntPrm
-    ''' asks (a closed figure does not repeat its first point); points around circles and arcs.
+    ''' asks; points around circles and arcs. A closed figure ends on its first point again.
     ''' Other entities give none.
     ''' </summary>
     Public Function Points(CurEnt As Entity, PntPrm As PointParms) As List(Of Point3d)
@@ -153,6 +153,7 @@ Public Module SupExtEntity
                     PntLst.Add(CurCrv.GetPointAtParameter(ParIdx))
                 Next
         End Select
+        If IsClosed(CurEnt) AndAlso PntLst.Count > 1 AndAlso Not PntLst(0).IsEqualTo(PntLst(PntLst.Count - 1)) Then PntLst.Add(PntLst(0))
         Return PntLst
     End Function
 
@@ -175,9 +176,6 @@ Public Module SupExtEntity
         IntersectPoints = New List(Of Point3d)
         Dim OneLst As List(Of Point3d) = Points(OneEnt, New PointParms)
         Dim TwoLst As List(Of Point3d) = Points(TwoEnt, New PointParms)
-        ' * Closed figures do not repeat their first point, so their closing side is added
-        If TypeOf OneEnt Is Curve AndAlso CType(OneEnt, Curve).Closed AndAlso OneLst.Count > 2 Then OneLst.Add(OneLst(0))
-        If TypeOf TwoEnt Is Curve AndAlso CType(TwoEnt, Curve).Closed AndAlso TwoLst.Count > 2 Then TwoLst.Add(TwoLst(0))
         For OneIdx As Integer = 0 To OneLst.Count - 2
             Dim OneBeg As Point3d = OneLst(OneIdx), OneEnd As Point3d = OneLst(OneIdx + 1)
             For TwoIdx As Integer = 0 To TwoLst.Count - 2

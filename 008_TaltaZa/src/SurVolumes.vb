@@ -98,7 +98,7 @@ Partial Public Class SurVolumes
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim BndCrv As Curve = TryCast(EntRes.ObjectId.GetObject(OpenMode.ForRead), Curve)
                 If BndCrv IsNot Nothing AndAlso BndCrv.Closed Then
-                    BndLst = SupExtCurve.DeCurved(BndCrv)
+                    BndLst = SupExtCurve.DeCurved(BndCrv).Closed(False, 0.0)
                     BndStr.Text = "(" & BndLst.Count.ToString & ") Vertices"
                 Else
                     EchoString(ActEdt, "DS> Boundary Not Closed!", True)

@@ -97,4 +97,18 @@ Public Class DefectTests
         Assert.Equal(13.0, Obj(Of Line)("80000001").StartPoint.Y, 6)
     End Sub
 
+    <Fact>
+    Public Sub ClosedLotIsPublishedAsAClosedPolygon()
+        ' * A closed 3-vertex lot in Texas Central (US feet): its ring ends on its first point
+        Dim KmlFil As String = TmpFil("lot.kml")
+        OpenRun("HEADER CGEOCS=TX83-CF" & vbLf & "LWPOLYLINE v=3115000,10071000 v=3116000,10071000 v=3116000,10072000 closed=1 layer=LOTS",
+                "MapFilPub" & vbLf & "@OutKml=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
+                "@KmlAsc=1" & vbLf & "@PrgFor" & vbLf & "@FilNam=" & KmlFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
+        Dim KmlTxt As String = File.ReadAllText(KmlFil)
+        Assert.Contains("<Polygon>", KmlTxt)
+        Dim CrdLst As List(Of String) = Text.RegularExpressions.Regex.Matches(KmlTxt, "-9\d\.\d+,\d\d\.\d+").Cast(Of Text.RegularExpressions.Match).Select(Function(M) M.Value).ToList
+        Assert.Equal(4, CrdLst.Count)
+        Assert.Equal(CrdLst(0), CrdLst(3))
+    End Sub
+
 End Class
