@@ -17,19 +17,19 @@ Public Class GenSymMan
 
         Try
             AppActivate(Caption(ActEdt))
-
-            Dim SymFil As String = FilGrd(1, e.RowIndex).Tag.ToString
-
-            If ProductType(ActEdt) = ProductEnum.IntelliCAD Then
-                SymFil = SymFil.Replace("\", "/")
-                SendCommand(ActEdt, "_-Insert " & SymFil & " ", False, True, True)
-            Else
-                SendCommand(ActEdt, "_-Insert" & vbCr & SymFil & vbCr, False, True, True)
-            End If
-
         Catch ex As Exception
+            ' * The insert is sent to the drawing all the same
             EchoString(ActEdt, "DS> Unable To Set Focus to CAD Engine !!!", True)
         End Try
+
+        Dim SymFil As String = FilGrd(1, e.RowIndex).Tag.ToString
+
+        If ProductType(ActEdt) = ProductEnum.IntelliCAD Then
+            SymFil = SymFil.Replace("\", "/")
+            SendCommand(ActEdt, "_-Insert " & SymFil & " ", False, True, True)
+        Else
+            SendCommand(ActEdt, "_-Insert" & vbCr & SymFil & vbCr, False, True, True)
+        End If
     End Sub
 
     Private Sub FolLst_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FolLst.SelectedIndexChanged
@@ -91,6 +91,7 @@ Public Class GenSymMan
 
     Private Sub SclFac_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SclFac.SelectedIndexChanged
         If Application.DocumentManager.Count <= 0 Then Exit Sub
+        RegPutValue(KeyApp, ObjKey, "SclFac", Me.SclFac.Text)
 
         FillDrawings()
     End Sub

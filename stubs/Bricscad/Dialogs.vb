@@ -6,6 +6,7 @@
 '   @Name=value        sets a control: text box text, check/radio box 1/0, numeric value, combo or
 '                      list item by its text, tab page by its text, date
 '   @Grid[row,col]=v   sets a grid cell (col is an index or a column name)
+'   @Grid[row,col]     double-clicks a grid cell
 '   @Grid[Name]=v      sets the property Name of the object a property grid shows (v as its
 '                      type converter reads it, invariant culture)
 '   @Name              clicks a button, menu or tool strip item
@@ -230,6 +231,13 @@ Namespace Bricscad.StandIn
                 If GrdVal Is Nothing Then Host.PrintLine(NamTxt & " is not a grid.") : Exit Sub
                 Dim ColIdx As Integer
                 If Not Integer.TryParse(ColTxt, ColIdx) Then ColIdx = GrdVal.Columns(ColTxt).Index
+                If ValTxt Is Nothing Then
+                    Dim CelArg As New DataGridViewCellEventArgs(ColIdx, RowIdx)
+                    For Each MthNam As String In {"OnCellDoubleClick", "OnCellContentDoubleClick"}
+                        GrdVal.GetType.GetMethod(MthNam, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(DataGridViewCellEventArgs)}, Nothing).Invoke(GrdVal, {CelArg})
+                    Next
+                    Exit Sub
+                End If
                 Do While GrdVal.AllowUserToAddRows = False AndAlso GrdVal.DataSource Is Nothing AndAlso GrdVal.Rows.Count <= RowIdx
                     GrdVal.Rows.Add()
                 Loop

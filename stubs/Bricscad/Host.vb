@@ -466,6 +466,7 @@ Namespace Bricscad.StandIn
                 Case "LINE" : NatAct = AddressOf NativeLine
                 Case "ARC" : NatAct = AddressOf NativeArc
                 Case "MOVE" : NatAct = AddressOf NativeMove
+                Case "INSERT" : NatAct = AddressOf NativeInsert
                 Case "SETVAR" : NatAct = Sub() NativeSetVar(Nothing)
                 Case Else
                     ' * A system variable's name works as a command that sets it
@@ -493,6 +494,44 @@ Namespace Bricscad.StandIn
                 For Each EntIdn As ObjectId In SelRes.Value.GetObjectIds()
                     CType(ActTrn.GetObject(EntIdn, OpenMode.ForWrite), Entity).TransformBy(MovMat)
                 Next
+                ActTrn.Commit()
+            End Using
+        End Sub
+
+        ''' <summary>-INSERT: a block name or drawing file (read in as a block of its file name), an
+        ''' insertion point, a scale factor and a rotation angle in degrees.</summary>
+        Private Sub NativeInsert()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim BlkNam As String = ReadAnswer("Enter Block name or [?]: ")
+            If BlkNam Is Nothing OrElse BlkNam.Trim = "" Then Exit Sub
+            BlkNam = BlkNam.Trim.Trim(""""c)
+            Dim InsRes As PromptPointResult = ActDoc.Editor.GetPoint("Insertion point: ")
+            If InsRes.Status <> PromptStatus.OK Then Exit Sub
+            Dim SclTxt As String = ReadAnswer("Scale factor <1>: ")
+            If SclTxt Is Nothing Then Exit Sub
+            Dim RotTxt As String = ReadAnswer("Rotation angle <0>: ")
+            If RotTxt Is Nothing Then Exit Sub
+            Dim SclVal As Double = If(SclTxt.Trim = "", 1.0, Double.Parse(SclTxt, CultureInfo.InvariantCulture))
+            Dim RotVal As Double = If(RotTxt.Trim = "", 0.0, Double.Parse(RotTxt, CultureInfo.InvariantCulture)) * Math.PI / 180
+            Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                Dim BlkTbl As BlockTable = CType(ActTrn.GetObject(ActDoc.Database.BlockTableId, OpenMode.ForRead), BlockTable)
+                Dim BlkIdn As ObjectId
+                If BlkTbl.Has(BlkNam) Then
+                    BlkIdn = BlkTbl(BlkNam)
+                ElseIf IO.File.Exists(BlkNam) Then
+                    Using SrcDbs As New Database(False, True)
+                        SrcDbs.ReadDwgFile(BlkNam, FileOpenMode.OpenForReadAndAllShare, True, "")
+                        BlkIdn = ActDoc.Database.Insert(IO.Path.GetFileNameWithoutExtension(BlkNam), SrcDbs, True)
+                    End Using
+                Else
+                    PrintLine("Block """ & BlkNam & """ not found.")
+                    Exit Sub
+                End If
+                Dim MdlRec As BlockTableRecord = CType(ActTrn.GetObject(ActDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                Dim NewRef As New BlockReference(InsRes.Value, BlkIdn) With {.ScaleFactors = New Scale3d(SclVal), .Rotation = RotVal}
+                NewRef.SetDatabaseDefaults(ActDoc.Database)
+                MdlRec.AppendEntity(NewRef)
+                ActTrn.AddNewlyCreatedDBObject(NewRef, True)
                 ActTrn.Commit()
             End Using
         End Sub
