@@ -757,6 +757,21 @@ Public Module GenCmdUtils
     Private CurVueNam As String = ""
 
     ''' <summary>
+    ''' Reads a view frame through its graphics: the corners of its outline and its name (empty when
+    ''' it shows none).
+    ''' </summary>
+    Private Function ViewFrameData(FrmEnt As TDDb.Entity, ByRef FrmPts As List(Of Point3d)) As String
+        ViewFrameData = ""
+        Dim PrtCol As New DBObjectCollection
+        FrmEnt.Explode(PrtCol)
+        For Each PrtEnt As TDDb.Entity In PrtCol
+            If TypeOf PrtEnt Is TDDb.Polyline Then FrmPts = SupExtEntity.Points(PrtEnt, New PointParms(-1))
+            If TypeOf PrtEnt Is DBText Then ViewFrameData = CType(PrtEnt, DBText).TextString
+            PrtEnt.Dispose()
+        Next
+    End Function
+
+    ''' <summary>
     ''' Loops over the keyword options until eXit or Cancel; any other status shows the options
     ''' again. Previous and Next step through the drawing's named views in sorted order.
     ''' </summary>
@@ -893,6 +908,8 @@ Public Module GenCmdUtils
                         If ObjRes.Status = Bricscad.EditorInput.PromptStatus.OK Then
                             Using M_Tx As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                                 Dim VueTbl As TDDb.ViewTable = SupExtDatabase.ActDbs.ViewTableId.GetObject(OpenMode.ForRead)
+                                ' * The picked frame's view becomes the current one
+                                CurVueNam = ViewFrameData(ObjRes.ObjectId.GetObject(OpenMode.ForRead), New List(Of Point3d))
                                 If VueTbl.Has(CurVueNam) Then
                                     Dim M_Vue As TDDb.ViewTableRecord = VueTbl(CurVueNam).GetObject(OpenMode.ForWrite)
                                     SupExtEditor.ActEdt.SetCurrentView(M_Vue)
@@ -932,7 +949,7 @@ Public Module GenCmdUtils
                                 For Each M_ObjId As ObjectId In SelRes.Value.GetObjectIds
                                     Dim M_Ent As TDDb.Entity = M_ObjId.GetObject(OpenMode.ForWrite)
                                     Dim M_Pnts As New List(Of Point3d)
-                                    Dim VueNam As String = ""
+                                    Dim VueNam As String = ViewFrameData(M_Ent, M_Pnts)
                                     Dim VueIds As ObjectId = ObjectId.Null
                                     Dim Vtbl As TDDb.ViewTableRecord = Nothing
                                     If VueTbl.Has(VueNam) Then
@@ -946,6 +963,7 @@ Public Module GenCmdUtils
                                     End If
                                     SupExtViews.SetByRectangle(Vtbl, M_Pnts)
                                     SupExtEditor.SetStatus(SupExtEditor.ActEdt, $"DS> View [{VueNam}] Set")
+                                    CurVueNam = VueNam
                                     VueCnt += 1
                                 Next
                                 M_Tx.Commit()

@@ -1,5 +1,5 @@
 ' Stand-in for the BricsCAD .NET API (Teigha.DatabaseServices: Table, MLeader, Leader, dimensions,
-' GeoPositionMarker, Face), written for the TaltaZa project from its callers. It is not BricsCAD's
+' GeoPositionMarker, Face, a Civil view frame), written for the TaltaZa project from its callers. It is not BricsCAD's
 ' code: plain holders of their data with simple extents.
 
 Imports Teigha.Geometry
@@ -848,6 +848,56 @@ Namespace Teigha.DatabaseServices
                 VtxLst.Add(PropWriter.ToPoint(Val))
                 Return True
             End If
+            Return MyBase.ReadProp(Key, Val)
+        End Function
+    End Class
+
+    ''' <summary>A Civil view frame (AECC_VIEWFRAME) as a drawing holds it: a plain holder of its outline
+    ''' corners and its name. Seen through its graphics it explodes into its outline (a closed polyline)
+    ''' and its name (a text at the outline's first corner).</summary>
+    Friend Class ViewFrame
+        Inherits Entity
+
+        Friend FrmNam As String = ""
+        Friend VtxLst As New List(Of Point3d)
+
+        Friend Overrides Function ComputeExtents() As Extents3d
+            Dim ExtVal As New Extents3d
+            For Each PntVal As Point3d In VtxLst
+                ExtVal.AddPoint(PntVal)
+            Next
+            Return ExtVal
+        End Function
+
+        Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
+            VtxLst = VtxLst.Select(Function(P) Mat.Apply(P)).ToList()
+        End Sub
+
+        Friend Sub ExplodeTo(entitySet As DBObjectCollection)
+            Dim OutPln As New Polyline
+            For Each PntVal As Point3d In VtxLst
+                OutPln.AddVertexAt(OutPln.NumberOfVertices, New Point2d(PntVal.X, PntVal.Y), 0, 0, 0)
+            Next
+            OutPln.Closed = True
+            Dim NamTxt As New DBText With {.TextString = FrmNam}
+            If VtxLst.Count > 0 Then NamTxt.Position = VtxLst(0)
+            For Each NewEnt As Entity In {CType(OutPln, Entity), NamTxt}
+                NewEnt.SetPropertiesFrom(Me)
+                entitySet.Add(NewEnt)
+            Next
+        End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            Wtr.Add("name", FrmNam)
+            For Each PntVal As Point3d In VtxLst
+                Wtr.Add("v", PntVal)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "name" Then FrmNam = Val : Return True
+            If Key = "v" Then VtxLst.Add(PropWriter.ToPoint(Val)) : Return True
             Return MyBase.ReadProp(Key, Val)
         End Function
     End Class

@@ -41,6 +41,7 @@
 '     ACAD_TABLE  position=P rows=h,h,... columns=w,w,... [name.C=S] cell.R.C=value ...
 '     3DFACE v=P v=P v=P v=P     POSITIONMARKER position=P text=S
 '     SORTENTS    entity=H ... (the draw order of its block, first drawn first; owner= the block's xdict)
+'     AECC_VIEWFRAME name=S v=P v=P v=P v=P   (a Civil view frame: its outline corners and name)
 '     MULTILEADER, LEADER, DIMENSION: only the common keys are kept so far
 '
 ' Example:   LINE handle=2A layer=0 start=0,0,0 end=10,0,0 x1001=DSMW_UPDATE x1000=CLM
@@ -194,7 +195,8 @@ Namespace Bricscad.StandIn
             {"DIMSTYLETABLE", GetType(DimStyleTable)}, {"VIEWTABLE", GetType(ViewTable)}, {"DICTIONARY", GetType(DBDictionary)},
             {"XRECORD", GetType(Xrecord)}, {"GROUP", GetType(Group)}, {"LAYOUT", GetType(Layout)}, {"IMAGE", GetType(RasterImage)}, {"IMAGEDEF", GetType(RasterImageDef)},
             {"ACAD_TABLE", GetType(Table)}, {"MULTILEADER", GetType(MLeader)}, {"LEADER", GetType(Leader)},
-            {"DIMENSION", GetType(AlignedDimension)}, {"POSITIONMARKER", GetType(GeoPositionMarker)}, {"3DFACE", GetType(Face)}, {"SORTENTS", GetType(DrawOrderTable)}}
+            {"DIMENSION", GetType(AlignedDimension)}, {"POSITIONMARKER", GetType(GeoPositionMarker)}, {"3DFACE", GetType(Face)}, {"SORTENTS", GetType(DrawOrderTable)},
+            {"AECC_VIEWFRAME", GetType(ViewFrame)}}
 
         ''' <summary>The database being read (ReadProp uses it to make ids).</summary>
         Friend Loading As Database

@@ -731,10 +731,11 @@ Namespace Bricscad.EditorInput
         Public Sub PostCommandPrompt()
         End Sub
 
-        ''' <summary>Sets the current view: VIEWCTR takes its centre, VIEWSIZE its height.</summary>
+        ''' <summary>Sets the current view: VIEWCTR takes its centre, VIEWSIZE its height, VIEWTWIST its twist.</summary>
         Public Sub SetCurrentView(value As ViewTableRecord)
             Application.SetSystemVariable("VIEWCTR", New Point3d(value.CenterPoint.X, value.CenterPoint.Y, 0))
             Application.SetSystemVariable("VIEWSIZE", value.Height)
+            Application.SetSystemVariable("VIEWTWIST", value.ViewTwist)
         End Sub
 
         ''' <summary>No display: a temporary vector is not drawn.</summary>

@@ -234,6 +234,8 @@ Namespace Teigha.DatabaseServices
         Public Sub Explode(entitySet As DBObjectCollection)
             If TypeOf Me Is BlockReference Then
                 CType(Me, BlockReference).Explode(entitySet)
+            ElseIf TypeOf Me Is ViewFrame Then
+                CType(Me, ViewFrame).ExplodeTo(entitySet)
             ElseIf TypeOf Me Is Polyline OrElse TypeOf Me Is VertexPolyline Then
                 Dim CrvVal As Curve = CType(Me, Curve)
                 For Each SegVal As CrvSeg In CrvVal.Segments()

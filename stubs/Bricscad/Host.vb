@@ -467,6 +467,7 @@ Namespace Bricscad.StandIn
                 Case "ARC" : NatAct = AddressOf NativeArc
                 Case "MOVE" : NatAct = AddressOf NativeMove
                 Case "INSERT" : NatAct = AddressOf NativeInsert
+                Case "UCS" : NatAct = AddressOf NativeUcs
                 Case "SETVAR" : NatAct = Sub() NativeSetVar(Nothing)
                 Case Else
                     ' * A system variable's name works as a command that sets it
@@ -534,6 +535,22 @@ Namespace Bricscad.StandIn
                 ActTrn.AddNewlyCreatedDBObject(NewRef, True)
                 ActTrn.Commit()
             End Using
+        End Sub
+
+        ''' <summary>UCS: View turns the UCS to the current view (its X axis across the screen, its origin
+        ''' kept); World or Enter resets it.</summary>
+        Private Sub NativeUcs()
+            Dim ActEdt As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+            Dim OptTxt As String = ReadAnswer("Specify origin of UCS or [View/World] <World>: ")
+            If OptTxt Is Nothing Then Exit Sub
+            Select Case OptTxt.Trim.TrimStart("_"c).ToUpperInvariant
+                Case "V", "VIEW"
+                    Dim OrgPnt As Point3d = ActEdt.CurrentUserCoordinateSystem * Point3d.Origin
+                    Dim TwsAng As Double = CDbl(Application.GetSystemVariable("VIEWTWIST"))
+                    ActEdt.CurrentUserCoordinateSystem = Matrix3d.Displacement(Point3d.Origin.GetVectorTo(OrgPnt)) * Matrix3d.Rotation(-TwsAng, Vector3d.ZAxis, Point3d.Origin)
+                Case "", "W", "WORLD"
+                    ActEdt.CurrentUserCoordinateSystem = Matrix3d.Identity
+            End Select
         End Sub
 
         ''' <summary>SETVAR, or a variable's name typed as a command: shows the value and sets a new one (Enter keeps it).</summary>

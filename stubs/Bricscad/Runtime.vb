@@ -165,7 +165,8 @@ Namespace Teigha.Runtime
             {"DBDictionary", {"AcDbDictionary", "DICTIONARY"}}, {"Xrecord", {"AcDbXrecord", "XRECORD"}},
             {"Group", {"AcDbGroup", "GROUP"}}, {"Face", {"AcDbFace", "3DFACE"}}, {"Layout", {"AcDbLayout", "LAYOUT"}}, {"Entity", {"AcDbEntity", ""}}, {"Curve", {"AcDbCurve", ""}},
             {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}},
-            {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}}}
+            {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}},
+            {"ViewFrame", {"AeccDbViewFrame", "AECC_VIEWFRAME"}}}
 
         Private Shared ReadOnly ClsCch As New Dictionary(Of Type, RXClass)
 

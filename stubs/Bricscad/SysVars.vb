@@ -31,7 +31,8 @@ Namespace Bricscad.StandIn
             {"ONLINEUSERID", ""}, {"ROAMABLEROOTPREFIX", IO.Path.GetTempPath()}, {"_PKSER", "STANDIN-0000"},
             {"_VERNUM", "24.2.06"}, {"ACADVER", "24.2 BricsCAD"}, {"PRODUCT", "BricsCAD"}, {"LASTPOINT", New Point3d(0, 0, 0)},
             {"USERI1", CShort(0)}, {"USERR1", 0.0}, {"USERS1", ""},
-            {"COLORTHEME", CShort(1)}, {"WIPEOUTFRAME", CShort(1)}}
+            {"COLORTHEME", CShort(1)}, {"WIPEOUTFRAME", CShort(1)},
+            {"VIEWTWIST", 0.0}}
 
         ''' <summary>Computed, read-only variables.</summary>
         Private ReadOnly RdoNam As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"CMDNAMES", "DWGNAME", "DWGPREFIX", "_VERNUM", "ACADVER", "PRODUCT", "_PKSER", "USERNAME"}
