@@ -13,12 +13,18 @@ Public Module MapDefault
     Public ReadOnly Property Current As AppSetClass = Load()
 
     ''' <summary>
-    ''' Reads every stored value into a new AppSetClass; values never stored keep the class defaults.
+    ''' Reads every stored value into a new AppSetClass; values never stored take the working
+    ''' default of AppDefaults.csv beside the add-in (Setting,Default), or else the class default.
     ''' </summary>
     Private Function Load() As AppSetClass
         Dim AppSet As New AppSetClass
+        Dim DefDic As New Dictionary(Of String, String)
+        ' * The add-in's own folder (its code base, also when the loader runs a shadow copy)
+        Dim DllFol As String = IO.Path.GetDirectoryName(New Uri(GetType(AppSetClass).Assembly.CodeBase).LocalPath)
+        DotNetSupp.SupGenDictionary.ReadCsvFile(DefDic, IO.Path.Combine(DllFol, "AppDefaults.csv"), True)
         For Each SetPrp In GetType(AppSetClass).GetProperties
             Dim RegVal As Object = RegGetValue("TaltaZa", "Settings", SetPrp.Name, Nothing)
+            If RegVal Is Nothing AndAlso DefDic.ContainsKey(SetPrp.Name) Then RegVal = DefDic(SetPrp.Name)
             If RegVal IsNot Nothing Then
                 SetPrp.SetValue(AppSet, System.Convert.ChangeType(RegVal, SetPrp.PropertyType, CultureInfo.InvariantCulture))
             End If

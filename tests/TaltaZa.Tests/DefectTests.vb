@@ -126,4 +126,47 @@ Public Class DefectTests
         Assert.Equal(New Point3d(5, 5, 0), SymRef.Position)
     End Sub
 
+    <Fact>
+    Public Sub ViewFramesMakeViewsThatNextAndRestoreShow()
+        ' * VF-2 stands on end: its first side runs north, so its view turns the UCS X axis north
+        DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "GenFrmVue", "SetUcs", True)
+        Dim CmdOut As String = OpenRun("AECC_VIEWFRAME handle=2A name=VF-1 v=0,0 v=100,0 v=100,50 v=0,50" & vbLf &
+                                       "AECC_VIEWFRAME handle=2B name=VF-2 v=300,0 v=300,100 v=250,100 v=250,0",
+                                       "GenVueFrm" & vbLf & "Set" & vbLf & "ALL" & vbLf & vbLf & "Next" & vbLf & "Restore" & vbLf & "#2B" & vbLf & "eXit")
+        Assert.Contains("DS> Total of (2) Views Created/Updated.", CmdOut)
+        Assert.Contains("DS> Moving From [VF-2]." & vbLf & "DS> View [VF-1] Restored.", CmdOut)
+        Assert.Contains("DS> Select ViewFrame: #2B" & vbLf & "DS> View [VF-2] Restored.", CmdOut)
+        Assert.Equal(New Point3d(275, 50, 0), CType(Application.GetSystemVariable("VIEWCTR"), Point3d))
+        Dim UcsXax As Vector3d = Application.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem * Vector3d.XAxis
+        Assert.Equal(0.0, UcsXax.X, 9)
+        Assert.Equal(1.0, UcsXax.Y, 9)
+    End Sub
+
+    <Fact>
+    Public Sub CoordinateLeaderOfANewUserFollowsItsMove()
+        ' * No leader template was ever stored: the shipped default labels the start point
+        Dim LeaHnd As String
+        OpenRun("", "")
+        Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Dim MdlSpc As BlockTableRecord = CType(ActTrn.GetObject(CurDbs.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim LabTxt As New MText With {.Contents = "???"}
+            MdlSpc.AppendEntity(LabTxt) : ActTrn.AddNewlyCreatedDBObject(LabTxt, True)
+            Dim LabLea As New Leader
+            LabLea.AppendVertex(New Point3d(10, 20, 0)) : LabLea.AppendVertex(New Point3d(15, 25, 0))
+            MdlSpc.AppendEntity(LabLea) : ActTrn.AddNewlyCreatedDBObject(LabLea, True)
+            LabLea.Annotation = LabTxt.ObjectId
+            LabLea.XData = New ResultBuffer(New TypedValue(1001, "DSMW_UPDATE"), New TypedValue(1000, "LC1"))
+            LeaHnd = LabLea.Handle.ToString
+            ActTrn.Commit()
+        End Using
+        AppSupport.AppDynUpd = True
+        Try
+            HostRun.Run("MOVE" & vbLf & "#" & LeaHnd & vbLf & vbLf & "0,0" & vbLf & "5,-5")
+        Finally
+            AppSupport.AppDynUpd = False
+        End Try
+        Assert.Equal("N: 15.000\PE: 15.000", Ents(Of MText).Single.Contents)
+    End Sub
+
 End Class

@@ -188,7 +188,7 @@ Public Class SpineTests
         Using ActTrn As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
             AttDic = SupExtBlockRef.GetAttributes(Obj(Of BlockReference)("41"))
         End Using
-        Assert.Equal(30.0, CDbl(AttDic("STATION")))
+        Assert.Equal(30.0.ToString(MapDefault.AliStaFmt), AttDic("STATION"))
         Assert.Equal("4.00", AttDic("OFFSET"))
         Dim PlgArc As Arc = Obj(Of Arc)("45")
         Assert.Equal(10.0, PlgArc.Radius, 6)
