@@ -163,10 +163,10 @@ Namespace Teigha.Runtime
             {"TextStyleTable", {"AcDbTextStyleTable", "TABLE"}}, {"RegAppTable", {"AcDbRegAppTable", "TABLE"}},
             {"DimStyleTable", {"AcDbDimStyleTable", "TABLE"}}, {"ViewTable", {"AcDbViewTable", "TABLE"}},
             {"DBDictionary", {"AcDbDictionary", "DICTIONARY"}}, {"Xrecord", {"AcDbXrecord", "XRECORD"}},
+            {"ViewFrame", {"AeccDbViewFrame", "AECC_VIEWFRAME"}},
             {"Group", {"AcDbGroup", "GROUP"}}, {"Face", {"AcDbFace", "3DFACE"}}, {"Layout", {"AcDbLayout", "LAYOUT"}}, {"Entity", {"AcDbEntity", ""}}, {"Curve", {"AcDbCurve", ""}},
             {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}},
-            {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}},
-            {"ViewFrame", {"AeccDbViewFrame", "AECC_VIEWFRAME"}}}
+            {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}}}
 
         Private Shared ReadOnly ClsCch As New Dictionary(Of Type, RXClass)
 
