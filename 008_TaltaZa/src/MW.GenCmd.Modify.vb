@@ -750,7 +750,7 @@ Public Module GenCmdUtils
     End Sub
 
     ''' <summary>
-    ''' This holds the name of the view last moved to or restored. As a module field it keeps its
+    ''' This holds the name of the view last set, moved to or restored. As a module field it keeps its
     ''' value between runs of the command while the program stays loaded. Previous and Next
     ''' therefore continue from where the last run stopped.
     ''' </summary>
@@ -758,10 +758,11 @@ Public Module GenCmdUtils
 
     ''' <summary>
     ''' Reads a view frame through its graphics: the corners of its outline and its name (empty when
-    ''' it shows none).
+    ''' it shows none, or for another entity).
     ''' </summary>
     Private Function ViewFrameData(FrmEnt As TDDb.Entity, ByRef FrmPts As List(Of Point3d)) As String
         ViewFrameData = ""
+        If FrmEnt.ObjectId.ObjectClass.DxfName <> "AECC_VIEWFRAME" Then Exit Function
         Dim PrtCol As New DBObjectCollection
         FrmEnt.Explode(PrtCol)
         For Each PrtEnt As TDDb.Entity In PrtCol
