@@ -144,10 +144,29 @@ Public Class DefectTests
 
     <Fact>
     Public Sub CoordinateLeaderOfANewUserFollowsItsMove()
-        ' * No leader template was ever stored: the shipped default labels the start point
-        Dim LeaHnd As String
+        ' * A new user's first session (its own application domain): no leader template was ever stored
+        Dim NewDom As AppDomain = AppDomain.CreateDomain("NewUser", Nothing, AppDomain.CurrentDomain.BaseDirectory, "", False)
+        Try
+            NewDom.DoCallBack(AddressOf NewUserLeaderMove)
+            Assert.Equal("N: 15.000\PE: 15.000", NewDom.GetData("LabTxt"))
+        Finally
+            AppDomain.Unload(NewDom)
+        End Try
+    End Sub
+
+    ''' <summary>In a fresh session: a coordinate leader (LC1) at 10,20 moved by 5,-5 with dynamic updates on.</summary>
+    Private Shared Sub NewUserLeaderMove()
+        Using SetKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\AlreMex\TaltaZa\Settings")
+            SetKey.DeleteValue("LblLeaCrd", False)
+        End Using
+        LeaderMoveRun()
+    End Sub
+
+    ''' <summary>The leader's run, compiled only after the stored template is gone (the settings load with it).</summary>
+    Private Shared Sub LeaderMoveRun()
         OpenRun("", "")
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim LeaHnd As String
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
             Dim MdlSpc As BlockTableRecord = CType(ActTrn.GetObject(CurDbs.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
             Dim LabTxt As New MText With {.Contents = "???"}
@@ -161,12 +180,8 @@ Public Class DefectTests
             ActTrn.Commit()
         End Using
         AppSupport.AppDynUpd = True
-        Try
-            HostRun.Run("MOVE" & vbLf & "#" & LeaHnd & vbLf & vbLf & "0,0" & vbLf & "5,-5")
-        Finally
-            AppSupport.AppDynUpd = False
-        End Try
-        Assert.Equal("N: 15.000\PE: 15.000", Ents(Of MText).Single.Contents)
+        HostRun.Run("MOVE" & vbLf & "#" & LeaHnd & vbLf & vbLf & "0,0" & vbLf & "5,-5")
+        AppDomain.CurrentDomain.SetData("LabTxt", Ents(Of MText).Single.Contents)
     End Sub
 
 End Class
