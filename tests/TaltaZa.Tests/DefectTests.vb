@@ -82,7 +82,7 @@ Public Class DefectTests
         Dim ExpFol As String = Path.Combine(TstFol, "ShpExp")
         If Directory.Exists(ExpFol) Then Directory.Delete(ExpFol, True)
         OpenRun("LWPOLYLINE v=10,20 v=30,20 ltscale=2.5 layer=ROADS",
-                "MapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf & "@ExpSrc=Object Type" & vbLf & "@ExpCol" & vbLf & "@ExpPrc" & vbLf)
+                "MapShpMan" & vbLf & "@TabCon=Export" & vbLf & "@ExpFol=" & ExpFol & vbLf & "@ExpSrc=Object Type" & vbLf & "@ExpChp=1" & vbLf & "@ExpCol" & vbLf & "@ExpPrc" & vbLf)
         Using ShpObj As New ShapeFile
             ShpObj.Open(Directory.GetFiles(ExpFol, "*.shp").Single)
             Assert.Equal(2.5, Double.Parse(ShpObj.ReadData(0)("LinetypeSc"), Globalization.CultureInfo.InvariantCulture))
