@@ -116,10 +116,9 @@ Public Class DefectTests
         Dim SymFol As String = Path.Combine(TstFol, "Symbols")
         Directory.CreateDirectory(Path.Combine(SymFol, "Trees"))
         File.WriteAllText(Path.Combine(SymFol, "Trees", "oak.dwg"), "CIRCLE center=0,0,0 radius=1" & vbLf)
-        MapDefault.GenSymFol = SymFol
-        DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "GenSymMan", "SclFac", "0.3")
-        ' * A thumbnail scale of 0.5, then the oak double-clicked and placed at 5,5
-        Dim CmdOut As String = OpenRun("", "GenSymMan" & vbLf & "@SclFac=0.5" & vbLf & "@FilGrd[0,0]" & vbLf & "5,5" & vbLf & vbLf & vbLf)
+        ' * The palette (one per session) shows this folder; the thumbnail scale ends on 0.5, then the oak is placed at 5,5
+        OpenRun("", "GenSymMan" & vbLf & "@file=" & SymFol & vbLf & "@FolSel" & vbLf & "@SclFac=0.3" & vbLf & "@SclFac=0.5" & vbLf &
+                "@FilGrd[0,0]" & vbLf & "5,5" & vbLf & vbLf & vbLf)
         Assert.Equal("0.5", DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "GenSymMan", "SclFac", ""))
         Dim SymRef As BlockReference = Ents(Of BlockReference).Single
         Assert.Equal("oak", SymRef.Name)
