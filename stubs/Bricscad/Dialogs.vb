@@ -82,8 +82,6 @@ Namespace Bricscad.StandIn
                 Host.PrintLine("No dialog or palette is open.")
                 Exit Sub
             End If
-            ' * Messages still waiting (a control's first Load) are handled before the line acts
-            Application.DoEvents()
             Apply(PalFrm, LinTxt)
             Application.DoEvents()
         End Sub
