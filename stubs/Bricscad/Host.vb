@@ -507,6 +507,8 @@ Namespace Bricscad.StandIn
                 Case "LINE" : NatAct = AddressOf NativeLine
                 Case "ARC" : NatAct = AddressOf NativeArc
                 Case "MOVE" : NatAct = AddressOf NativeMove
+                Case "INSERT" : NatAct = AddressOf NativeInsert
+                Case "UCS" : NatAct = AddressOf NativeUcs
                 Case "SETVAR" : NatAct = Sub() NativeSetVar(Nothing)
                 Case Else
                     ' * A system variable's name works as a command that sets it
@@ -536,6 +538,60 @@ Namespace Bricscad.StandIn
                 Next
                 ActTrn.Commit()
             End Using
+        End Sub
+
+        ''' <summary>-INSERT: a block name or drawing file (read in as a block of its file name), an
+        ''' insertion point, a scale factor and a rotation angle in degrees.</summary>
+        Private Sub NativeInsert()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim BlkNam As String = ReadAnswer("Enter Block name or [?]: ")
+            If BlkNam Is Nothing OrElse BlkNam.Trim = "" Then Exit Sub
+            BlkNam = BlkNam.Trim.Trim(""""c)
+            Dim InsRes As PromptPointResult = ActDoc.Editor.GetPoint("Insertion point: ")
+            If InsRes.Status <> PromptStatus.OK Then Exit Sub
+            Dim SclTxt As String = ReadAnswer("Scale factor <1>: ")
+            If SclTxt Is Nothing Then Exit Sub
+            Dim RotTxt As String = ReadAnswer("Rotation angle <0>: ")
+            If RotTxt Is Nothing Then Exit Sub
+            Dim SclVal As Double = If(SclTxt.Trim = "", 1.0, Double.Parse(SclTxt, CultureInfo.InvariantCulture))
+            Dim RotVal As Double = If(RotTxt.Trim = "", 0.0, Double.Parse(RotTxt, CultureInfo.InvariantCulture)) * Math.PI / 180
+            Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                Dim BlkTbl As BlockTable = CType(ActTrn.GetObject(ActDoc.Database.BlockTableId, OpenMode.ForRead), BlockTable)
+                Dim BlkIdn As ObjectId
+                If BlkTbl.Has(BlkNam) Then
+                    BlkIdn = BlkTbl(BlkNam)
+                ElseIf IO.File.Exists(BlkNam) Then
+                    Using SrcDbs As New Database(False, True)
+                        SrcDbs.ReadDwgFile(BlkNam, FileOpenMode.OpenForReadAndAllShare, True, "")
+                        BlkIdn = ActDoc.Database.Insert(IO.Path.GetFileNameWithoutExtension(BlkNam), SrcDbs, True)
+                    End Using
+                Else
+                    PrintLine("Block """ & BlkNam & """ not found.")
+                    Exit Sub
+                End If
+                Dim MdlRec As BlockTableRecord = CType(ActTrn.GetObject(ActDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                Dim NewRef As New BlockReference(InsRes.Value, BlkIdn) With {.ScaleFactors = New Scale3d(SclVal), .Rotation = RotVal}
+                NewRef.SetDatabaseDefaults(ActDoc.Database)
+                MdlRec.AppendEntity(NewRef)
+                ActTrn.AddNewlyCreatedDBObject(NewRef, True)
+                ActTrn.Commit()
+            End Using
+        End Sub
+
+        ''' <summary>UCS: View turns the UCS to the current view (its X axis across the screen, its origin
+        ''' kept); World or Enter resets it.</summary>
+        Private Sub NativeUcs()
+            Dim ActEdt As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+            Dim OptTxt As String = ReadAnswer("Specify origin of UCS or [View/World] <World>: ")
+            If OptTxt Is Nothing Then Exit Sub
+            Select Case OptTxt.Trim.TrimStart("_"c).ToUpperInvariant
+                Case "V", "VIEW"
+                    Dim OrgPnt As Point3d = ActEdt.CurrentUserCoordinateSystem * Point3d.Origin
+                    Dim TwsAng As Double = CDbl(Application.GetSystemVariable("VIEWTWIST"))
+                    ActEdt.CurrentUserCoordinateSystem = Matrix3d.Displacement(Point3d.Origin.GetVectorTo(OrgPnt)) * Matrix3d.Rotation(-TwsAng, Vector3d.ZAxis, Point3d.Origin)
+                Case "", "W", "WORLD"
+                    ActEdt.CurrentUserCoordinateSystem = Matrix3d.Identity
+            End Select
         End Sub
 
         ''' <summary>SETVAR, or a variable's name typed as a command: shows the value and sets a new one (Enter keeps it).</summary>

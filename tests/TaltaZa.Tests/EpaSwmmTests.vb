@@ -8,7 +8,7 @@ Imports TaltaZa
 
 Public Class EpaSwmmTests
 
-    ''' <summary>Loads TaltaZa and the test commands and opens a drawing of the given object lines (DSMW_XDATA registered).</summary>
+    ''' <summary>Loads TaltaZa and opens a drawing of the given object lines (DSMW_XDATA registered).</summary>
     Private Shared Sub OpenDrawing(ObjLin As String)
         SpineRun.LoadTaltaZa()
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "swmm_test.dwg")

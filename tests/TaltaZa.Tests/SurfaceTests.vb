@@ -240,7 +240,7 @@ Public Class SurfaceTests
         Next
     End Sub
 
-    ''' <summary>Loads TaltaZa and the test commands, opens a drawing of the given object lines</summary>
+    ''' <summary>Loads TaltaZa, opens a drawing of the given object lines</summary>
     Private Shared Sub OpenDrawing(ObjLin As String)
         SpineRun.LoadTaltaZa()
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "surface_test.dwg")
