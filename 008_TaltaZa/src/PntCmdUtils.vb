@@ -265,6 +265,8 @@ Partial Public Module PntCmdUtils
                     LocLst.Add(CType(CurEnt, Circle).Center)
                 Else
                     Dim VtxLst As List(Of Point3d) = SupExtEntity.Points(CurEnt, New PointParms())
+                    ' * A closed outline ends on its first vertex: count it once
+                    If VtxLst.Count > 1 AndAlso VtxLst.First.IsEqualTo(VtxLst.Last) Then VtxLst.RemoveAt(VtxLst.Count - 1)
                     If VtxLst.Count < 3 Then Continue For
                     Dim CenPnt As Point3d = SupExtPoint3d.Centroid(VtxLst, SupExtPoint3d.CentroidMethod.Standard)
                     LocLst.Add(New Point3d(CenPnt.X, CenPnt.Y, VtxLst.Average(Function(CurPnt) CurPnt.Z)))
