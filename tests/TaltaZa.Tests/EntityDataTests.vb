@@ -16,6 +16,7 @@ Public Class EntityDataTests
 
     ''' <summary>Loads the commands and opens a drawing of the given object lines (DSMW_XDATA registered).</summary>
     Private Shared Sub OpenDrawing(ObjLin As String)
+        SpineRun.LoadTaltaZa()
         Dim DwgFil As String = Path.Combine(Path.GetTempPath, "entdata_test.dwg")
         File.WriteAllText(DwgFil, "APPID name=DSMW_XDATA" & vbLf & ObjLin & vbLf)
         Run("OPEN " & DwgFil)

@@ -99,6 +99,7 @@ Public Class ProjectionTests
 
     <Fact>
     Public Sub TileDialogOpensWithItsIcons()
+        SpineRun.LoadTaltaZa()
         ' * The designer fills the icon list from the form's resources and names each icon
         Dim DlgOut As String = Run("ImgTmsTil" & vbLf)
         Assert.False(DlgOut.Contains("Error"), DlgOut)
@@ -106,6 +107,7 @@ Public Class ProjectionTests
 
     ''' <summary>Loads the commands and opens a drawing holding an 8x4 pixel image (handle A3) at 100,200, 16 by 8 units.</summary>
     Private Shared Function OpenImageDrawing(FolNam As String) As String
+        SpineRun.LoadTaltaZa()
         Dim ImgFol As String = Path.Combine(Path.GetTempPath, FolNam)
         If Directory.Exists(ImgFol) Then Directory.Delete(ImgFol, True)
         Directory.CreateDirectory(ImgFol)
