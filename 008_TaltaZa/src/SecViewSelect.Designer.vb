@@ -24,7 +24,7 @@ Partial Class SecViewSelect
     Private Sub InitializeComponent()
         Me.AliLbl = New System.Windows.Forms.Label()
         Me.AliLst = New System.Windows.Forms.ComboBox()
-        Me.VueLst = New System.Windows.Forms.ListBox()
+        Me.VueStaLst = New System.Windows.Forms.ListBox()
         Me.FrmLyo = New System.Windows.Forms.TableLayoutPanel()
         Me.FrmLyo.SuspendLayout
         Me.SuspendLayout
@@ -44,13 +44,13 @@ Partial Class SecViewSelect
         Me.AliLst.Name = "AliLst"
         Me.FrmLyo.Controls.Add(Me.AliLst, 1, 0)
         '
-        'VueLst
+        'VueStaLst
         '
-        Me.VueLst.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.VueLst.Size = New System.Drawing.Size(160, 120)
-        Me.VueLst.Name = "VueLst"
-        Me.FrmLyo.Controls.Add(Me.VueLst, 0, 1)
-        Me.FrmLyo.SetColumnSpan(Me.VueLst, 2)
+        Me.VueStaLst.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.VueStaLst.Size = New System.Drawing.Size(160, 120)
+        Me.VueStaLst.Name = "VueStaLst"
+        Me.FrmLyo.Controls.Add(Me.VueStaLst, 0, 1)
+        Me.FrmLyo.SetColumnSpan(Me.VueStaLst, 2)
         '
         'FrmLyo
         '
@@ -75,6 +75,6 @@ Partial Class SecViewSelect
 End Sub
     Friend WithEvents AliLbl As System.Windows.Forms.Label
     Public WithEvents AliLst As System.Windows.Forms.ComboBox
-    Public WithEvents VueLst As System.Windows.Forms.ListBox
+    Public WithEvents VueStaLst As System.Windows.Forms.ListBox
     Friend WithEvents FrmLyo As System.Windows.Forms.TableLayoutPanel
 End Class
