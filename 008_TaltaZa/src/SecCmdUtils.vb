@@ -39,9 +39,10 @@ Public Module SecCmdUtils
 
 #Region " Sample Lines And Sections "
 
-    ''' <summary>Return a sample line's data; SmpOid is null when the object is none. Needs an open transaction.</summary>
+    ''' <summary>Return a sample line's data; SmpOid is null when the object (or the id) is none. Needs an open transaction.</summary>
     Public Function GetSample(SmpOid As ObjectId) As SampleData
         GetSample = New SampleData With {.SmpOid = ObjectId.Null, .AliNam = ""}
+        If SmpOid.IsNull Then Exit Function
         Dim SmpPln As Polyline = TryCast(SmpOid.GetObject(OpenMode.ForRead), Polyline)
         If SmpPln Is Nothing OrElse SmpPln.NumberOfVertices < 2 Then Exit Function
         Dim XdaDic As Dictionary(Of String, String) = SupExtEntity.GetExtended(SmpPln, SecApp)
@@ -642,7 +643,11 @@ Public Module SecCmdUtils
                     Continue Do
                 End If
                 Dim SmpDat As SampleData = GetSample(ByHandle(SupExtEntity.GetExtended(FrmOid.GetObject(OpenMode.ForRead), SecApp)("SMPHDL")))
-                Dim SecLst As List(Of SecPoint) = SectionGet(SmpDat.SmpOid, XdaDic("SOURCE"))
+                Dim SecLst As List(Of SecPoint) = If(SmpDat.SmpOid.IsNull, New List(Of SecPoint), SectionGet(SmpDat.SmpOid, XdaDic("SOURCE")))
+                If SecLst.Count = 0 Then
+                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Its Sample Line or Section Is Gone !", True)
+                    Exit Do
+                End If
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Source: " & XdaDic("SOURCE") & "  Alignment: " & SmpDat.AliNam & "  Station: " & AliCmdUtils.StaText(SmpDat.StaVal), True)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Points: " & SecLst.Count & "  Offsets: " & AliCmdUtils.OfsText(SecLst.Min(Function(SecPnt) SecPnt.OfsVal)) & " > " & AliCmdUtils.OfsText(SecLst.Max(Function(SecPnt) SecPnt.OfsVal)) &
                                         "  Elevations: " & AliCmdUtils.OfsText(SecLst.Min(Function(SecPnt) SecPnt.ElvVal)) & " > " & AliCmdUtils.OfsText(SecLst.Max(Function(SecPnt) SecPnt.ElvVal)), True)
