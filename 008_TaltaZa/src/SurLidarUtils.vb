@@ -2078,7 +2078,7 @@ Public Module SurLidarUtils
                                             ' example, a point due north of the base with a 90
                                             ' rotation ends up due east at the same distance.
                                             NewAng = CurAzm + PrpRet.Value
-                                            CurNrt = ExtMath.PntPolar(PntRslt.Value, NewAng, CurLen, Double.MinValue)
+                                            CurNrt = ExtMath.PntPolar(PntRslt.Value, NewAng, CurLen, LasRdr.Elevation)
 
                                             LasWtr.SetPoint(CurNrt.X, CurNrt.Y, CurNrt.Z)
                                             LasWtr.SetClass(LasRdr.Classification)

@@ -241,6 +241,9 @@ Namespace Bricscad.StandIn
                 NamTxt = NamTxt.Substring(0, BrkPos)
             End If
             Dim CtlVal As Object = FindNamed(FrmVal, NamTxt)
+            ' * A message box's buttons have no names: "@Yes" clicks the button showing that text
+            Dim AllBtn As New List(Of Control)
+            If CtlVal Is Nothing Then Collect(FrmVal, AllBtn) : CtlVal = AllBtn.OfType(Of Button).FirstOrDefault(Function(B) String.Equals(B.Text.Replace("&", ""), NamTxt, StringComparison.OrdinalIgnoreCase))
             If CtlVal Is Nothing Then
                 Host.PrintLine("No control named " & NamTxt & " in " & FrmVal.Name & ".")
                 Exit Sub

@@ -1,0 +1,174 @@
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports TaltaZa
+
+' The LiDAR commands of AppCommand.5 (SurLid*) by their command names, on small LAS files written
+' here, and the surface dialogs SurDrpObj and SurMasPts.
+
+Public Class LidarCommandTests
+
+    Private Shared Function Lf(ParamArray LinLst As String()) As String
+        Return String.Join(vbLf, LinLst)
+    End Function
+
+    Private Shared Function TmpFile(FilNam As String) As String
+        Dim TmpPth As String = Path.Combine(Path.GetTempPath, "lidcmd_" & FilNam)
+        If File.Exists(TmpPth) Then File.Delete(TmpPth)
+        Return TmpPth
+    End Function
+
+    ''' <summary>A LAS file of points given as "x,y,z,class"</summary>
+    Private Shared Function LasFile(FilNam As String, ParamArray PntLst As String()) As String
+        Dim LasFil As String = TmpFile(FilNam)
+        Using LasWtr As New LidarWriter
+            LasWtr.CommandEcho = False
+            LasWtr.HasIntensity = True
+            LasWtr.HasColor = True
+            For Each PntTxt As String In PntLst
+                Dim ValLst As Double() = PntTxt.Split(","c).Select(Function(ValTxt) Double.Parse(ValTxt, Globalization.CultureInfo.InvariantCulture)).ToArray
+                LasWtr.SetPoint(ValLst(0), ValLst(1), ValLst(2))
+                LasWtr.SetClass(CInt(ValLst(3)))
+                LasWtr.AddPoint()
+            Next
+            Assert.True(LasWtr.SaveAs(LasFil))
+        End Using
+        Return LasFil
+    End Function
+
+    ''' <summary>The points of a LAS file as "x,y,z,class", rounded to 0.01</summary>
+    Private Shared Function LasPoints(LasFil As String) As List(Of String)
+        Dim PntLst As New List(Of String)
+        Using LasRdr As New LidarReader
+            Assert.True(LasRdr.Open(LasFil))
+            For PntIdx As Integer = 1 To CInt(LasRdr.PointCount)
+                LasRdr.GetPoint()
+                PntLst.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.##},{1:0.##},{2:0.##},{3}",
+                                         LasRdr.Easting, LasRdr.Northing, LasRdr.Elevation, LasRdr.Classification))
+            Next
+        End Using
+        Return PntLst
+    End Function
+
+    Private Shared Function Ents(Of T As Entity)() As List(Of T)
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Return SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForRead).Cast(Of ObjectId).
+                Select(Function(EntOid) TryCast(EntOid.GetObject(OpenMode.ForRead), T)).Where(Function(CurEnt) CurEnt IsNot Nothing).ToList
+        End Using
+    End Function
+
+    Private Shared ReadOnly ThrPnt As String() = {"0,0,10,2", "10,0,11,2", "10,10,12,6"}
+
+    <Fact>
+    Public Sub SurLidComAppendsTheFilesPoints()
+        Dim LasFil As String = LasFile("com.las", ThrPnt)
+        Dim OutFil As String = TmpFile("com_out.laz")
+        SpineRun.OpenRun("", Lf("SurLidCom", "@file=" & LasFil, "@file=" & OutFil))
+        Assert.Equal({"0,0,10,2", "10,0,11,2", "10,10,12,6"}, LasPoints(OutFil))
+    End Sub
+
+    <Fact>
+    Public Sub SurLidCnvWritesTheLasFileAsLaz()
+        Dim LasFil As String = LasFile("cnv.las", ThrPnt)
+        Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidCnv", "@file=" & LasFil))
+        Assert.Contains("DS> Converting [lidcmd_cnv] ... ", CmdOut)
+        Assert.Equal({"0,0,10,2", "10,0,11,2", "10,10,12,6"}, LasPoints(Path.ChangeExtension(LasFil, ".laz")))
+    End Sub
+
+    <Fact>
+    Public Sub SurLidCrpKeepsThePointsInsideTheOutline()
+        Dim LasFil As String = LasFile("crp.las", ThrPnt)
+        Dim OutFil As String = TmpFile("crp (Cropped).laz")
+        Dim CmdOut As String = SpineRun.OpenRun("LINE handle=A0 start=0,0,0 end=5,5,0" & vbLf & "LWPOLYLINE handle=A1 v=-1,-1 v=11,-1 v=11,5 v=-1,5 closed=1",
+                                                Lf("SurLidCrp", "@file=" & LasFil, "#A0", "SurLidCrp", "@file=" & LasFil, "#A1"))
+        Assert.Contains("DS> Insufficient Points in Selected Object !!!", CmdOut)
+        Assert.Equal({"0,0,10,2", "10,0,11,2"}, LasPoints(OutFil))
+    End Sub
+
+    <Fact>
+    Public Sub SurLidLstReportsTheFileAndItsClasses()
+        Dim LasFil As String = LasFile("lst.las", ThrPnt)
+        Dim RepFil As String = Path.Combine(Path.GetDirectoryName(LasFil), "LidarReport.htm")
+        If File.Exists(RepFil) Then File.Delete(RepFil)
+        Dim BinFol As String = Path.Combine(Path.GetTempPath, "bin")
+        Directory.CreateDirectory(BinFol)
+        File.WriteAllText(Path.Combine(BinFol, "xdg-open"), "#!/bin/sh" & vbLf & "exit 0" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(BinFol, "xdg-open")).WaitForExit()
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(BinFol) Then Environment.SetEnvironmentVariable("PATH", BinFol & ":" & Environment.GetEnvironmentVariable("PATH"))
+        SpineRun.OpenRun("", Lf("SurLidLst", "@file=" & LasFil, "Yes"))
+        Dim RepTxt As String = File.ReadAllText(RepFil)
+        Assert.Contains("lidcmd_lst", RepTxt)
+        Assert.Contains("2&nbsp;Ground&nbsp;(2)", RepTxt)
+    End Sub
+
+    <Fact>
+    Public Sub SurLidMakWritesTheSelectedPointsAsGround()
+        Dim OutFil As String = TmpFile("mak.laz")
+        Dim CmdOut As String = SpineRun.OpenRun(Lf("POINT position=1,2,3", "POINT position=4,5,6", "LINE start=7,8,9 end=10,11,12"),
+                                                Lf("SurLidMak", "@file=" & OutFil, "Objects", "ALL", "", ""))
+        Assert.Contains("DS> NOTE: All Points Export with Classification 2 (Ground)", CmdOut)
+        Assert.Equal({"1,2,3,2", "4,5,6,2", "7,8,9,2", "10,11,12,2"}, LasPoints(OutFil).OrderBy(Function(PntTxt) PntTxt.Length).ThenBy(Function(PntTxt) PntTxt).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub SurLidRotTurnsThePointsClockwiseAboutTheBase()
+        Dim LasFil As String = LasFile("rot.las", ThrPnt)
+        Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidRot", "@file=" & LasFil, "0,0", "0", "SurLidRot", "@file=" & LasFil, "0,0", "90"))
+        Assert.Contains("DS> Rotation Angle = 0.0, Nothing to Do !!!", CmdOut)
+        Assert.Equal({"0,0,10,2", "0,-10,11,2", "10,-10,12,6"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_rot (Rotated).laz")))
+    End Sub
+
+    <Fact>
+    Public Sub SurLidSclScalesThePlanAboutTheBase()
+        Dim LasFil As String = LasFile("scl.las", ThrPnt)
+        SpineRun.OpenRun("", Lf("SurLidScl", "@file=" & LasFil, "10,0", "2", "XY"))
+        Assert.Equal({"-10,0,10,2", "10,0,11,2", "10,20,12,6"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_scl (Scaled).laz")))
+    End Sub
+
+    <Fact>
+    Public Sub SurLidSplWritesOneFilePerClass()
+        Dim LasFil As String = LasFile("spl.las", ThrPnt)
+        SpineRun.OpenRun("", Lf("SurLidSpl", "@file=" & LasFil, "Classes"))
+        Assert.Equal({"0,0,10,2", "10,0,11,2"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_spl (Class 002).laz")))
+        Assert.Equal({"10,10,12,6"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_spl (Class 006).laz")))
+    End Sub
+
+    <Fact>
+    Public Sub SurLidTilDrawsTheFileBox()
+        Dim LasFil As String = LasFile("til.las", ThrPnt)
+        Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidTil", "@file=" & LasFil, "Yes"))
+        Assert.Contains("DS> Grand Total (All Files) = 3 Points", CmdOut)
+        Assert.Contains(Ents(Of Entity)(), Function(CurEnt) TypeOf CurEnt Is Polyline)
+    End Sub
+
+    <Fact>
+    Public Sub SurLidPadOutlinesTheGroundClustersOfEnoughArea()
+        ' * A 6 x 6 block of ground points 2 apart, a 2 x 2 one and a building point; edges up to the text size 3
+        Dim PntLst As New List(Of String) From {"30,30,5,6", "20,0,1,2", "22,0,1,2", "20,2,1,2", "22,2,1,2"}
+        For PntX As Integer = 0 To 6 Step 2
+            For PntY As Integer = 0 To 6 Step 2
+                PntLst.Add(PntX & "," & PntY & ",1,2")
+            Next
+        Next
+        Dim LasFil As String = LasFile("pad.las", PntLst.ToArray)
+        SpineRun.OpenRun("HEADER TEXTSIZE=3", Lf("SurLidPad", "@file=" & LasFil, "1", "20"))
+        Assert.Equal(36.0, Ents(Of Polyline)().Single.Area, 6)
+    End Sub
+
+    <Fact>
+    Public Sub SurLidPltDrawsTheWindowsPointsOfTheClasses()
+        Dim LasFil As String = LasFile("plt.las", "0,0,10,2", "10,0,11,2", "30,0,12,2", "5,5,13,6")
+        Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidPlt", "@Yes", "@file=" & LasFil, "2", "-1,-1", "20,20"))
+        Assert.Contains("DS> Plotting (2 Points) ... ", CmdOut)
+        Assert.Equal({10.0, 11.0}, Ents(Of DBPoint)().Select(Function(CurPnt) CurPnt.Position.Z).OrderBy(Function(PntZ) PntZ).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub SurLidPrjProjectsTheFileToTheTargetSystem()
+        Dim LasFil As String = LasFile("prj.las", "-97.74,30.27,150,2", "-97.73,30.28,160,6")
+        SpineRun.OpenRun("", Lf("SurLidPrj", "@file=" & LasFil, "LL84", "TX83-CF"))
+        Dim ChkPnt As Point3d = Project.TransformPoint("LL84", "TX83-CF", New Point3d(-97.73, 30.28, 160))
+        Assert.Equal(String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.##},{1:0.##},160,6", ChkPnt.X, ChkPnt.Y),
+                     LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_prj (TX83-CF).laz"))(1))
+    End Sub
+
+End Class
