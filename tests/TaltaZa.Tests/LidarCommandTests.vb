@@ -171,4 +171,50 @@ Public Class LidarCommandTests
                      LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_prj (TX83-CF).laz"))(1))
     End Sub
 
+    <Fact>
+    Public Sub SurLidExtDrapesObjectsAndMarksSpotsOfTheActiveClass()
+        ' * Ground on the plane z = 100 + x / 2 over 0..20, a building point at its centre
+        Dim PntLst As New List(Of String) From {"10,10,200,6"}
+        For PntX As Integer = 0 To 20 Step 10
+            For PntY As Integer = 0 To 20 Step 10
+                PntLst.Add(PntX & "," & PntY & "," & (100 + PntX / 2) & ",2")
+            Next
+        Next
+        Dim LasFil As String = LasFile("ext.las", PntLst.ToArray)
+        If File.Exists(Path.ChangeExtension(LasFil, ".tmp")) Then File.Delete(Path.ChangeExtension(LasFil, ".tmp"))
+        Dim CmdOut As String = SpineRun.OpenRun("LINE handle=A0 start=5,5,0 end=15,4,0",
+                                                Lf("SurLidExt", "@file=" & LasFil, "Drape", "#A0", "", "20", "Spots", "Nearest", "10.01,0.01", "",
+                                                   "Class", "0", "6", "Spots", "Nearest", "10.01,10.01", "", ""))
+        Assert.Contains("Value must be nonzero.", CmdOut)
+        Dim DrpLin As Line = SpineRun.Obj(Of Line)("A0")
+        Assert.Equal(102.5, DrpLin.StartPoint.Z, 6)
+        Assert.Equal(107.5, DrpLin.EndPoint.Z, 6)
+        Assert.Equal({"105.000", "200.000"}, Ents(Of GeoPositionMarker)().Select(Function(CurMrk) CurMrk.Text).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub SurLidColTakesTheColoursOfTheImagePixels()
+        Assert.Contains("DS> Current Drawing Contains No Images !!!", SpineRun.OpenRun("", "SurLidCol"))
+        ' * A 2 x 2 pixel image over 0..20 x 0..10: red, blue on top, green, white below
+        Dim ImgFil As String = TmpFile("col.png")
+        Using ImgBmp As New System.Drawing.Bitmap(2, 2)
+            ImgBmp.SetPixel(0, 0, System.Drawing.Color.Red) : ImgBmp.SetPixel(1, 0, System.Drawing.Color.Blue)
+            ImgBmp.SetPixel(0, 1, System.Drawing.Color.Lime) : ImgBmp.SetPixel(1, 1, System.Drawing.Color.White)
+            ImgBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Dim LasFil As String = LasFile("col.las", "5,7.5,1,2", "15,2.5,1,2", "30,5,1,2")
+        SpineRun.OpenRun(Lf("DICTIONARY handle=A0 root=1", "DICTIONARY handle=A1 owner=A0 key=ACAD_IMAGE_DICT",
+                            "IMAGEDEF handle=A2 owner=A1 key=photo source=" & ImgFil & " width=2 height=2",
+                            "IMAGE handle=A3 imagedef=A2 origin=0,0,0 u=20,0,0 v=0,10,0"), Lf("SurLidCol", "@file=" & LasFil, "#A3"))
+        Dim ClrLst As New List(Of String)
+        Using LasRdr As New LidarReader
+            Assert.True(LasRdr.Open(Path.Combine(Path.GetTempPath, "lidcmd_col (Colored).laz")))
+            For PntIdx As Integer = 1 To 3
+                LasRdr.GetPoint()
+                ClrLst.Add(LasRdr.Color.R & " " & LasRdr.Color.G & " " & LasRdr.Color.B)
+            Next
+        End Using
+        Assert.Equal({"255 0 0", "255 255 255", "0 0 0"}, ClrLst)
+    End Sub
+
 End Class
