@@ -220,6 +220,8 @@ Public Module SurLidarUtils
                             WebXtn = Project.TransformExtents(WebTyp, "LL84", RefExt)
                             RefPnt = WebDtm.TilePoints(WebXtn, 15)
                             RefPnt = Project.FromLatLon(RefPnt, 2)
+                            ' * The web elevations are metres: taken to drawing units like the lidar's
+                            RefPnt = RefPnt.Select(Function(CurPnt) New Point3d(CurPnt.X, CurPnt.Y, CurPnt.Z * SupExtUnits.UnitScale(6, -1))).ToList
                             SupExtEditor.EchoString(ActEdt, "DS> Obtaining Web Elevations ... " &
                                 Now.Subtract(RefTim).TotalSeconds.ToString("0.0000 Seconds"), True)
                             DotNetSupp.GenSystem.DoEvents()

@@ -217,4 +217,27 @@ Public Class LidarCommandTests
         Assert.Equal({"255 0 0", "255 255 255", "0 0 0"}, ClrLst)
     End Sub
 
+    <Fact>
+    Public Sub SurLidGndKeepsThePointsNearOrBelowTheWebGround()
+        Using WebSrv As WebServices.StubServer = WebServices.StubServer.Start()
+            DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "ComWebElev", "SrvUrl", WebSrv.BaseUrl & "terrarium/[z]/[x]/[y].png")
+            Assert.Contains("DS> Current Drawing System Not Assigned!", SpineRun.OpenRun("", "SurLidGnd"))
+            ' * Points over 1000 ft in Texas Central (US feet): on the ground + 0.2, 5 below it, 40 above it (also the
+            ' * two corners: the web samples, 16 pixels apart, reach 20 ft beyond the file and cover its inside only)
+            Dim PntLst As New List(Of String)
+            For Each OffTxt As String In {"0 0 40", "1000 1000 40", "300 300 0.2", "700 300 0.2", "500 800 0.2", "500 500 -5", "300 600 40"}
+                Dim PntOff As Double() = OffTxt.Split(" "c).Select(Function(ValTxt) Double.Parse(ValTxt, Globalization.CultureInfo.InvariantCulture)).ToArray
+                Dim GeoPnt As Point3d = Project.TransformPoint("TX83-CF", "LL84", New Point3d(3115000 + PntOff(0), 10071000 + PntOff(1), 0))
+                PntLst.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},{1},{2},1", 3115000 + PntOff(0), 10071000 + PntOff(1),
+                                         WebServices.StubServer.Elevation(GeoPnt.X, GeoPnt.Y) / 0.3048 + PntOff(2)))
+            Next
+            Dim LasFil As String = LasFile("gnd.las", PntLst.ToArray)
+            Dim CmdOut As String = SpineRun.OpenRun("HEADER CGEOCS=TX83-CF INSUNITS=2", Lf("SurLidGnd", "@file=" & LasFil, "", "1"))
+            ' * Samples about 216 ft apart over the file's extents grown by 20 ft, their metres taken to feet
+            Assert.Contains("DS> Total of (25) Reference Surface Points Obtained.", CmdOut)
+            Assert.Contains("DS> File: [lidcmd_gnd] Ground: 4, Other: 3", CmdOut)
+            Assert.Equal({"2", "2", "2", "2"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_gnd (Grounded).laz")).Select(Function(PntTxt) PntTxt.Split(","c)(3)).ToArray)
+        End Using
+    End Sub
+
 End Class
