@@ -421,7 +421,7 @@ Public Module SupExtTransform
                 End Using
             Case "AcDbPolyline"
                 Using ChkEnt As Polyline = ChkOid.GetObject(OpenMode.ForWrite)
-                    For ChkVrtx As Integer = 0 To PntLst.Count - 1
+                    For ChkVrtx As Integer = 0 To ChkEnt.NumberOfVertices - 1
                         ChkEnt.SetPointAt(ChkVrtx, New Point2d(PntLst(ChkVrtx).X, PntLst(ChkVrtx).Y))
                     Next
                     ' A lightweight polyline has one elevation, taken from the first point's Z.

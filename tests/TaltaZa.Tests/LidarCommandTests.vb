@@ -240,4 +240,22 @@ Public Class LidarCommandTests
         End Using
     End Sub
 
+    ''' <summary>PLN: the plane z = 10 + x / 2 over 0..20</summary>
+    Private Const PlnSur As String =
+        "BLOCK handle=50 name=PLN comments=""TaltaZa Surface Geometry Block""" & vbLf &
+        "3DFACE owner=50 v=0,0,10 v=20,0,20 v=20,20,20 v=20,20,20" & vbLf &
+        "3DFACE owner=50 v=0,0,10 v=20,20,20 v=0,20,10 v=0,20,10"
+
+    <Fact>
+    Public Sub SurDrpObjSetsTheVerticesOnTheSurface()
+        ' * At intervals (straight sides are not divided): the second line ends off the surface, where it keeps
+        ' * the elevation of its flattened copy; a closed outline takes its one elevation from its first vertex
+        SpineRun.OpenRun(Lf(PlnSur, "LINE handle=A0 start=2,5,0 end=18,5,0", "LINE handle=A1 start=10,10,3 end=30,10,3", "LWPOLYLINE handle=A2 v=1,1 v=19,1 v=19,19 closed=1"),
+                         Lf("SurDrpObj", "@SurNam=PLN", "@IntSpc=1", "@IntVal=4", "@VerNon=1", "@SelObj", "#A0 #A1 #A2", "", "@Accept"))
+        Dim FstLin As Line = SpineRun.Obj(Of Line)("A0")
+        Dim SecLin As Line = SpineRun.Obj(Of Line)("A1")
+        Assert.Equal({11.0, 19.0, 15.0, 0.0}, {FstLin.StartPoint.Z, FstLin.EndPoint.Z, SecLin.StartPoint.Z, SecLin.EndPoint.Z})
+        Assert.Equal(10.5, SpineRun.Obj(Of Polyline)("A2").Elevation, 6)
+    End Sub
+
 End Class
