@@ -258,4 +258,18 @@ Public Class LidarCommandTests
         Assert.Equal(10.5, SpineRun.Obj(Of Polyline)("A2").Elevation, 6)
     End Sub
 
+    <Fact>
+    Public Sub SurMasPtsBuildsTheSurfaceOfTheKeptPoints()
+        ' * Ground on the plane z = 100 + x / 2, a building point and a ground point too high for the elevation filter
+        Dim LasFil As String = LasFile("mas.las", "0,0,100,2", "20,0,110,2", "20,20,110,2", "0,20,100,2", "10,10,200,6", "10,5,500,2")
+        Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurMasPts", "@TbrOpn", "@file=" & LasFil, "@ClaGrd[2,0]=1", "@ClaGrd[6,0]=0",
+                                                   "@ElvApp=1", "@ElvMin=0", "@ElvMax=150", "@BndApp=0", "@DisApp=0", "@FacApp=0", "@IntApp=0",
+                                                   "@OutTin=1", "@TinNam=", "@PrcTog", "@OK", "@TinNam=MAS", "@PrcTog"))
+        Assert.DoesNotContain("No control named", CmdOut)
+        Assert.Contains("DS> Mass Points: 4 Points Kept", CmdOut)
+        Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+            Assert.Equal(107.5, Surfaces.ElevAtPoint(New Point3d(15, 12, 0), "MAS"), 6)
+        End Using
+    End Sub
+
 End Class
