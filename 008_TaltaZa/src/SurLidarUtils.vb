@@ -2417,6 +2417,9 @@ Public Module SurLidarUtils
                                             MinX = DotNetSupp.GenDouble.RoundBy(SrcExt.MinPoint.X, DotNetSupp.GenDouble.Negative(locWidRet.Value))
                                             MaxY = DotNetSupp.GenDouble.RoundBy(SrcExt.MaxPoint.Y, locHgtRet.Value)
                                             MaxX = DotNetSupp.GenDouble.RoundBy(SrcExt.MaxPoint.X, locWidRet.Value)
+                                            ' * Tiles exclude their upper edges: a point on the last one takes one tile more
+                                            If MaxY <= SrcExt.MaxPoint.Y Then MaxY += locHgtRet.Value
+                                            If MaxX <= SrcExt.MaxPoint.X Then MaxX += locWidRet.Value
                                             ' The first count is for tiles along Y and the second
                                             ' for tiles along X. For example, a width of 1000 over
                                             ' X from 1000 to 4000 gives 3.

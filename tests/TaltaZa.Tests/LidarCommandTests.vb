@@ -133,6 +133,16 @@ Public Class LidarCommandTests
     End Sub
 
     <Fact>
+    Public Sub SurLidSplTilesKeepThePointsOnTheFarEdges()
+        ' * Extents 0..20 split into 10 x 10 tiles: the points at 20 go to a third row and column
+        Dim LasFil As String = LasFile("til2.las", "0,0,1,2", "20,0,2,2", "20,20,3,2", "5,15,4,2")
+        Assert.Contains("DS> Evaluaing (9) Cells ... ", SpineRun.OpenRun("", Lf("SurLidSpl", "@file=" & LasFil, "Tiles", "10", "10")))
+        Assert.Equal({"20,20,3,2"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_til2 R001 C003.laz")))
+        Assert.Equal({"5,15,4,2"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_til2 R002 C001.laz")))
+        Assert.Equal({"20,0,2,2"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_til2 R003 C003.laz")))
+    End Sub
+
+    <Fact>
     Public Sub SurLidTilDrawsTheFileBox()
         Dim LasFil As String = LasFile("til.las", ThrPnt)
         Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidTil", "@file=" & LasFil, "Yes"))
