@@ -592,10 +592,9 @@ Public Module SurLidarUtils
             For Each InpFil As String In locFileDiag.FileNames
                 Dim PstFix As String = IO.Path.GetExtension(InpFil).Replace(".", "").ToUpper
                 For Each ThsFil As String In GridSupport.GrdImportFilters
-                    ' A file is treated as a grid when some grid filter entry ends with its
-                    ' upper-cased extension followed by ")". For example, a file "a.grd" needs a
-                    ' filter entry ending ".GRD)".
-                    If ThsFil.ToUpper.EndsWith("." & PstFix & ")") Then
+                    ' A file is treated as a grid when some grid filter entry lists its
+                    ' extension. For example, a file "a.asc" matches "ESRI ASCII Grid (*.asc)|*.asc".
+                    If DotNetSupp.GenSystem.ExtContains({ThsFil}, PstFix) Then
                         GrdFnd = True : Exit For
                     End If
                 Next

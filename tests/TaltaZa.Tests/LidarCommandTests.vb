@@ -72,6 +72,11 @@ Public Class LidarCommandTests
         Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidCnv", "@file=" & LasFil))
         Assert.Contains("DS> Converting [lidcmd_cnv] ... ", CmdOut)
         Assert.Equal({"0,0,10,2", "10,0,11,2", "10,10,12,6"}, LasPoints(Path.ChangeExtension(LasFil, ".laz")))
+        ' * A grid asks for its step: every second node of a 3 x 3 grid, as ground
+        Dim GrdFil As String = TmpFile("cnv.asc")
+        File.WriteAllText(GrdFil, Lf("ncols 3", "nrows 3", "xllcenter 0", "yllcenter 0", "cellsize 10", "nodata_value -32767", "10 15 20", "10 15 20", "10 15 20"))
+        Assert.Contains("DS> Grid Step Value:", HostRun.Run(Lf("SurLidCnv", "@file=" & GrdFil, "2")))
+        Assert.Equal({"0,0,10,2", "0,20,10,2", "20,0,20,2", "20,20,20,2"}, LasPoints(Path.Combine(Path.GetTempPath, "lidcmd_cnv (2 Steps).laz")).OrderBy(Function(PntTxt) PntTxt).ToArray)
     End Sub
 
     <Fact>
