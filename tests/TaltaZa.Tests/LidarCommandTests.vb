@@ -17,8 +17,12 @@ Public Class LidarCommandTests
         Return TmpPth
     End Function
 
-    ''' <summary>A LAS file of points given as "x,y,z,class"</summary>
+    ''' <summary>A LAS file of points given as "x,y,z,class", the outputs of earlier runs made from it deleted</summary>
     Private Shared Function LasFile(FilNam As String, ParamArray PntLst As String()) As String
+        Dim FilStm As String = "lidcmd_" & Path.GetFileNameWithoutExtension(FilNam)
+        For Each OldFil As String In Directory.GetFiles(Path.GetTempPath, FilStm & " *").Concat(Directory.GetFiles(Path.GetTempPath, FilStm & ".*"))
+            File.Delete(OldFil)
+        Next
         Dim LasFil As String = TmpFile(FilNam)
         Using LasWtr As New LidarWriter
             LasWtr.CommandEcho = False
@@ -196,7 +200,6 @@ Public Class LidarCommandTests
             Next
         Next
         Dim LasFil As String = LasFile("ext.las", PntLst.ToArray)
-        If File.Exists(Path.ChangeExtension(LasFil, ".tmp")) Then File.Delete(Path.ChangeExtension(LasFil, ".tmp"))
         Dim CmdOut As String = SpineRun.OpenRun("LINE handle=A0 start=5,5,0 end=15,4,0",
                                                 Lf("SurLidExt", "@file=" & LasFil, "Drape", "#A0", "", "20", "Spots", "Nearest", "10.01,0.01", "",
                                                    "Class", "0", "6", "Spots", "Nearest", "10.01,10.01", "", ""))
@@ -211,7 +214,7 @@ Public Class LidarCommandTests
     Public Sub SurLidColTakesTheColoursOfTheImagePixels()
         Assert.Contains("DS> Current Drawing Contains No Images !!!", SpineRun.OpenRun("", "SurLidCol"))
         ' * A 2 x 2 pixel image over 0..20 x 0..10: red, blue on top, green, white below
-        Dim ImgFil As String = TmpFile("col.png")
+        Dim ImgFil As String = TmpFile("colimg.png")
         Using ImgBmp As New System.Drawing.Bitmap(2, 2)
             ImgBmp.SetPixel(0, 0, System.Drawing.Color.Red) : ImgBmp.SetPixel(1, 0, System.Drawing.Color.Blue)
             ImgBmp.SetPixel(0, 1, System.Drawing.Color.Lime) : ImgBmp.SetPixel(1, 1, System.Drawing.Color.White)
