@@ -220,6 +220,8 @@ Public Module SurLidarUtils
                             WebXtn = Project.TransformExtents(WebTyp, "LL84", RefExt)
                             RefPnt = WebDtm.TilePoints(WebXtn, 15)
                             RefPnt = Project.FromLatLon(RefPnt, 2)
+                            ' * The web elevations are metres: taken to drawing units like the lidar's
+                            RefPnt = RefPnt.Select(Function(CurPnt) New Point3d(CurPnt.X, CurPnt.Y, CurPnt.Z * SupExtUnits.UnitScale(6, -1))).ToList
                             SupExtEditor.EchoString(ActEdt, "DS> Obtaining Web Elevations ... " &
                                 Now.Subtract(RefTim).TotalSeconds.ToString("0.0000 Seconds"), True)
                             DotNetSupp.GenSystem.DoEvents()
@@ -590,10 +592,9 @@ Public Module SurLidarUtils
             For Each InpFil As String In locFileDiag.FileNames
                 Dim PstFix As String = IO.Path.GetExtension(InpFil).Replace(".", "").ToUpper
                 For Each ThsFil As String In GridSupport.GrdImportFilters
-                    ' A file is treated as a grid when some grid filter entry ends with its
-                    ' upper-cased extension followed by ")". For example, a file "a.grd" needs a
-                    ' filter entry ending ".GRD)".
-                    If ThsFil.ToUpper.EndsWith("." & PstFix & ")") Then
+                    ' A file is treated as a grid when some grid filter entry lists its
+                    ' extension. For example, a file "a.asc" matches "ESRI ASCII Grid (*.asc)|*.asc".
+                    If DotNetSupp.GenSystem.ExtContains({ThsFil}, PstFix) Then
                         GrdFnd = True : Exit For
                     End If
                 Next
@@ -2078,7 +2079,7 @@ Public Module SurLidarUtils
                                             ' example, a point due north of the base with a 90
                                             ' rotation ends up due east at the same distance.
                                             NewAng = CurAzm + PrpRet.Value
-                                            CurNrt = ExtMath.PntPolar(PntRslt.Value, NewAng, CurLen, Double.MinValue)
+                                            CurNrt = ExtMath.PntPolar(PntRslt.Value, NewAng, CurLen, LasRdr.Elevation)
 
                                             LasWtr.SetPoint(CurNrt.X, CurNrt.Y, CurNrt.Z)
                                             LasWtr.SetClass(LasRdr.Classification)
@@ -2415,6 +2416,9 @@ Public Module SurLidarUtils
                                             MinX = DotNetSupp.GenDouble.RoundBy(SrcExt.MinPoint.X, DotNetSupp.GenDouble.Negative(locWidRet.Value))
                                             MaxY = DotNetSupp.GenDouble.RoundBy(SrcExt.MaxPoint.Y, locHgtRet.Value)
                                             MaxX = DotNetSupp.GenDouble.RoundBy(SrcExt.MaxPoint.X, locWidRet.Value)
+                                            ' * Tiles exclude their upper edges: a point on the last one takes one tile more
+                                            If MaxY <= SrcExt.MaxPoint.Y Then MaxY += locHgtRet.Value
+                                            If MaxX <= SrcExt.MaxPoint.X Then MaxX += locWidRet.Value
                                             ' The first count is for tiles along Y and the second
                                             ' for tiles along X. For example, a width of 1000 over
                                             ' X from 1000 to 4000 gives 3.
