@@ -22,7 +22,6 @@ Public Class PrjAltGrid
         Dim IntVal As Double
         If Not Double.TryParse(GrdInt.Text, NumberStyles.Float, CultureInfo.InvariantCulture, IntVal) OrElse IntVal <= 0 Then
             EchoString(ActEdt, "DS> Invalid Interval: " & GrdInt.Text, True)
-            DialogResult = DialogResult.None
             Exit Sub
         End If
         If GenStrings.IsInvalid(LayNam.Text) Then LayNam.Text = "0"
@@ -36,7 +35,6 @@ Public Class PrjAltGrid
         Dim LinCnt As Double = (AltExt.MaxPoint.X - MinX) / IntVal + (AltExt.MaxPoint.Y - MinY) / IntVal
         If LinCnt > 500 Then
             EchoString(ActEdt, "DS> Too Many Grid Lines, Raise The Interval!", True)
-            DialogResult = DialogResult.None
             Exit Sub
         End If
         GenRegistry.RegPutValue("TaltaZa", CmdNam, "GrdInt", GrdInt.Text)
@@ -67,6 +65,7 @@ Public Class PrjAltGrid
             ActTrn.Commit()
         End Using
         EchoString(ActEdt, "DS> (" & PlyCnt & ") Grid Lines Drawn, " & AppAltSys, True)
+        DialogResult = DialogResult.OK
     End Sub
 
 End Class

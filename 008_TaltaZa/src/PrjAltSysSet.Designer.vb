@@ -101,7 +101,6 @@ Partial Class PrjAltSysSet
         Me.BtnOky.Name = "BtnOky"
         Me.BtnOky.Size = New System.Drawing.Size(75, 23)
         Me.BtnOky.Text = "OK"
-        Me.BtnOky.DialogResult = System.Windows.Forms.DialogResult.OK
         '
         'BtnCan
         '

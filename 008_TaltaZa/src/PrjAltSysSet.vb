@@ -23,7 +23,6 @@ Public Class PrjAltSysSet
         If GenStrings.IsValid(AltSys.Text.Trim) Then SysDet = Project.SystemDetails(AltSys.Text.Trim)
         If Not SysDet.ValRes Then
             EchoString(ActEdt, "DS> Unknown System: " & AltSys.Text, True)
-            DialogResult = DialogResult.None
             Exit Sub
         End If
         ' * Used at once and kept for the next start
@@ -33,6 +32,7 @@ Public Class PrjAltSysSet
         GenRegistry.RegPutValue(AppKey, "PrjAltCrd", "SphTpl", AppAltSph)
         GenRegistry.RegPutValue(AppKey, "PrjAltCrd", "PlnTpl", AppAltPln)
         EchoString(ActEdt, "DS> Alternate System: " & Project.DisplayDescription(SysDet), True)
+        DialogResult = DialogResult.OK
     End Sub
 
 End Class

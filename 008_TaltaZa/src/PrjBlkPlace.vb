@@ -21,7 +21,6 @@ Public Class PrjBlkPlace
     Private Sub BtnPlc_Click(sender As Object, e As EventArgs) Handles BtnPlc.Click
         If BlkNam.SelectedItem Is Nothing Then
             EchoString(ActEdt, "DS> No Block Selected!", True)
-            DialogResult = DialogResult.None
             Exit Sub
         End If
         ' * Every row read first, so a bad row places nothing
@@ -35,7 +34,6 @@ Public Class PrjBlkPlace
             If Not PrjCoordEntry.ReadValue(LatTxt, True, LatDeg) OrElse Not PrjCoordEntry.ReadValue(LonTxt, True, LonDeg) OrElse
                (GenStrings.IsValid(ElvTxt) AndAlso Not PrjCoordEntry.ReadValue(ElvTxt, False, ElvVal)) Then
                 EchoString(ActEdt, "DS> Invalid Row " & (CurRow.Index + 1) & ": " & LatTxt & ", " & LonTxt, True)
-                DialogResult = DialogResult.None
                 Exit Sub
             End If
             GeoLst.Add(New Point3d(LonDeg, LatDeg, ElvVal))
@@ -49,6 +47,7 @@ Public Class PrjBlkPlace
             ActTrn.Commit()
         End Using
         EchoString(ActEdt, "DS> (" & GeoLst.Count & ") " & BlkNam.SelectedItem.ToString & " Blocks Placed", True)
+        DialogResult = DialogResult.OK
     End Sub
 
 End Class

@@ -61,7 +61,6 @@ Partial Class PrjDwgSysSet
         Me.BtnOky.Name = "BtnOky"
         Me.BtnOky.Size = New System.Drawing.Size(75, 23)
         Me.BtnOky.Text = "Assign"
-        Me.BtnOky.DialogResult = System.Windows.Forms.DialogResult.OK
         '
         'BtnCan
         '

@@ -31,11 +31,11 @@ Public Class PrjDwgSysSet
         Dim SysDet As Project.PrjDatRec = ShowDetails()
         If Not SysDet.ValRes Then
             EchoString(ActEdt, "DS> Unknown System: " & SysNam.Text, True)
-            DialogResult = DialogResult.None
             Exit Sub
         End If
         Project.DwgCodeSet(SysDet.AutCod)
         EchoString(ActEdt, "DS> Drawing System: " & Project.DisplayDescription(SysDet), True)
+        DialogResult = DialogResult.OK
     End Sub
 
 End Class

@@ -24,7 +24,6 @@ Public Class PrjExcelParse
     End Sub
 
     Private Sub BtnPrc_Click(sender As Object, e As EventArgs) Handles BtnPrc.Click
-        DialogResult = DialogResult.None
         If Not File.Exists(XlsFil.Text) Then
             EchoString(ActEdt, "DS> File Not Found: " & XlsFil.Text, True)
             Exit Sub

@@ -412,12 +412,14 @@ Namespace Teigha.DatabaseServices
         ''' <summary>The layer filters and layer groups of the drawing (kept, not saved in the drawing file).</summary>
         Public Property LayerFilters As New Teigha.LayerManager.LayerFilterTree
 
-        ''' <summary>The drawing's geolocation object; a drawing without one throws.</summary>
+        ''' <summary>The drawing's geolocation object; a drawing without one (and without CGEOCS) throws.</summary>
         Public ReadOnly Property GeoDataObject As ObjectId
             Get
                 For Each ObjVal As DBObject In ObjTbl.Values
                     If TypeOf ObjVal Is GeoLocationData AndAlso Not ObjVal.ErsFlg Then Return ObjVal.ObjectId
                 Next
+                ' A drawing read with CGEOCS set has its geolocation object (the drawing file keeps only the variable).
+                If CStr(HdrVar("CGEOCS")) <> "" Then Return New GeoLocationData With {.BlockTableRecordId = CurrentSpaceId}.PostToDb()
                 Throw New Teigha.Runtime.Exception(ErrorStatus.NotInDatabase, "The drawing has no geolocation data")
             End Get
         End Property

@@ -703,6 +703,10 @@ Namespace Bricscad.EditorInput
 
         ''' <summary>A view around the drawing's extents.</summary>
         Public Function GetCurrentView() As ViewTableRecord
+            ' A view set on this drawing stays current; else the view shows the model's extents.
+            If VueSet IsNot Nothing AndAlso VueDbs Is EdtDoc.Database Then
+                Return New ViewTableRecord With {.CenterPoint = VueSet.CenterPoint, .Width = VueSet.Width, .Height = VueSet.Height}
+            End If
             Dim ExtVal As New Extents3d
             For Each EntVal As Entity In EdtDoc.Database.ModelEntities()
                 ExtVal.AddExtents(EntVal.ComputeExtents())
@@ -732,7 +736,11 @@ Namespace Bricscad.EditorInput
         End Sub
 
         ''' <summary>Sets the current view: VIEWCTR takes its centre, VIEWSIZE its height.</summary>
+        Private VueSet As ViewTableRecord, VueDbs As Database
+
         Public Sub SetCurrentView(value As ViewTableRecord)
+            VueSet = New ViewTableRecord With {.CenterPoint = value.CenterPoint, .Width = value.Width, .Height = value.Height}
+            VueDbs = EdtDoc.Database
             Application.SetSystemVariable("VIEWCTR", New Point3d(value.CenterPoint.X, value.CenterPoint.Y, 0))
             Application.SetSystemVariable("VIEWSIZE", value.Height)
         End Sub
