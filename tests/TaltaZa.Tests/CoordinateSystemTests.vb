@@ -141,6 +141,15 @@ Public Class CoordinateSystemTests
     End Sub
 
     <Fact>
+    Public Sub AC()
+        ' * Transparent inside a point prompt: a wrong entry sends nothing, the tower's longitude/latitude answers it
+        Dim CmdOut As String = RunSys(True, "", "PrjGeoInv" & vbLf & "'AC" & vbLf & "2.29;48.85" & vbLf & "'AC" & vbLf & "2.2945,48.8584" & vbLf & "448250,5412950" & vbLf)
+        Assert.Contains("Invalid Coordinates: 2.29;48.85", CmdOut)
+        Assert.Matches("First Point: 448252\.\d+,5411954\.\d+,0", CmdOut)
+        Assert.Contains("Grid Distance: 995.092", CmdOut)
+    End Sub
+
+    <Fact>
     Public Sub PrjGeoInv()
         Dim CmdOut As String = RunSys(True, "", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "448250,5412950" & vbLf)
         ' * A grid kilometre north, about 1000.4 m on the ellipsoid here; azimuth near grid north
@@ -294,6 +303,8 @@ Public Class CoordinateSystemTests
             Assert.Matches("GPS Position Marked: 4482\d\d\.\d+,54119\d\d\.\d+,35", CmdOut)
             Assert.Equal(35.0, AppSupport.AppLstGps.Z)
             Assert.Single(AllOf(Of GeoPositionMarker)())
+            ' * LGP answers a point prompt with the last fix
+            Assert.Matches("First Point: 4482\d\d\.\d+,54119\d\d\.\d+,35", RunSys(True, "", "PrjGeoInv" & vbLf & "'LGP" & vbLf & "*CANCEL*" & vbLf))
         End Using
     End Sub
 
