@@ -442,14 +442,15 @@ Public Module PrjCmdUtils
                 ShpDic(CurRow("shape_id"))(Integer.Parse(CurRow("shape_pt_sequence"))) = FromLatLon(GeoPnt)
             Next
         End Using
+        Dim AddCnt As Integer = 0
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
-            Points.Add(StpLst, True, "")
+            AddCnt = Points.Add(StpLst, True, "").Count
             For Each ShpItm In ShpDic
                 If ShpItm.Value.Count > 1 Then SupExtBlockRec.AddLwPolyline(ActSpc, ShpItm.Value.Values.ToList, Nothing)
             Next
             ActTrn.Commit()
         End Using
-        EchoString(ActEdt, "DS> (" & StpLst.Count & ") Stops, (" & ShpDic.Count & ") Shapes Imported", True)
+        EchoString(ActEdt, "DS> (" & AddCnt & ") Stops, (" & ShpDic.Count & ") Shapes Imported", True)
     End Sub
 
     ''' <summary>The rows of a CSV entry of a zip by its header names (none when the entry is missing)</summary>
