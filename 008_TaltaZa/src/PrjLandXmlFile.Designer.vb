@@ -23,6 +23,7 @@ Partial Class PrjLandXmlFile
         Me.XmlFil = New System.Windows.Forms.TextBox()
         Me.IncPnt = New System.Windows.Forms.CheckBox()
         Me.IncSur = New System.Windows.Forms.CheckBox()
+        Me.IncAli = New System.Windows.Forms.CheckBox()
         Me.SysLab = New System.Windows.Forms.Label()
         Me.XmlSys = New System.Windows.Forms.TextBox()
         Me.SysSel = New System.Windows.Forms.Button()
@@ -58,6 +59,13 @@ Partial Class PrjLandXmlFile
         Me.IncSur.Location = New System.Drawing.Point(150, 42)
         Me.IncSur.Name = "IncSur"
         Me.IncSur.Text = "Surfaces"
+        '
+        'IncAli
+        '
+        Me.IncAli.AutoSize = True
+        Me.IncAli.Location = New System.Drawing.Point(240, 42)
+        Me.IncAli.Name = "IncAli"
+        Me.IncAli.Text = "Alignments"
         '
         'SysLab
         '
@@ -110,6 +118,7 @@ Partial Class PrjLandXmlFile
         Me.Controls.Add(Me.XmlFil)
         Me.Controls.Add(Me.IncPnt)
         Me.Controls.Add(Me.IncSur)
+        Me.Controls.Add(Me.IncAli)
         Me.Controls.Add(Me.SysLab)
         Me.Controls.Add(Me.XmlSys)
         Me.Controls.Add(Me.SysSel)
@@ -130,6 +139,7 @@ Partial Class PrjLandXmlFile
     Friend WithEvents XmlFil As System.Windows.Forms.TextBox
     Friend WithEvents IncPnt As System.Windows.Forms.CheckBox
     Friend WithEvents IncSur As System.Windows.Forms.CheckBox
+    Friend WithEvents IncAli As System.Windows.Forms.CheckBox
     Friend WithEvents SysLab As System.Windows.Forms.Label
     Friend WithEvents XmlSys As System.Windows.Forms.TextBox
     Friend WithEvents SysSel As System.Windows.Forms.Button

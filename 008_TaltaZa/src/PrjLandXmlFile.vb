@@ -6,9 +6,10 @@ Imports Teigha.Geometry
 Imports DotNetSupp
 
 ''' <summary>
-''' LandXML points (CgPoints) and surfaces (TIN faces) in and out of the drawing, with the file's
-''' coordinate system (its CoordinateSystem epsgCode, else the system typed) transformed to and
-''' from the drawing's. Imported surfaces become surface blocks of their name.
+''' LandXML points (CgPoints), surfaces (TIN faces) and alignments (CoordGeom lines and curves) in
+''' and out of the drawing, with the file's coordinate system (its CoordinateSystem epsgCode, else
+''' the system typed) transformed to and from the drawing's. Imported surfaces become surface
+''' blocks of their name, alignments polylines carrying ALINAM and BEGSTA.
 ''' </summary>
 Public Class PrjLandXmlFile
 
@@ -19,7 +20,7 @@ Public Class PrjLandXmlFile
     Private Sub PrjLandXmlFile_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         XmlFil.Text = GenRegistry.RegGetValue("TaltaZa", CmdNam, "XmlFil", "")
         XmlSys.Text = If(SystemAssigned(), DwgCodeGet(), "")
-        IncPnt.Checked = True : IncSur.Checked = True
+        IncPnt.Checked = True : IncSur.Checked = True : IncAli.Checked = True
     End Sub
 
     Private Sub SysSel_Click(sender As Object, e As EventArgs) Handles SysSel.Click
@@ -57,7 +58,7 @@ Public Class PrjLandXmlFile
             Dim EpsSys As String = Project.FindAliasFromEpsg(GenStrings.ToInteger(SysElm.GetAttribute("epsgCode")))
             If GenStrings.IsValid(EpsSys) Then SrcSys = EpsSys
         End If
-        Dim DwgSys As String = DwgCodeGet(), PntCnt As Integer = 0, SurCnt As Integer = 0
+        Dim DwgSys As String = DwgCodeGet(), PntCnt As Integer = 0, SurCnt As Integer = 0, AliCnt As Integer = 0
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
             If IncPnt.Checked Then
                 Dim PntLst As New List(Of SurveyPoint)
@@ -93,10 +94,43 @@ Public Class PrjLandXmlFile
                     SurCnt += 1
                 Next
             End If
+            If IncAli.Checked Then
+                For Each AliElm As XmlElement In XmlDoc.SelectNodes("//x:Alignments/x:Alignment", XmlNsm)
+                    ' * Each element's start, then the last end; a curve's bulge from its centre and turn
+                    Dim VtxLst As New List(Of Point3d), BulLst As New List(Of Double)
+                    For Each GeoElm As XmlElement In AliElm.SelectNodes("x:CoordGeom/*", XmlNsm)
+                        ' * Into the drawing system first, where the arc's angles hold
+                        Dim SegPts As New List(Of Point3d) From {NezPoint(GeoElm.SelectSingleNode("x:Start", XmlNsm).InnerText), NezPoint(GeoElm.SelectSingleNode("x:End", XmlNsm).InnerText)}
+                        If GeoElm.LocalName = "Curve" Then SegPts.Add(NezPoint(GeoElm.SelectSingleNode("x:Center", XmlNsm).InnerText))
+                        SegPts = Convert(SegPts, SrcSys, DwgSys)
+                        Dim BegPnt As Point3d = SegPts(0), EndPnt As Point3d = SegPts(1)
+                        Dim BulVal As Double = 0
+                        If GeoElm.LocalName = "Curve" Then
+                            Dim CenPnt As Point3d = SegPts(2)
+                            Dim SwpAng As Double = Math.Atan2(EndPnt.Y - CenPnt.Y, EndPnt.X - CenPnt.X) - Math.Atan2(BegPnt.Y - CenPnt.Y, BegPnt.X - CenPnt.X)
+                            If GeoElm.GetAttribute("rot") = "cw" Then
+                                If SwpAng > 0 Then SwpAng -= 2 * Math.PI
+                            ElseIf SwpAng < 0 Then
+                                SwpAng += 2 * Math.PI
+                            End If
+                            BulVal = Math.Tan(SwpAng / 4)
+                        End If
+                        If VtxLst.Count = 0 Then VtxLst.Add(BegPnt)
+                        VtxLst.Add(EndPnt) : BulLst.Add(BulVal)
+                    Next
+                    If VtxLst.Count < 2 Then Continue For
+                    BulLst.Add(0)
+                    Dim AliPly As Polyline = SupExtBlockRec.AddLwPolyline(ActSpc, VtxLst, BulLst)
+                    Dim XdaDic As New Dictionary(Of String, String) From {{"ALINAM", AliElm.GetAttribute("name")}}
+                    If GenStrings.IsValid(AliElm.GetAttribute("staStart")) Then XdaDic("BEGSTA") = AliElm.GetAttribute("staStart")
+                    SupExtEntity.SetExtended(AliPly, XdaDic, "DSMW_XDATA")
+                    AliCnt += 1
+                Next
+            End If
             ActTrn.Commit()
         End Using
         GenRegistry.RegPutValue("TaltaZa", CmdNam, "XmlFil", XmlFil.Text)
-        EchoString(ActEdt, "DS> (" & PntCnt & ") Points, (" & SurCnt & ") Surfaces Imported" & If(GenStrings.IsValid(SrcSys), ", " & SrcSys, ""), True)
+        EchoString(ActEdt, "DS> (" & PntCnt & ") Points, (" & SurCnt & ") Surfaces, (" & AliCnt & ") Alignments Imported" & If(GenStrings.IsValid(SrcSys), ", " & SrcSys, ""), True)
     End Sub
 
     Private Sub BtnExp_Click(sender As Object, e As EventArgs) Handles BtnExp.Click
@@ -109,7 +143,7 @@ Public Class PrjLandXmlFile
             EchoString(ActEdt, "DS> Unknown System: " & TarSys, True)
             Exit Sub
         End If
-        Dim DwgSys As String = DwgCodeGet(), PntCnt As Integer = 0, SurCnt As Integer = 0
+        Dim DwgSys As String = DwgCodeGet(), PntCnt As Integer = 0, SurCnt As Integer = 0, AliCnt As Integer = 0
         Dim XmlDoc As New XmlDocument
         XmlDoc.AppendChild(XmlDoc.CreateXmlDeclaration("1.0", "UTF-8", Nothing))
         Dim RooElm As XmlElement = XmlDoc.AppendChild(XmlDoc.CreateElement("LandXML", LxmNsp))
@@ -159,10 +193,41 @@ Public Class PrjLandXmlFile
                     SurCnt += 1
                 Next
             End If
+            If IncAli.Checked Then
+                Dim AlisEl As XmlElement = RooElm.AppendChild(XmlDoc.CreateElement("Alignments", LxmNsp))
+                For Each AliNam As String In Alignments.GetList()
+                    Dim AliInf As Alignments.AlignInfo = Alignments.GetInfo(AliNam)
+                    Dim AliPly As Polyline = TryCast(AliInf.HorOid.GetObject(OpenMode.ForRead), Polyline)
+                    If AliPly Is Nothing Then Continue For
+                    Dim AliElm As XmlElement = AlisEl.AppendChild(XmlDoc.CreateElement("Alignment", LxmNsp))
+                    AliElm.SetAttribute("name", AliNam)
+                    AliElm.SetAttribute("staStart", AliInf.BegSta.ToString(InvCul))
+                    AliElm.SetAttribute("length", AliPly.Length.ToString(InvCul))
+                    Dim GeoElm As XmlElement = AliElm.AppendChild(XmlDoc.CreateElement("CoordGeom", LxmNsp))
+                    Dim SegCnt As Integer = If(AliPly.Closed, AliPly.NumberOfVertices, AliPly.NumberOfVertices - 1)
+                    For SegIdx As Integer = 0 To SegCnt - 1
+                        Dim BulVal As Double = AliPly.GetBulgeAt(SegIdx)
+                        Dim SegPts As New List(Of Point3d) From {AliPly.GetPoint3dAt(SegIdx), AliPly.GetPoint3dAt((SegIdx + 1) Mod AliPly.NumberOfVertices)}
+                        ' * An arc segment also gives its centre, off the chord's middle to the left for a positive bulge
+                        If BulVal <> 0 Then
+                            Dim CrdVec As Vector3d = SegPts(0).GetVectorTo(SegPts(1))
+                            Dim LftVec As New Vector3d(-CrdVec.Y, CrdVec.X, 0)
+                            SegPts.Add(SegPts(0) + CrdVec / 2 + LftVec * (1 - BulVal * BulVal) / (4 * BulVal))
+                        End If
+                        SegPts = Convert(SegPts, DwgSys, TarSys)
+                        Dim SegElm As XmlElement = GeoElm.AppendChild(XmlDoc.CreateElement(If(BulVal = 0, "Line", "Curve"), LxmNsp))
+                        If BulVal <> 0 Then SegElm.SetAttribute("rot", If(BulVal > 0, "ccw", "cw"))
+                        SegElm.AppendChild(XmlDoc.CreateElement("Start", LxmNsp)).InnerText = NezText(SegPts(0))
+                        If BulVal <> 0 Then SegElm.AppendChild(XmlDoc.CreateElement("Center", LxmNsp)).InnerText = NezText(SegPts(2))
+                        SegElm.AppendChild(XmlDoc.CreateElement("End", LxmNsp)).InnerText = NezText(SegPts(1))
+                    Next
+                    AliCnt += 1
+                Next
+            End If
         End Using
         XmlDoc.Save(XmlFil.Text)
         GenRegistry.RegPutValue("TaltaZa", CmdNam, "XmlFil", XmlFil.Text)
-        EchoString(ActEdt, "DS> (" & PntCnt & ") Points, (" & SurCnt & ") Surfaces Exported", True)
+        EchoString(ActEdt, "DS> (" & PntCnt & ") Points, (" & SurCnt & ") Surfaces, (" & AliCnt & ") Alignments Exported", True)
     End Sub
 
 End Class

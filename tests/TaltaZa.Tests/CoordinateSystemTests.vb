@@ -234,13 +234,20 @@ Public Class CoordinateSystemTests
     <Fact>
     Public Sub PrjXmlFil()
         Dim XmlFil As String = TmpFile("taltaza_points.xml")
-        Dim CmdOut As String = RunSys(True, PntDwg, "PrjXmlFil" & vbLf & "@XmlFil=" & XmlFil & vbLf & "@XmlSys=LL84" & vbLf & "@BtnExp" & vbLf)
-        Assert.Contains("(2) Points, (0) Surfaces Exported", CmdOut)
+        ' * An alignment of a line and a quarter arc turning left
+        Dim AliDwg As String = PntDwg & vbLf & "APPID name=DSMW_XDATA" & vbLf &
+                               "LWPOLYLINE v=448250,5411950,0 v=448300,5411950,0.41421356 v=448350,5412000 x1001=DSMW_XDATA x1000=ALINAM¦MAIN x1000=BEGSTA¦100"
+        Dim CmdOut As String = RunSys(True, AliDwg, "PrjXmlFil" & vbLf & "@XmlFil=" & XmlFil & vbLf & "@XmlSys=LL84" & vbLf & "@BtnExp" & vbLf)
+        Assert.Contains("(2) Points, (0) Surfaces, (1) Alignments Exported", CmdOut)
         Assert.Contains("epsgCode=""4326""", File.ReadAllText(XmlFil))
         ' * Back into a drawing without points: the file's system is LL84
         CmdOut = RunSys(True, "", "PrjXmlFil" & vbLf & "@XmlFil=" & XmlFil & vbLf & "@XmlSys=" & vbLf & "@BtnImp" & vbLf)
-        Assert.Contains("(2) Points, (0) Surfaces Imported, LL84", CmdOut)
+        Assert.Contains("(2) Points, (0) Surfaces, (1) Alignments Imported, LL84", CmdOut)
         Assert.Equal(448250.0, AllOf(Of BlockReference)().First.Position.X, 3)
+        Dim AliPly As Polyline = AllOf(Of Polyline)().Single
+        Assert.Equal(448350.0, AliPly.GetPoint3dAt(2).X, 3)
+        Assert.Equal(0.41421356, AliPly.GetBulgeAt(1), 4)
+        Assert.Equal(100.0, Alignments.GetInfo("MAIN").BegSta)
     End Sub
 
     <Fact>
