@@ -94,7 +94,7 @@ Public Module PrjCmdUtils
     End Function
 
     ''' <summary>Degrees, minutes and seconds with a hemisphere letter, e.g. 30°16'12.34"N</summary>
-    Public Function DmsText(DegVal As Double, PosHem As String, NegHem As String) As String
+    Private Function DmsText(DegVal As Double, PosHem As String, NegHem As String) As String
         Dim AbsVal As Double = Math.Round(Math.Abs(DegVal) * 3600, AppAltDec)
         Dim DegNum As Integer = Math.Floor(AbsVal / 3600)
         Dim MinNum As Integer = Math.Floor((AbsVal - DegNum * 3600) / 60)
@@ -537,7 +537,7 @@ Public Module PrjCmdUtils
     End Function
 
     ''' <summary>A point read from "X,Y[,Z]"</summary>
-    Public Function ParsePoint(PntStr As String, ByRef NewPnt As Point3d) As Boolean
+    Private Function ParsePoint(PntStr As String, ByRef NewPnt As Point3d) As Boolean
         Dim CrdLst As String() = PntStr.Split(","c)
         Dim CrdVal(2) As Double
         If CrdLst.Length < 2 OrElse CrdLst.Length > 3 Then Return False
