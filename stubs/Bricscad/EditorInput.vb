@@ -719,6 +719,10 @@ Namespace Bricscad.EditorInput
 
         ''' <summary>A view around the drawing's extents.</summary>
         Public Function GetCurrentView() As ViewTableRecord
+            ' A view set on this drawing stays current; else the view shows the model's extents.
+            If VueSet IsNot Nothing AndAlso VueDbs Is EdtDoc.Database Then
+                Return New ViewTableRecord With {.CenterPoint = VueSet.CenterPoint, .Width = VueSet.Width, .Height = VueSet.Height}
+            End If
             Dim ExtVal As New Extents3d
             For Each EntVal As Entity In EdtDoc.Database.ModelEntities()
                 ExtVal.AddExtents(EntVal.ComputeExtents())
@@ -747,8 +751,12 @@ Namespace Bricscad.EditorInput
         Public Sub PostCommandPrompt()
         End Sub
 
+        Private VueSet As ViewTableRecord, VueDbs As Database
+
         ''' <summary>Sets the current view: VIEWCTR takes its centre, VIEWSIZE its height, VIEWTWIST its twist.</summary>
         Public Sub SetCurrentView(value As ViewTableRecord)
+            VueSet = New ViewTableRecord With {.CenterPoint = value.CenterPoint, .Width = value.Width, .Height = value.Height, .ViewTwist = value.ViewTwist}
+            VueDbs = EdtDoc.Database
             Application.SetSystemVariable("VIEWCTR", New Point3d(value.CenterPoint.X, value.CenterPoint.Y, 0))
             Application.SetSystemVariable("VIEWSIZE", value.Height)
             Application.SetSystemVariable("VIEWTWIST", value.ViewTwist)
