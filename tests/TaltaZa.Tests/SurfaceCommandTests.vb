@@ -111,7 +111,8 @@ Public Class SurfaceCommandTests
         Assert.Contains("DS> 1 Surface Boundaries Drawn", OpenRun(PlnSur, "SurDrwBnd" & vbLf & "P"))
         Dim BndPl3 As Polyline3d = Assert.Single(AllOf(Of Polyline3d))
         Assert.True(BndPl3.Closed)
-        Assert.Equal(4, SupExtEntity.Points(BndPl3, New PointParms(-1.0#)).Count)
+        ' * Four corners: a closed outline's point list ends on its first point
+        Assert.Equal(5, SupExtEntity.Points(BndPl3, New PointParms(-1.0#)).Count)
     End Sub
 
     <Fact>
