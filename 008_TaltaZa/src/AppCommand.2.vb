@@ -27,6 +27,8 @@ Partial Public Class AppCommand
       '
       Dim TV() As TypedValue, UpdTyp As String
       '
+      ' A label without update data (a static curve label block) has nothing to update.
+      If Entity.GetXDataForApplication("DSMW_UPDATE") Is Nothing Then Exit Sub
       TV = Entity.GetXDataForApplication("DSMW_UPDATE").AsArray
       ' The first XData value is the registered application name, so TV(1) is the first stored
       ' value: the update code that picks the branch below.
