@@ -754,7 +754,7 @@ Public Module MapLabels
                                         Case "AcDbPolyline"
                                             ' Read full polyline info
                                             Dim PolObj As Polyline = SegOid.GetObject(OpenMode.ForRead)
-                                            Dim SegLst As List(Of Point3d) = SupExtCurve.Points(PolObj, New PointParms)
+                                            Dim SegLst As List(Of Point3d) = SupExtCurve.Points(PolObj, New PointParms(MaxDist:=-1))
 
                                             ' Get segment directly beneath pick point
                                             Dim VerEnd As Double = SupExtCurve.Segment(PolObj, pikPnt)

@@ -329,6 +329,8 @@ Public Module SupExtEditor
                     Case "END"
                         SnpLst.Add(CurCrv.StartPoint)
                         SnpLst.Add(CurCrv.EndPoint)
+                        ' * A polyline's segments end at its vertices
+                        If TypeOf CurCrv Is Polyline Then SnpLst.AddRange(SupExtEntity.Points(CurCrv, New PointParms(MaxDist:=-1)))
                     Case "MID"
                         If TypeOf CurCrv Is Polyline Then
                             ' * The middle of the polyline segment under the pick
