@@ -40,6 +40,7 @@ Public Module GenSelectMod
             DlgFrm.ClientSize = New Size(If(UseDes, 420, 300), 360)
 
             Dim LstVue As New ListView With {
+                .Name = "LstVue",
                 .Dock = DockStyle.Fill,
                 .View = View.Details,
                 .FullRowSelect = True,
@@ -56,8 +57,8 @@ Public Module GenSelectMod
             LstVue.Items(0).Selected = True
 
             Dim BtnPan As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .FlowDirection = FlowDirection.RightToLeft, .Height = 36, .Padding = New Padding(4)}
-            Dim CanBtn As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel}
-            Dim AcpBtn As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
+            Dim CanBtn As New Button With {.Name = "CanBtn", .Text = "Cancel", .DialogResult = DialogResult.Cancel}
+            Dim AcpBtn As New Button With {.Name = "AcpBtn", .Text = "OK", .DialogResult = DialogResult.OK}
             BtnPan.Controls.Add(CanBtn)
             BtnPan.Controls.Add(AcpBtn)
             DlgFrm.AcceptButton = AcpBtn

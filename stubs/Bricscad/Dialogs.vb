@@ -27,6 +27,8 @@ Namespace Bricscad.StandIn
 
         Private ReadOnly PalLst As New List(Of Form)
         Private ReadOnly ModLst As New List(Of Form)
+        ''' <summary>The modal dialogs whose Load has run: a dialog is driven only then, as a user sees it only then.</summary>
+        Private ReadOnly LodLst As New List(Of Form)
         Private DrvTmr As Timer
         Private IsBusy As Boolean
         Private ActPnd As Boolean
@@ -42,6 +44,7 @@ Namespace Bricscad.StandIn
         Friend Function ShowModal(OwnWin As IWin32Window, FrmVal As Form) As DialogResult
             EnsureTimer()
             ModLst.Add(FrmVal)
+            AddHandler FrmVal.Load, Sub() LodLst.Add(FrmVal)
             Try
                 FrmVal.StartPosition = FormStartPosition.CenterScreen
                 KeepGroupSizes(FrmVal)
@@ -49,6 +52,7 @@ Namespace Bricscad.StandIn
                 Return FrmVal.ShowDialog(OwnWin)
             Finally
                 ModLst.Remove(FrmVal)
+                LodLst.RemoveAll(Function(F) F Is FrmVal)
             End Try
         End Function
 
@@ -135,6 +139,7 @@ Namespace Bricscad.StandIn
             Dim TopFrm As Form = TopDialog()
             If TopFrm Is Nothing Then Exit Sub
             If TopFrm Is RunFrm Then Exit Sub
+            If ModLst.Contains(TopFrm) AndAlso Not LodLst.Contains(TopFrm) Then Exit Sub
             If IsFileDialog(TopFrm) Then
                 If TopFrm IsNot FilFrm Then FilFrm = TopFrm : FilSen = Date.Now
                 ' * Mono fills a file dialog's list on a worker thread: a dialog answered before that is
@@ -262,6 +267,8 @@ Namespace Bricscad.StandIn
                     GrdVal.Rows.Add()
                 Loop
                 GrdVal.Rows(RowIdx).Cells(ColIdx).Value = ValTxt
+                ' * As a user's typing does, the edit ends on the cell (CellEndEdit)
+                GrdVal.GetType.GetMethod("OnCellEndEdit", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(DataGridViewCellEventArgs)}, Nothing).Invoke(GrdVal, {New DataGridViewCellEventArgs(ColIdx, RowIdx)})
                 Exit Sub
             End If
             If ValTxt Is Nothing Then
