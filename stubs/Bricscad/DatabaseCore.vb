@@ -1039,6 +1039,9 @@ Namespace Teigha.DatabaseServices
                         NewDat.Add(New KeyValuePair(Of String, List(Of TypedValue))(AppNam, New List(Of TypedValue)))
                     ElseIf AppNam Is Nothing Then
                         Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "XData must start with a 1001 application name")
+                    ElseIf TypVal.TypeCode = 1005 AndAlso TypeOf TypVal.Value Is Handle Then
+                        ' * A handle is kept as its hex text, as the database gives it back (and a drawing file reads it)
+                        NewDat(NewDat.Count - 1).Value.Add(New TypedValue(1005, TypVal.Value.ToString))
                     Else
                         NewDat(NewDat.Count - 1).Value.Add(TypVal)
                     End If
