@@ -820,6 +820,8 @@ Partial Public Class AppCommand
                               Dim FltFld As String
                               FltTxt = ""
                               FltWrd = New List(Of String)(FltDef.Split("|"c))
+                              ' A column without a source (or a header no filter names) stays empty.
+                              If FltWrd.Count < 3 OrElse FltWrd(2).Length < 3 Then Continue For
                               ' The filter definition reads "type|precision|field". The first
                               ' three characters of the field part are skipped, and anything up to
                               ' a dot is dropped, so "xyzPts.Elev" gives "Elev".
