@@ -55,30 +55,29 @@ Public Module GenImage
         Dim RetInf As New ImageInfo
         If String.IsNullOrWhiteSpace(FilNam) OrElse Not File.Exists(FilNam) Then Return RetInf
         Try
-            Using MemStm As New MemoryStream(File.ReadAllBytes(FilNam))
-                Using ImgObj As Image = Image.FromStream(MemStm, False, False)
-                    RetInf.PixWid = ImgObj.Width
-                    RetInf.PixHgt = ImgObj.Height
-                    Dim IdsLst As New List(Of Integer)(ImgObj.PropertyIdList)
-                    If IdsLst.Contains(TagOrient) Then RetInf.CamOri = CInt(GenStrings.ToDouble(ImgObj.GetPropertyItem(TagOrient), 0))
-                    If IdsLst.Contains(TagLatVal) Then
-                        RetInf.LatVal = DmsFromItem(ImgObj.GetPropertyItem(TagLatVal))
-                        If IdsLst.Contains(TagLatRef) AndAlso AsciiOf(ImgObj.GetPropertyItem(TagLatRef)).StartsWith("S") Then RetInf.LatVal = -RetInf.LatVal
+            ' * From the file itself, closed at the end of the Using: read from a stream under Mono (libgdiplus), an image has no tags
+            Using ImgObj As Image = Image.FromFile(FilNam)
+                RetInf.PixWid = ImgObj.Width
+                RetInf.PixHgt = ImgObj.Height
+                Dim IdsLst As New List(Of Integer)(ImgObj.PropertyIdList)
+                If IdsLst.Contains(TagOrient) Then RetInf.CamOri = CInt(GenStrings.ToDouble(ImgObj.GetPropertyItem(TagOrient), 0))
+                If IdsLst.Contains(TagLatVal) Then
+                    RetInf.LatVal = DmsFromItem(ImgObj.GetPropertyItem(TagLatVal))
+                    If IdsLst.Contains(TagLatRef) AndAlso AsciiOf(ImgObj.GetPropertyItem(TagLatRef)).StartsWith("S") Then RetInf.LatVal = -RetInf.LatVal
+                End If
+                If IdsLst.Contains(TagLngVal) Then
+                    RetInf.LngVal = DmsFromItem(ImgObj.GetPropertyItem(TagLngVal))
+                    If IdsLst.Contains(TagLngRef) AndAlso AsciiOf(ImgObj.GetPropertyItem(TagLngRef)).StartsWith("W") Then RetInf.LngVal = -RetInf.LngVal
+                End If
+                If IdsLst.Contains(TagAltVal) Then
+                    RetInf.AltVal = GenStrings.ToDouble(ImgObj.GetPropertyItem(TagAltVal), 0)
+                    If IdsLst.Contains(TagAltRef) Then
+                        Dim RefItm As PropertyItem = ImgObj.GetPropertyItem(TagAltRef)
+                        If RefItm.Value IsNot Nothing AndAlso RefItm.Value.Length > 0 AndAlso RefItm.Value(0) = 1 Then RetInf.AltVal = -RetInf.AltVal
                     End If
-                    If IdsLst.Contains(TagLngVal) Then
-                        RetInf.LngVal = DmsFromItem(ImgObj.GetPropertyItem(TagLngVal))
-                        If IdsLst.Contains(TagLngRef) AndAlso AsciiOf(ImgObj.GetPropertyItem(TagLngRef)).StartsWith("W") Then RetInf.LngVal = -RetInf.LngVal
-                    End If
-                    If IdsLst.Contains(TagAltVal) Then
-                        RetInf.AltVal = GenStrings.ToDouble(ImgObj.GetPropertyItem(TagAltVal), 0)
-                        If IdsLst.Contains(TagAltRef) Then
-                            Dim RefItm As PropertyItem = ImgObj.GetPropertyItem(TagAltRef)
-                            If RefItm.Value IsNot Nothing AndAlso RefItm.Value.Length > 0 AndAlso RefItm.Value(0) = 1 Then RetInf.AltVal = -RetInf.AltVal
-                        End If
-                    End If
-                    If IdsLst.Contains(TagDirVal) Then RetInf.VueDir = GenStrings.ToDouble(ImgObj.GetPropertyItem(TagDirVal), 0)
-                    If IdsLst.Contains(TagDisVal) Then RetInf.VueDis = GenStrings.ToDouble(ImgObj.GetPropertyItem(TagDisVal), 0)
-                End Using
+                End If
+                If IdsLst.Contains(TagDirVal) Then RetInf.VueDir = GenStrings.ToDouble(ImgObj.GetPropertyItem(TagDirVal), 0)
+                If IdsLst.Contains(TagDisVal) Then RetInf.VueDis = GenStrings.ToDouble(ImgObj.GetPropertyItem(TagDisVal), 0)
             End Using
         Catch ex As ArgumentException
             Return New ImageInfo

@@ -174,14 +174,20 @@ Public Class GeneralCommand3Tests
     End Sub
 
     <Fact>
-    Public Sub ImgGeoInsLeavesOutPhotosWithoutAPosition()
+    Public Sub ImgGeoInsPutsThePhotoOnALeaderAtItsGpsPositionAndLeavesOutOneWithout()
+        ' * 30.25 N 97.75 W (30 15 0, 97 45 0), 150.5 up; the plain photo has no position
+        Dim GpsFil As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "data", "gps_photo.jpg"))
         Dim PhoFil As String = TmpFil("plain.jpg")
         Using PhoBmp As New System.Drawing.Bitmap(40, 30)
             PhoBmp.Save(PhoFil, System.Drawing.Imaging.ImageFormat.Jpeg)
         End Using
-        Dim CmdOut As String = SpineRun.OpenRun("HEADER CGEOCS=TX83-CF", Lf("ImgGeoIns", "@file=""" & PhoFil & """", "2", "No"))
+        Dim CmdOut As String = SpineRun.OpenRun("HEADER CGEOCS=TX83-CF", Lf("ImgGeoIns", "@file=""" & GpsFil & """ """ & PhoFil & """", "2", "No"))
         Assert.Contains("DS> [plain] Ignored, Zero Lat/Long !!!", CmdOut)
-        Assert.Empty(Ents(Of MLeader)())
+        Dim LdrObj As MLeader = Ents(Of MLeader)().Single
+        Dim GpsPnt As Teigha.Geometry.Point3d = LdrObj.GetFirstVertex(0)
+        ' * In Texas Central (US feet)
+        Assert.Equal(3112193.78, GpsPnt.X, 2) : Assert.Equal(10064131.71, GpsPnt.Y, 2) : Assert.Equal(150.5, GpsPnt.Z, 6)
+        Assert.Equal(2.0, LdrObj.LandingGap)
     End Sub
 
 End Class
