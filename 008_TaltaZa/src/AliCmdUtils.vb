@@ -148,8 +148,8 @@ Public Module AliCmdUtils
                 DblOpt.AllowZero = False
                 Dim DblRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(DblOpt)
                 If DblRes.Status <> PromptStatus.OK Then Exit Do
-                ' * Offsets counts left positive: "Reversed" turns it to the right
-                For Each OfsOid As ObjectId In SupExtCurve.Offsets(AliCrv, "Reversed", DblRes.Value, 0)
+                ' * Offsets counts right positive, as the prompt does
+                For Each OfsOid As ObjectId In SupExtCurve.Offsets(AliCrv, "Normal", DblRes.Value, 0)
                     ' * The copies carry the alignment's fields: an application alone drops them
                     Dim OfsCrv As Curve = OfsOid.GetObject(OpenMode.ForWrite)
                     OfsCrv.XData = New ResultBuffer(New TypedValue(1001, "DSMW_XDATA"))

@@ -41,7 +41,7 @@ Public Module SupExtCurve
     End Function
 
     ''' <summary>
-    ''' Add to the curve's space the offsets of a curve at a distance (left positive), raised by an
+    ''' Add to the curve's space the offsets of a curve at a distance (right positive), raised by an
     ''' elevation difference, and return their ids. OfsTyp is the flow direction: "R"/"Reversed"
     ''' offsets to the other side, any other is drawn as a plain offset.
     ''' </summary>

@@ -389,21 +389,24 @@ Namespace Teigha.DatabaseServices
             End Select
         End Function
 
-        ''' <summary>Offset copies in plan, positive to the left of the direction of travel: a line
-        ''' moves parallel, an arc or circle changes radius, a polyline moves its straight pieces and
-        ''' meets them at their intersections (arc pieces keep their bulge).</summary>
+        ''' <summary>Offset copies in plan, positive to the right of the direction of travel (as
+        ''' documented: a negative distance makes the "smaller" curve, an arc or circle of less
+        ''' radius): a line moves parallel, an arc or circle changes radius, a polyline moves its
+        ''' straight pieces and meets them at their intersections (arc pieces keep their bulge).</summary>
         Public Function GetOffsetCurves(offsetDist As Double) As DBObjectCollection
             Dim OfsCol As New DBObjectCollection
+            ' The pieces below move along their left normal: the right is the negative distance.
+            Dim LftDis As Double = -offsetDist
             If TypeOf Me Is Line Then
                 Dim LinVal As Line = CType(Me, Line)
-                Dim NrmVec As Vector3d = LeftNormal(LinVal.StartPoint, LinVal.EndPoint) * offsetDist
+                Dim NrmVec As Vector3d = LeftNormal(LinVal.StartPoint, LinVal.EndPoint) * LftDis
                 Dim NewLin As New Line(LinVal.StartPoint + NrmVec, LinVal.EndPoint + NrmVec)
                 NewLin.SetPropertiesFrom(LinVal)
                 OfsCol.Add(NewLin)
             ElseIf TypeOf Me Is CircularCurve Then
                 Dim CrvVal As CircularCurve = CType(Me, CircularCurve)
-                ' Left of a counter-clockwise curve is towards its centre.
-                Dim NewRad As Double = CrvVal.Radius - offsetDist
+                ' Right of a counter-clockwise curve is away from its centre.
+                Dim NewRad As Double = CrvVal.Radius + offsetDist
                 If NewRad <= 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
                 Dim NewCrv As CircularCurve = CType(CrvVal.Clone(), CircularCurve)
                 NewCrv.Radius = NewRad
@@ -424,11 +427,11 @@ Namespace Teigha.DatabaseServices
                         Dim NrmOne As Vector3d = LeftNormal(PrvPnt, CurPnt), NrmTwo As Vector3d = LeftNormal(CurPnt, NxtPnt)
                         Dim BisVec As Vector3d = NrmOne + NrmTwo
                         If BisVec.Length < 0.000000001 Then BisVec = NrmOne Else BisVec = BisVec.GetNormal()
-                        NewPnt = CurPnt + BisVec * (offsetDist / BisVec.DotProduct(NrmOne))
+                        NewPnt = CurPnt + BisVec * (LftDis / BisVec.DotProduct(NrmOne))
                     ElseIf HasNxt Then
-                        NewPnt = CurPnt + LeftNormal(CurPnt, NxtPnt) * offsetDist
+                        NewPnt = CurPnt + LeftNormal(CurPnt, NxtPnt) * LftDis
                     Else
-                        NewPnt = CurPnt + LeftNormal(PrvPnt, CurPnt) * offsetDist
+                        NewPnt = CurPnt + LeftNormal(PrvPnt, CurPnt) * LftDis
                     End If
                     NewPln.SetPointAt(VtxIdx, New Point2d(NewPnt.X, NewPnt.Y))
                 Next

@@ -91,10 +91,10 @@ Public Class DefectTests
 
     <Fact>
     Public Sub OffsetLinkOfAHighHandleFollowsItsBase()
-        ' * The offset 10 to the left has handle 80000001 (over 7FFFFFFF); the base moves 3 north
+        ' * The offset 10 to the right has handle 80000001 (over 7FFFFFFF); the base moves 3 north
         OpenRun("LINE handle=A0 start=0,3,0 end=100,3,0 x1001=DSMW_UPDATE x1000=FLO x1001=DSMW_FEALNKOFS x1000=1.0 x1000=N x1070=1 x1040=10 x1040=0 x1000=80000001" & vbLf &
-                "LINE handle=80000001 start=0,10,0 end=100,10,0", "UpdSelLnk")
-        Assert.Equal(13.0, Obj(Of Line)("80000001").StartPoint.Y, 6)
+                "LINE handle=80000001 start=0,-10,0 end=100,-10,0", "UpdSelLnk")
+        Assert.Equal(-7.0, Obj(Of Line)("80000001").StartPoint.Y, 6)
     End Sub
 
     <Fact>

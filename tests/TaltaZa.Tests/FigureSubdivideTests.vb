@@ -42,16 +42,16 @@ Public Class FigureSubdivideTests
     Public Sub OffsetsLinkedToBaseFollowItsUpdate()
         LoadCommands()
         DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "FigLnkOfs", "OfsCnt", 0)
-        ' * 10 to the left at 2%: z 0.2; -5 to the right at 2%: z 0.1
+        ' * 10 to the right at 2%: z 0.2; -5 to the left at 2%: z 0.1
         Dim RunOut As String = SpineRun.OpenRun("LINE handle=A0 start=0,0,0 end=100,0,0",
             "FigLnkOfs" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@OfsGrd[0,0]=10" & vbLf & "@OfsGrd[0,1]=2" & vbLf &
             "@OfsGrd[1,0]=-5" & vbLf & "@OfsGrd[1,1]=2" & vbLf & "@UseSlp=1" & vbLf & "@FloDir=Normal" & vbLf & "@Accept" & vbLf)
         Dim HndLst As List(Of String) = Text.RegularExpressions.Regex.Matches(RunOut, "Linked: ([0-9A-F]+)").Cast(Of Text.RegularExpressions.Match).Select(Function(M) M.Groups(1).Value).ToList
         Assert.Equal(2, HndLst.Count)
         Dim OfsLin As Line = SpineRun.Obj(Of Line)(HndLst(0))
-        Assert.Equal(10.0, OfsLin.StartPoint.Y, 6)
+        Assert.Equal(-10.0, OfsLin.StartPoint.Y, 6)
         Assert.Equal(0.2, OfsLin.StartPoint.Z, 6)
-        Assert.Equal(-5.0, SpineRun.Obj(Of Line)(HndLst(1)).EndPoint.Y, 6)
+        Assert.Equal(5.0, SpineRun.Obj(Of Line)(HndLst(1)).EndPoint.Y, 6)
         ' * The base moves 3 north; the update redraws both offsets under their handles
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
@@ -60,16 +60,16 @@ Public Class FigureSubdivideTests
             ActTrn.Commit()
         End Using
         RunOut = Run("UpdSelLnk")
-        Assert.Equal(13.0, SpineRun.Obj(Of Line)(HndLst(0)).StartPoint.Y, 6)
+        Assert.Equal(-7.0, SpineRun.Obj(Of Line)(HndLst(0)).StartPoint.Y, 6)
         Assert.Equal(0.2, SpineRun.Obj(Of Line)(HndLst(0)).StartPoint.Z, 6)
-        Assert.Equal(-2.0, SpineRun.Obj(Of Line)(HndLst(1)).EndPoint.Y, 6)
-        ' * Reversed flow puts a positive offset on the right
+        Assert.Equal(8.0, SpineRun.Obj(Of Line)(HndLst(1)).EndPoint.Y, 6)
+        ' * Reversed flow puts a positive offset on the left
         DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "FigLnkOfs", "OfsCnt", 0)
         RunOut = SpineRun.OpenRun("LINE handle=A0 start=0,0,0 end=100,0,0",
             "FigLnkOfs" & vbLf & "@SelObj" & vbLf & "#A0" & vbLf & "@OfsGrd[0,0]=4" & vbLf & "@OfsGrd[0,1]=1" & vbLf &
             "@UseSlp=0" & vbLf & "@FloDir=Reversed" & vbLf & "@Accept" & vbLf)
         Dim RevLin As Line = SpineRun.Obj(Of Line)(Text.RegularExpressions.Regex.Match(RunOut, "Linked: ([0-9A-F]+)").Groups(1).Value)
-        Assert.Equal(-4.0, RevLin.StartPoint.Y, 6)
+        Assert.Equal(4.0, RevLin.StartPoint.Y, 6)
         Assert.Equal(1.0, RevLin.StartPoint.Z, 6)
     End Sub
 

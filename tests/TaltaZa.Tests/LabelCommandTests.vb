@@ -244,4 +244,18 @@ Public Class LabelCommandTests
         AssertAt(2000, 5000, CamLst(0).Position)
     End Sub
 
+    <Fact>
+    Public Sub ParDrwSetDrawsTheSetbacksInsideTheLot()
+        DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "ParSetBak", "FrtOfs", 15.0)
+        ' * A 100 x 45 lot; front 15 along the south side, sides 6, rear 20, picked in clockwise order
+        RunLab("LWPOLYLINE handle=2A v=0,0 v=100,0 v=100,45 v=0,45 closed=1" & vbLf & "MTEXT handle=30 location=50,22 height=2 contents=""LOT 1""",
+               "ParCnvObj|ALL||ParDrwSet|Side|6|Rear|20|#30|100,0|0,0|0,45|100,45")
+        Dim SetPln As Polyline = Ents(Of Polyline)().Last
+        Assert.True(SetPln.Closed)
+        AssertAt(94, 15, SetPln.GetPoint3dAt(0))
+        AssertAt(6, 15, SetPln.GetPoint3dAt(1))
+        AssertAt(6, 25, SetPln.GetPoint3dAt(2))
+        AssertAt(94, 25, SetPln.GetPoint3dAt(3))
+    End Sub
+
 End Class
