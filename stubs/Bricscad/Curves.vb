@@ -392,7 +392,8 @@ Namespace Teigha.DatabaseServices
         ''' <summary>Offset copies in plan, positive to the right of the direction of travel (as
         ''' documented: a negative distance makes the "smaller" curve, an arc or circle of less
         ''' radius): a line moves parallel, an arc or circle changes radius, a polyline moves its
-        ''' straight pieces and meets them at their intersections (arc pieces keep their bulge).</summary>
+        ''' straight pieces and meets them at their intersections (arc pieces keep their bulge, their
+        ''' ends moving radially).</summary>
         Public Function GetOffsetCurves(offsetDist As Double) As DBObjectCollection
             Dim OfsCol As New DBObjectCollection
             ' The pieces below move along their left normal: the right is the negative distance.
@@ -421,17 +422,18 @@ Namespace Teigha.DatabaseServices
                     Dim HasNxt As Boolean = VtxIdx < VtxCnt - 1 OrElse PlnVal.Closed
                     Dim PrvPnt As Point3d = PlnVal.GetPoint3dAt((VtxIdx + VtxCnt - 1) Mod VtxCnt)
                     Dim NxtPnt As Point3d = PlnVal.GetPoint3dAt((VtxIdx + 1) Mod VtxCnt)
+                    Dim PrvBlg As Double = PlnVal.GetBulgeAt((VtxIdx + VtxCnt - 1) Mod VtxCnt), CurBlg As Double = PlnVal.GetBulgeAt(VtxIdx)
                     Dim NewPnt As Point3d
                     If HasPrv AndAlso HasNxt Then
                         ' Meet of the two moved pieces: along the bisector, d / cos(half turn).
-                        Dim NrmOne As Vector3d = LeftNormal(PrvPnt, CurPnt), NrmTwo As Vector3d = LeftNormal(CurPnt, NxtPnt)
+                        Dim NrmOne As Vector3d = PieceNormal(PrvPnt, CurPnt, PrvBlg, True), NrmTwo As Vector3d = PieceNormal(CurPnt, NxtPnt, CurBlg, False)
                         Dim BisVec As Vector3d = NrmOne + NrmTwo
                         If BisVec.Length < 0.000000001 Then BisVec = NrmOne Else BisVec = BisVec.GetNormal()
                         NewPnt = CurPnt + BisVec * (LftDis / BisVec.DotProduct(NrmOne))
                     ElseIf HasNxt Then
-                        NewPnt = CurPnt + LeftNormal(CurPnt, NxtPnt) * LftDis
+                        NewPnt = CurPnt + PieceNormal(CurPnt, NxtPnt, CurBlg, False) * LftDis
                     Else
-                        NewPnt = CurPnt + LeftNormal(PrvPnt, CurPnt) * LftDis
+                        NewPnt = CurPnt + PieceNormal(PrvPnt, CurPnt, PrvBlg, True) * LftDis
                     End If
                     NewPln.SetPointAt(VtxIdx, New Point2d(NewPnt.X, NewPnt.Y))
                 Next
@@ -541,6 +543,14 @@ Namespace Teigha.DatabaseServices
             Dim RelAng As Double = If(ArcVal.AngSwp > 0, AngPnt - ArcVal.AngBeg, ArcVal.AngBeg - AngPnt)
             RelAng -= 2 * Math.PI * Math.Floor(RelAng / (2 * Math.PI))
             Return RelAng <= Math.Abs(ArcVal.AngSwp) + TolVal OrElse RelAng >= 2 * Math.PI - TolVal
+        End Function
+
+        ''' <summary>Left normal of a polyline piece at its start or end: an arc piece's tangent
+        ''' there turns from its chord by half its angle (2 atan bulge), so its ends move radially.</summary>
+        Private Shared Function PieceNormal(PntA As Point3d, PntB As Point3d, BlgVal As Double, AtEnd As Boolean) As Vector3d
+            Dim NrmVec As Vector3d = LeftNormal(PntA, PntB)
+            Dim TrnAng As Double = 2 * Math.Atan(BlgVal) * If(AtEnd, 1, -1)
+            Return New Vector3d(NrmVec.X * Math.Cos(TrnAng) - NrmVec.Y * Math.Sin(TrnAng), NrmVec.X * Math.Sin(TrnAng) + NrmVec.Y * Math.Cos(TrnAng), 0)
         End Function
 
         Private Shared Function LeftNormal(PntA As Point3d, PntB As Point3d) As Vector3d
