@@ -64,7 +64,7 @@ Partial Module FigCmdUtils
                     If GenStrings.IsValid(FigNamVal) = False Then Continue For
                     ' This row carries only the figure name. The figure's points follow on
                     ' rows with an empty Name cell.
-                    FigDtaGrd.Rows.Add(FigNamVal, "", "", "", "", "", "", "", "", "", "")
+                    FigDtaGrd.Rows.Add(FigNamVal, "", "", "", "", "", "", "", "", "")
                     Dim FigCrv As Teigha.DatabaseServices.Curve
                     FigCrv = CType(FigEnt, Teigha.DatabaseServices.Curve)
                     For Each SurPnt As SurveyPoint In SurPnts

@@ -77,6 +77,8 @@ Partial Module FigCmdUtils
                         ' the opening warning says.
                         SetData(oEnt, oPlyVtxLst)
                         nCntNew += oVtxLst.Count
+                    Else
+                        nCntNew += oVtxLst.Count
                     End If
                 Next
                 oTrans.Commit()

@@ -110,7 +110,7 @@ Partial Module FigCmdUtils
                                     ' GetData returned them.
                                     GenFigures.SetElevList(Fig, ElvList)
                                 Next
-                                Tns.Commit()
+                                If FltElvCalc Then Tns.Commit()
                             End Using
                         End If
                     Case "Points"

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' How points are taken from an object: MaxDist is the longest chord along arcs (0 gives a
-''' chord every 10 degrees, below 0 only the vertices are taken).
+''' chord every 10 degrees, below 0 only the vertices are taken); above 0 it also divides straight
+''' segments when TarSeg is not set.
 ''' </summary>
 Public Class PointParms
 

@@ -153,6 +153,7 @@ Public Module SupExtEntity
                 If CurCrv.Closed Then LstPar -= 1
                 For ParIdx As Integer = 0 To LstPar
                     PntLst.Add(CurCrv.GetPointAtParameter(ParIdx))
+                    If TypeOf CurEnt Is Polyline3d AndAlso ParIdx < CurCrv.EndParam Then PntLst.AddRange(DivideSegment(CurCrv.GetPointAtParameter(ParIdx), CurCrv.GetPointAtParameter(ParIdx + 1), PntPrm))
                 Next
         End Select
         If IsClosed(CurEnt) AndAlso PntLst.Count > 1 AndAlso Not PntLst(0).IsEqualTo(PntLst(PntLst.Count - 1)) Then PntLst.Add(PntLst(0))
@@ -163,8 +164,10 @@ Public Module SupExtEntity
     Private Function DivideSegment(BegPnt As Point3d, EndPnt As Point3d, PntPrm As PointParms) As List(Of Point3d)
         DivideSegment = New List(Of Point3d)
         Dim SegLen As Double = BegPnt.DistanceTo(EndPnt)
-        If PntPrm.TarSeg <= 0 OrElse SegLen <= PntPrm.TarSeg Then Exit Function
-        Dim PrtLen As Double = If(PntPrm.BalPts, SegLen / Math.Max(1, Math.Round(SegLen / PntPrm.TarSeg)), PntPrm.TarSeg)
+        ' * Without a target length, MaxDist (a spacing: densify, drape interval) divides them too
+        Dim TarLen As Double = If(PntPrm.TarSeg > 0, PntPrm.TarSeg, PntPrm.MaxDist)
+        If TarLen <= 0 OrElse SegLen <= TarLen Then Exit Function
+        Dim PrtLen As Double = If(PntPrm.BalPts, SegLen / Math.Max(1, Math.Round(SegLen / TarLen)), TarLen)
         For PrtIdx As Integer = 1 To CInt(Math.Ceiling(SegLen / PrtLen - 0.000000001)) - 1
             DivideSegment.Add(BegPnt + (EndPnt - BegPnt) * (PrtIdx * PrtLen / SegLen))
         Next

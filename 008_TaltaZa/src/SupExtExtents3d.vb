@@ -43,12 +43,11 @@ Public Module SupExtExtents3d
         Return True
     End Function
 
-    ''' <summary>Return the extents scaled about their centre by a factor, e.g. 1.1 adds 5% on each side</summary>
+    ''' <summary>Return the extents grown by a distance on each side (a tolerance, a margin in drawing units)</summary>
     <Extension>
-    Public Function ExpandBy(CurExt As Extents3d, ExpFac As Double) As Extents3d
-        Dim ExtCen As Point3d = Center(CurExt)
-        Dim HlfVec As Vector3d = (CurExt.MaxPoint - ExtCen) * ExpFac
-        Return New Extents3d(ExtCen - HlfVec, ExtCen + HlfVec)
+    Public Function ExpandBy(CurExt As Extents3d, ExpDst As Double) As Extents3d
+        Dim ExpVec As New Vector3d(ExpDst, ExpDst, ExpDst)
+        Return New Extents3d(CurExt.MinPoint - ExpVec, CurExt.MaxPoint + ExpVec)
     End Function
 
     ''' <summary>Lower-left corner, at the minimum Z when UseMin, else at Z 0</summary>

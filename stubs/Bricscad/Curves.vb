@@ -1289,6 +1289,14 @@ Namespace Teigha.DatabaseServices
             Return VtxIds.Where(Function(V) V.IsValid AndAlso Not V.IsErased).Select(Function(V) CType(Dbs.ObjTbl(V.Hnd), Vertex)).ToList()
         End Function
 
+        ''' <summary>A copy that is not in any database, with copies of its vertices.</summary>
+        Public Overrides Function Clone() As Object
+            Dim CpyPln As VertexPolyline = CType(MyBase.Clone(), VertexPolyline)
+            CpyPln.PndVtx = Vertices().Select(Function(V) CType(V.Clone(), Vertex)).ToList()
+            CpyPln.VtxIds = New List(Of ObjectId)
+            Return CpyPln
+        End Function
+
         Protected Function AddVertex(VtxVal As Vertex) As ObjectId
             If Dbs Is Nothing Then
                 PndVtx.Add(VtxVal)
@@ -1343,6 +1351,8 @@ Namespace Teigha.DatabaseServices
         Friend Overrides Sub WriteProps(Wtr As PropWriter)
             MyBase.WriteProps(Wtr)
             If ClsFlg Then Wtr.Add("closed", "1")
+            Dim TypTxt As String = If(TypeOf Me Is Polyline2d, CType(Me, Polyline2d).PlyTyp.ToString, CType(Me, Polyline3d).PlyTyp.ToString)
+            If TypTxt <> "SimplePoly" Then Wtr.Add("type", TypTxt)
             For Each VtxVal As Vertex In Vertices()
                 Dim VtxTxt As String = PropWriter.Num(VtxVal.PosPnt.X) & "," & PropWriter.Num(VtxVal.PosPnt.Y) & "," & PropWriter.Num(VtxVal.PosPnt.Z)
                 If TypeOf VtxVal Is Vertex2d AndAlso CType(VtxVal, Vertex2d).BlgVal <> 0 Then VtxTxt &= "," & PropWriter.Num(CType(VtxVal, Vertex2d).BlgVal)
@@ -1353,6 +1363,8 @@ Namespace Teigha.DatabaseServices
         Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
             Select Case Key
                 Case "closed" : ClsFlg = (Val = "1")
+                Case "type"
+                    If TypeOf Me Is Polyline2d Then CType(Me, Polyline2d).PlyTyp = CType([Enum].Parse(GetType(Poly2dType), Val), Poly2dType) Else CType(Me, Polyline3d).PlyTyp = CType([Enum].Parse(GetType(Poly3dType), Val), Poly3dType)
                 Case "v"
                     Dim PntVal As Point3d = PropWriter.ToPoint(Val)
                     Dim PrtLst As String() = Val.Split(","c)

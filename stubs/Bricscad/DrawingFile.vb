@@ -27,6 +27,7 @@
 '     CIRCLE      center=P radius=F [normal=V]
 '     LWPOLYLINE  v=x,y[,bulge] (one per vertex, in order) [closed=1] [elevation=F] [width=F]
 '     POLYLINE2D  v=x,y,z[,bulge] ... [closed=1]          POLYLINE3D  v=x,y,z ... [closed=1]
+'                 [type=FitCurvePoly|QuadSplinePoly|CubicSplinePoly] (a smoothed polyline; SimplePoly when left out)
 '     POINT       position=P
 '     TEXT        position=P height=F text=S [rotation=A] [style=NAME] [alignment=P hmode=N vmode=N]
 '     MTEXT       location=P height=F contents=S [width=F] [rotation=A] [attachment=TopLeft|...]
