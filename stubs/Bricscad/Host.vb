@@ -507,6 +507,7 @@ Namespace Bricscad.StandIn
                 Case "LINE" : NatAct = AddressOf NativeLine
                 Case "ARC" : NatAct = AddressOf NativeArc
                 Case "MOVE" : NatAct = AddressOf NativeMove
+                Case "FILLET" : NatAct = AddressOf NativeFillet
                 Case "INSERT" : NatAct = AddressOf NativeInsert
                 Case "UCS" : NatAct = AddressOf NativeUcs
                 Case "SETVAR" : NatAct = Sub() NativeSetVar(Nothing)
@@ -521,6 +522,117 @@ Namespace Bricscad.StandIn
             End Select
             Return True
         End Function
+
+        ''' <summary>FILLET at FILLETRAD, in plan: Polyline rounds each corner of a polyline between two
+        ''' straight sides that still hold the arc's ends; two lines are cut back (or extended) from
+        ''' their crossing to the arc's ends and joined by the arc (at the crossing's elevation), which
+        ''' is drawn last. A radius of 0 only meets the lines at their crossing.</summary>
+        Private Sub NativeFillet()
+            Dim ActDoc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim RadVal As Double = Convert.ToDouble(SysVars.GetVar("FILLETRAD"), CultureInfo.InvariantCulture)
+            Dim OneTxt As String = ReadAnswer("Select first object or [Polyline]: ")
+            If OneTxt Is Nothing Then Exit Sub
+            Dim PikPnt As Point3d
+            If {"P", "POLYLINE"}.Contains(OneTxt.Trim.TrimStart("_"c).ToUpperInvariant) Then
+                Dim PlnTxt As String = ReadAnswer("Select 2D polyline: ")
+                If PlnTxt Is Nothing Then Exit Sub
+                Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                    Dim PlnIdn As ObjectId = PickEntity(ActDoc.Database, PlnTxt, PikPnt)
+                    If PlnIdn.IsNull OrElse Not TypeOf ActTrn.GetObject(PlnIdn, OpenMode.ForRead) Is Polyline Then Exit Sub
+                    FilletPolyline(CType(ActTrn.GetObject(PlnIdn, OpenMode.ForWrite), Polyline), RadVal)
+                    ActTrn.Commit()
+                End Using
+                Exit Sub
+            End If
+            Dim TwoTxt As String = ReadAnswer("Select second object: ")
+            If TwoTxt Is Nothing Then Exit Sub
+            Using ActTrn As Transaction = ActDoc.Database.TransactionManager.StartTransaction()
+                Dim OneIdn As ObjectId = PickEntity(ActDoc.Database, OneTxt, PikPnt), TwoIdn As ObjectId = PickEntity(ActDoc.Database, TwoTxt, PikPnt)
+                If OneIdn.IsNull OrElse TwoIdn.IsNull Then Exit Sub
+                Dim OneLin As Line = TryCast(ActTrn.GetObject(OneIdn, OpenMode.ForWrite), Line), TwoLin As Line = TryCast(ActTrn.GetObject(TwoIdn, OpenMode.ForWrite), Line)
+                If OneLin Is Nothing OrElse TwoLin Is Nothing Then Exit Sub
+                Dim CrsPts As New Point3dCollection
+                OneLin.IntersectWith(TwoLin, Intersect.ExtendBoth, CrsPts, IntPtr.Zero, IntPtr.Zero)
+                If CrsPts.Count = 0 Then Exit Sub
+                Dim CrnPnt As Point3d = CrsPts(0)
+                ' * Each line keeps its end away from the crossing
+                Dim OneBeg As Boolean = FlatDist(OneLin.StartPoint, CrnPnt) < FlatDist(OneLin.EndPoint, CrnPnt)
+                Dim TwoBeg As Boolean = FlatDist(TwoLin.StartPoint, CrnPnt) < FlatDist(TwoLin.EndPoint, CrnPnt)
+                Dim OneFar As Point3d = If(OneBeg, OneLin.EndPoint, OneLin.StartPoint), TwoFar As Point3d = If(TwoBeg, TwoLin.EndPoint, TwoLin.StartPoint)
+                Dim OneDir As New Vector3d(OneFar.X - CrnPnt.X, OneFar.Y - CrnPnt.Y, 0), TwoDir As New Vector3d(TwoFar.X - CrnPnt.X, TwoFar.Y - CrnPnt.Y, 0)
+                Dim HlfAng As Double = OneDir.GetAngleTo(TwoDir) / 2
+                If HlfAng < 0.000000001 OrElse Math.PI / 2 - HlfAng < 0.000000001 Then Exit Sub
+                Dim TanLen As Double = RadVal / Math.Tan(HlfAng)
+                If TanLen > OneDir.Length OrElse TanLen > TwoDir.Length Then
+                    PrintLine("Radius is too large.")
+                    Exit Sub
+                End If
+                Dim OneTan As Point3d = CrnPnt + OneDir.GetNormal() * TanLen, TwoTan As Point3d = CrnPnt + TwoDir.GetNormal() * TanLen
+                ' * The moved ends keep the line's grade
+                OneTan = New Point3d(OneTan.X, OneTan.Y, OneFar.Z + (CrnPnt.Z - OneFar.Z) * (1 - TanLen / OneDir.Length))
+                TwoTan = New Point3d(TwoTan.X, TwoTan.Y, TwoFar.Z + (CrnPnt.Z - TwoFar.Z) * (1 - TanLen / TwoDir.Length))
+                If OneBeg Then OneLin.StartPoint = OneTan Else OneLin.EndPoint = OneTan
+                If TwoBeg Then TwoLin.StartPoint = TwoTan Else TwoLin.EndPoint = TwoTan
+                If RadVal > 0 Then
+                    Dim CenPnt As Point3d = CrnPnt + (OneDir.GetNormal() + TwoDir.GetNormal()).GetNormal() * (RadVal / Math.Sin(HlfAng))
+                    Dim BegAng As Double = Math.Atan2(OneTan.Y - CenPnt.Y, OneTan.X - CenPnt.X), EndAng As Double = Math.Atan2(TwoTan.Y - CenPnt.Y, TwoTan.X - CenPnt.X)
+                    ' * Entity arcs run counter-clockwise: the short way round
+                    Dim SwpAng As Double = EndAng - BegAng
+                    If SwpAng < 0 Then SwpAng += 2 * Math.PI
+                    If SwpAng > Math.PI Then
+                        Dim TmpAng As Double = BegAng : BegAng = EndAng : EndAng = TmpAng
+                    End If
+                    Dim NewArc As New Arc(CenPnt, RadVal, BegAng, EndAng)
+                    NewArc.SetDatabaseDefaults(ActDoc.Database)
+                    NewArc.SetPropertiesFrom(OneLin)
+                    CType(ActTrn.GetObject(ActDoc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(NewArc)
+                    ActTrn.AddNewlyCreatedDBObject(NewArc, True)
+                End If
+                ActTrn.Commit()
+            End Using
+        End Sub
+
+        Private Function FlatDist(OnePnt As Point3d, TwoPnt As Point3d) As Double
+            Return Math.Sqrt((OnePnt.X - TwoPnt.X) ^ 2 + (OnePnt.Y - TwoPnt.Y) ^ 2)
+        End Function
+
+        ''' <summary>Rounds the corners of a polyline between straight sides: each corner becomes two
+        ''' vertices joined by a bulge, when its tangent length still fits on both sides.</summary>
+        Private Sub FilletPolyline(PlnVal As Polyline, RadVal As Double)
+            Dim VtxCnt As Integer = PlnVal.NumberOfVertices
+            If RadVal <= 0 OrElse VtxCnt < 3 Then Exit Sub
+            Dim PntLst As New List(Of Point2d), BlgLst As New List(Of Double)
+            For VtxIdx As Integer = 0 To VtxCnt - 1
+                PntLst.Add(PlnVal.GetPoint2dAt(VtxIdx)) : BlgLst.Add(PlnVal.GetBulgeAt(VtxIdx))
+            Next
+            Dim TakBeg(VtxCnt - 1) As Double, TakEnd(VtxCnt - 1) As Double
+            Dim NewPts As New List(Of Point2d), NewBlg As New List(Of Double)
+            For VtxIdx As Integer = 0 To VtxCnt - 1
+                Dim PrvIdx As Integer = (VtxIdx + VtxCnt - 1) Mod VtxCnt, NxtIdx As Integer = (VtxIdx + 1) Mod VtxCnt
+                Dim HasBth As Boolean = (VtxIdx > 0 AndAlso VtxIdx < VtxCnt - 1) OrElse PlnVal.Closed
+                If HasBth AndAlso BlgLst(PrvIdx) = 0 AndAlso BlgLst(VtxIdx) = 0 Then
+                    Dim InnVec As New Vector3d(PntLst(VtxIdx).X - PntLst(PrvIdx).X, PntLst(VtxIdx).Y - PntLst(PrvIdx).Y, 0)
+                    Dim OutVec As New Vector3d(PntLst(NxtIdx).X - PntLst(VtxIdx).X, PntLst(NxtIdx).Y - PntLst(VtxIdx).Y, 0)
+                    Dim TrnAng As Double = InnVec.GetAngleTo(OutVec)
+                    Dim TanLen As Double = RadVal * Math.Tan(TrnAng / 2)
+                    If TrnAng > 0.000000001 AndAlso TrnAng < Math.PI - 0.000000001 AndAlso TanLen + TakBeg(PrvIdx) <= InnVec.Length AndAlso TanLen + TakEnd(VtxIdx) <= OutVec.Length Then
+                        TakEnd(PrvIdx) = TanLen : TakBeg(VtxIdx) = TanLen
+                        Dim BlgVal As Double = Math.Tan(TrnAng / 4) * If(InnVec.X * OutVec.Y - InnVec.Y * OutVec.X > 0, 1, -1)
+                        Dim InnTan As Vector3d = InnVec.GetNormal() * TanLen, OutTan As Vector3d = OutVec.GetNormal() * TanLen
+                        NewPts.Add(New Point2d(PntLst(VtxIdx).X - InnTan.X, PntLst(VtxIdx).Y - InnTan.Y)) : NewBlg.Add(BlgVal)
+                        NewPts.Add(New Point2d(PntLst(VtxIdx).X + OutTan.X, PntLst(VtxIdx).Y + OutTan.Y)) : NewBlg.Add(0)
+                        Continue For
+                    End If
+                End If
+                NewPts.Add(PntLst(VtxIdx)) : NewBlg.Add(BlgLst(VtxIdx))
+            Next
+            For VtxIdx As Integer = VtxCnt - 1 To 0 Step -1
+                PlnVal.RemoveVertexAt(VtxIdx)
+            Next
+            For VtxIdx As Integer = 0 To NewPts.Count - 1
+                PlnVal.AddVertexAt(VtxIdx, NewPts(VtxIdx), NewBlg(VtxIdx), 0, 0)
+            Next
+        End Sub
 
         ''' <summary>MOVE: a selection, a base point and a second point; the objects move by the difference.</summary>
         Private Sub NativeMove()

@@ -299,6 +299,21 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
+    Public Sub FilletRoundsPolylineCornersAndThreeDCornerByArcPoints()
+        OpenRun("POLYLINE3D handle=2A v=0,0,5 v=20,0,5 v=20,20,5" & vbLf & "LWPOLYLINE handle=2B v=0,40 v=20,40 v=20,60 v=0,60 closed=1",
+                "FigVtxFil|ALL||2|0.1")
+        ' * Each square corner 2 back along both sides, a quarter circle between (bulge tan 22.5)
+        Assert.Equal(8, Vtx("2B").Count)
+        Assert.Equal(Math.Tan(Math.PI / 8), SpineRun.Obj(Of Polyline)("2B").GetBulgeAt(0), 9)
+        ' * The 3D corner's arc of radius 2 about 18,2 as vertices; helper lines and arc are gone
+        Dim FigPts As List(Of Point3d) = Vtx("2A")
+        Assert.Equal(New Point3d(18, 0, 5), FigPts(1))
+        Assert.True(FigPts.Skip(1).Take(FigPts.Count - 2).All(Function(P) Math.Abs(P.DistanceTo(New Point3d(18, 2, 5)) - 2) < 0.000001))
+        Assert.Equal(New Point3d(20, 20, 5), FigPts.Last)
+        Assert.Empty(AllOf(Of Line)) : Assert.Empty(AllOf(Of Arc))
+    End Sub
+
+    <Fact>
     Public Sub InsertVerticesByDistancePickAndRelative()
         OpenRun(SegDwg, "FigVtxIns|#2B|Distance|10|25||FigVtxIns|#2C|Picked|10,20|0,20||FigVtxIns|#2C|Relative|20,20|5|")
         Assert.Equal({10.0, 20.0, 35.0, 50.0}, Vtx("2B").Select(Function(P) P.X).ToArray)
