@@ -43,7 +43,7 @@ Public Module SupExtExtents3d
         Return True
     End Function
 
-    ''' <summary>Return the extents grown by a distance on every side, e.g. 1.1 adds 1.1 units each way</summary>
+    ''' <summary>Return the extents grown by a distance on each side (a tolerance, a margin in drawing units)</summary>
     <Extension>
     Public Function ExpandBy(CurExt As Extents3d, ExpDst As Double) As Extents3d
         Dim ExpVec As New Vector3d(ExpDst, ExpDst, ExpDst)
