@@ -152,7 +152,7 @@ Public Class FigureCommandTests
         OpenRun(FigDwg, "FigDrwOfs|#2C||2|1|Both")
         Dim LinLst As List(Of Line) = AllOf(Of Line)()
         Assert.Equal(3, LinLst.Count)
-        Assert.Equal({New Point3d(0, 32, 1), New Point3d(0, 28, 1)}, LinLst.Skip(1).Select(Function(CurLin) CurLin.StartPoint).ToArray)
+        Assert.Equal({New Point3d(0, 28, 1), New Point3d(0, 32, 1)}, LinLst.Skip(1).Select(Function(CurLin) CurLin.StartPoint).ToArray)
     End Sub
 
     <Fact>

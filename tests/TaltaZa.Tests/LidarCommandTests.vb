@@ -266,14 +266,14 @@ Public Class LidarCommandTests
 
     <Fact>
     Public Sub SurDrpObjSetsTheVerticesOnTheSurface()
-        ' * At intervals (straight sides are not divided): the second line ends off the surface, where it keeps
-        ' * the elevation of its flattened copy; a closed outline takes its one elevation from its first vertex
+        ' * At 4 unit intervals each object becomes a 3D polyline on the surface; the second line runs off the
+        ' * surface, where its points keep the elevation of its flattened copy
         SpineRun.OpenRun(Lf(PlnSur, "LINE handle=A0 start=2,5,0 end=18,5,0", "LINE handle=A1 start=10,10,3 end=30,10,3", "LWPOLYLINE handle=A2 v=1,1 v=19,1 v=19,19 closed=1"),
                          Lf("SurDrpObj", "@SurNam=PLN", "@IntSpc=1", "@IntVal=4", "@VerNon=1", "@SelObj", "#A0 #A1 #A2", "", "@Accept"))
-        Dim FstLin As Line = SpineRun.Obj(Of Line)("A0")
-        Dim SecLin As Line = SpineRun.Obj(Of Line)("A1")
-        Assert.Equal({11.0, 19.0, 15.0, 0.0}, {FstLin.StartPoint.Z, FstLin.EndPoint.Z, SecLin.StartPoint.Z, SecLin.EndPoint.Z})
-        Assert.Equal(10.5, SpineRun.Obj(Of Polyline)("A2").Elevation, 6)
+        Dim ElvLst As List(Of String) = Ents(Of Polyline3d)().Select(Function(CurPl3) String.Join(" ",
+            SupExtEntity.Points(CurPl3, New PointParms(-1.0#)).Select(Function(CurPnt) CurPnt.Z.ToString("0.#")))).ToList
+        Assert.Equal({"11 13 15 17 19", "15 17 19 0 0 0"}, ElvLst.Take(2).ToArray)
+        Assert.StartsWith("10.5 12.5 14.5 16.5 18.5 19.5", ElvLst(2))
     End Sub
 
     <Fact>
