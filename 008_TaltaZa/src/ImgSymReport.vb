@@ -45,7 +45,8 @@ Public Class ImgSymReport
                 ' For a single selection, SymLst.Text is the selected item's text, which is the
                 ' NamDic key.
                 OptDwg = NamDic.Item(SymLst.Text)
-                Dim NamBlk As BlockReference = OptDwg.GetObject(OpenMode.ForRead)
+                ' An INSERT or a POINT (the filter takes both), so its Position is read late bound.
+                Dim NamBlk As Object = OptDwg.GetObject(OpenMode.ForRead)
                 'Zoom to the first item of this block reference:
                 SupExtEditor.ZoomCenter(SupExtEditor.ActEdt, NamBlk.Position, 0)
                 'Wait for an Enter before continuing:
@@ -213,7 +214,8 @@ Public Class ImgSymReport
             For Each SymPar As KeyValuePair(Of String, ObjectId) In NamDic
                 Dim ImgLoc As New Point3d
                 Dim PicId As ObjectId = SymPar.Value
-                Dim PicBlk As BlockReference = PicId.GetObject(OpenMode.ForRead)
+                ' An INSERT or a POINT (the filter takes both), so its members are read late bound.
+                Dim PicBlk As Object = PicId.GetObject(OpenMode.ForRead)
                 If PicBlk.Hyperlinks.Count = 1 Then
                     Dim CurSym As New ImgInf
                     Dim HypDat As HyperLink = PicBlk.Hyperlinks(0)
@@ -240,8 +242,8 @@ Public Class ImgSymReport
                     CurSym.NorVal = PicBlk.Position.Y
                     CurSym.EasVal = PicBlk.Position.X
                     CurSym.ElvVal = PicBlk.Position.Z
-                    ' The block rotation is passed through Math2Azimuth for the Direction column.
-                    CurSym.AziVal = GenMath.Math2Azimuth(PicBlk.Rotation)
+                    ' The block rotation is passed through Math2Azimuth for the Direction column; a point has none.
+                    CurSym.AziVal = GenMath.Math2Azimuth(If(TypeOf PicBlk Is BlockReference, PicBlk.Rotation, 0))
                     '------------------------------------------------------------------------------------
                     'If we are in projection coordinate system, load the current point lat/long:
                     '------------------------------------------------------------------------------------

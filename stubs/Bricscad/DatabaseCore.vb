@@ -1027,8 +1027,8 @@ Namespace Teigha.DatabaseServices
         ''' the data of the applications the buffer names; an application given with no values is removed.</summary>
         Public Property XData As ResultBuffer
             Get
-                If XdaLst.Count = 0 Then Return Nothing
-                Return New ResultBuffer(XdaLst.ToArray())
+                If XdaSeen.Count = 0 Then Return Nothing
+                Return New ResultBuffer(XdaSeen.ToArray())
             End Get
             Set(value As ResultBuffer)
                 If value Is Nothing Then Exit Property
@@ -1059,6 +1059,13 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>XData as the API shows it: what is stored, and for an entity its hyperlinks (see Entity).</summary>
+        Friend Overridable ReadOnly Property XdaSeen As List(Of TypedValue)
+            Get
+                Return XdaLst
+            End Get
+        End Property
+
         ''' <summary>The XData of one application (1001 name first), or Nothing.</summary>
         Public Function GetXDataForApplication(applicationName As String) As ResultBuffer
             Dim AppDat As List(Of TypedValue) = XDataOf(applicationName)
@@ -1068,7 +1075,7 @@ Namespace Teigha.DatabaseServices
 
         Friend Function XDataOf(AppNam As String) As List(Of TypedValue)
             Dim ResLst As List(Of TypedValue) = Nothing
-            For Each TypVal As TypedValue In XdaLst
+            For Each TypVal As TypedValue In XdaSeen
                 If TypVal.TypeCode = 1001 Then
                     If ResLst IsNot Nothing Then Exit For
                     If String.Equals(CStr(TypVal.Value), AppNam, StringComparison.OrdinalIgnoreCase) Then ResLst = New List(Of TypedValue) From {TypVal}

@@ -38,9 +38,13 @@ Namespace Bricscad.StandIn
         Friend NextFile As String
         ''' <summary>The file dialog last seen on top, and when it was first seen.</summary>
         Private FilFrm As Form, FilSen As Date
+        ''' <summary>Browsers without an engine, and the timer that marks them loaded (see WatchBrowsers).</summary>
+        Private ReadOnly WebLst As New List(Of WebBrowser)
+        Private WebTmr As Threading.Timer
 
         Friend Function ShowModal(OwnWin As IWin32Window, FrmVal As Form) As DialogResult
             EnsureTimer()
+            WatchBrowsers(FrmVal)
             ModLst.Add(FrmVal)
             Try
                 FrmVal.StartPosition = FormStartPosition.CenterScreen
@@ -193,6 +197,30 @@ Namespace Bricscad.StandIn
             Finally
                 IsBusy = False
             End Try
+        End Sub
+
+        ''' <summary>Mono's WebBrowser is busy (IsBusy) until its engine reports the page loaded; there is
+        ''' no browser engine here (Mono's needs libgluezilla), so none ever does, and a form that waits for
+        ''' it pumps messages for ever (not even a WinForms timer ticks then). A thread marks the browsers of
+        ''' a shown dialog loaded, as a loaded page would.</summary>
+        Private Sub WatchBrowsers(CtlVal As Control)
+            If TypeOf CtlVal Is WebBrowser Then
+                SyncLock WebLst
+                    WebLst.Add(CType(CtlVal, WebBrowser))
+                    If WebTmr Is Nothing Then WebTmr = New Threading.Timer(AddressOf MarkBrowsers, Nothing, 20, 20)
+                End SyncLock
+            End If
+            For Each ChdVal As Control In CtlVal.Controls
+                WatchBrowsers(ChdVal)
+            Next
+        End Sub
+
+        Private Sub MarkBrowsers(StaVal As Object)
+            Dim RdyFld As FieldInfo = GetType(WebBrowserBase).GetField("documentReady", BindingFlags.Instance Or BindingFlags.NonPublic)
+            SyncLock WebLst
+                WebLst.RemoveAll(Function(W) W.IsDisposed)
+                If RdyFld IsNot Nothing Then WebLst.ForEach(Sub(W) RdyFld.SetValue(W, True))
+            End SyncLock
         End Sub
 
         ''' <summary>Runs an action from the form's message loop, so a dialog it opens is driven too.</summary>

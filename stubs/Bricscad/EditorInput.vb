@@ -477,9 +477,9 @@ Namespace Bricscad.EditorInput
                     Dim LayNam As String = If(EntVal.OwnerId = EntVal.Dbs.CurrentSpaceId, "Model", "Layout1")
                     Return WildMatch(LayNam, PatTxt)
                 Case 1001
-                    Return EntVal.XdaLst.Any(Function(X) X.TypeCode = 1001 AndAlso WildMatch(CStr(X.Value), PatTxt))
+                    Return EntVal.XdaSeen.Any(Function(X) X.TypeCode = 1001 AndAlso WildMatch(CStr(X.Value), PatTxt))
                 Case 1000
-                    Return EntVal.XdaLst.Any(Function(X) X.TypeCode = 1000 AndAlso WildMatch(CStr(X.Value), PatTxt))
+                    Return EntVal.XdaSeen.Any(Function(X) X.TypeCode = 1000 AndAlso WildMatch(CStr(X.Value), PatTxt))
                 Case Else
                     Return True
             End Select

@@ -95,6 +95,19 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The real API keeps an entity's hyperlinks in its XData, under the application PE_URL: here
+        ''' each hyperlink's name, then a {} list of its description and sub-location, after the stored XData.</summary>
+        Friend Overrides ReadOnly Property XdaSeen As List(Of TypedValue)
+            Get
+                If HplLst.Count = 0 OrElse XdaLst.Any(Function(X) X.TypeCode = 1001 AndAlso String.Equals(CStr(X.Value), "PE_URL", StringComparison.OrdinalIgnoreCase)) Then Return XdaLst
+                Dim SeeLst As New List(Of TypedValue)(XdaLst) From {New TypedValue(1001, "PE_URL")}
+                For Each HplVal As HyperLink In HplLst
+                    SeeLst.AddRange({New TypedValue(1000, HplVal.Name), New TypedValue(1002, "{"), New TypedValue(1000, HplVal.Description), New TypedValue(1000, HplVal.SubLocation), New TypedValue(1002, "}")})
+                Next
+                Return SeeLst
+            End Get
+        End Property
+
         ''' <summary>Layer name; the layer must exist in the drawing.</summary>
         Public Property Layer As String
             Get
