@@ -148,6 +148,15 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
+    Public Sub DetailReportOfAPickedFigureIsMadeAndTheDialogGoesOn()
+        ' * The report waits for its page: the dialog must come back to take the next line
+        Dim CmdOut As String = OpenRun(FigDwg, "FigDetRep|@FigSel|#2A|@ShoDis")
+        Assert.Contains("DS> Select Figure: #2A", CmdOut)
+        Assert.Contains("@ShoDis", CmdOut)
+        Assert.DoesNotContain("Error", CmdOut)
+    End Sub
+
+    <Fact>
     Public Sub DrawOffsetsBothSidesRaised()
         OpenRun(FigDwg, "FigDrwOfs|#2C||2|1|Both")
         Dim LinLst As List(Of Line) = AllOf(Of Line)()
