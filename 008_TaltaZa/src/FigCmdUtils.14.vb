@@ -352,9 +352,78 @@ Partial Module FigCmdUtils
 
         End Sub
 
+        ''' <summary>
+        ''' Deletes picked vertices of a figure (lightweight, 2D or 3D polyline) until Enter. A
+        ''' figure keeps two vertices at least; its handle and XData stay as they are.
+        ''' </summary>
         Public Shared Sub Delete()
 
             SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
+
+            Dim oFopt As New PromptEntityOptions(vbLf & "DS> Select Figure:")
+
+            oFopt.SetRejectMessage(vbLf & "DS> Selection Error !")
+            oFopt.AddAllowedClass(GetType(Polyline), True)
+            oFopt.AddAllowedClass(GetType(Polyline2d), True)
+            oFopt.AddAllowedClass(GetType(Polyline3d), True)
+            Dim oFres As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(oFopt)
+
+            If oFres.Status <> PromptStatus.OK Then Exit Sub
+
+            ' * Endpoint snap puts each pick on a vertex; the user's setting comes back at the end
+            Dim oObSnap As Int16 = CShort(Application.GetSystemVariable("OSMODE"))
+            Application.SetSystemVariable("OSMODE", 1)
+
+            Dim oDone As Boolean = False
+
+            ' * Every pick is one vertex; Enter or cancel ends the loop
+            Do Until oDone
+
+                Dim oPopt As New PromptPointOptions(vbCrLf & "DS> Vertex to Delete: ")
+                oPopt.AllowNone = True
+                Dim oPres As PromptPointResult = SupExtEditor.ActEdt.GetPoint(oPopt)
+
+                If oPres.Status = PromptStatus.OK Then
+
+                    Using oDBTrans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+
+                        Dim oEnt As Entity = DirectCast(oFres.ObjectId.GetObject(OpenMode.ForWrite), Entity)
+                        Dim oData As New List(Of Vertex3d)
+                        Dim oVtxIds As New List(Of ObjectId)
+
+                        ' * The vertices in figure order; a 2D or 3D polyline also gives its vertex objects
+                        If TypeOf oEnt Is Polyline Then
+                            oData = GenFigures.GetData(oEnt)
+                        Else
+                            For Each oVId As ObjectId In DirectCast(oEnt, IEnumerable)
+                                Dim oVtx As Object = oVId.GetObject(OpenMode.ForRead)
+                                oVtxIds.Add(oVId) : oData.Add(New Vertex3d(oVtx.Position))
+                            Next
+                        End If
+
+                        Dim oIndex As Integer = Vertex3dList.IndexOf(oData, oPres.Value)
+
+                        If oIndex < 0 Then
+                            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> No Vertex at Point !!!", True)
+                        ElseIf oData.Count < 3 Then
+                            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Figure keeps two Vertices at least !!!", True)
+                        ElseIf TypeOf oEnt Is Polyline Then
+                            DirectCast(oEnt, Polyline).RemoveVertexAt(oIndex)
+                        Else
+                            oVtxIds(oIndex).GetObject(OpenMode.ForWrite).Erase()
+                        End If
+
+                        oDBTrans.Commit()
+
+                    End Using
+
+                Else
+                    oDone = True
+                End If
+
+            Loop
+
+            Application.SetSystemVariable("OSMODE", oObSnap)
 
         End Sub
 

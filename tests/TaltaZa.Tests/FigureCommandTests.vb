@@ -282,11 +282,13 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub VertexEditZeroAndDeleteLeaveFigure()
-        ' * Both are left unfinished in the first commit: nothing to do but the zero message
-        Dim RunOut As String = OpenRun(SegDwg, "FigVtxEdt|#2A|10,0,0|50,0,30|Vertical|0|FigVtxDel")
+    Public Sub VertexEditZeroLeavesFigureAndDeleteRemovesPickedVertexKeepingTwo()
+        ' * Edit is left unfinished in the first commit: nothing to do but the zero message
+        Dim RunOut As String = OpenRun(SegDwg, "FigVtxEdt|#2A|10,0,0|50,0,30|Vertical|0|FigVtxDel|#2C|20,20||FigVtxDel|#2A|10,0|")
         Assert.Contains("DS> Value Zero, Nothing to Do !!!", RunOut)
         Assert.Equal({New Point3d(10, 0, 0), New Point3d(50, 0, 30)}, Vtx("2A").ToArray)
+        Assert.Contains("DS> Figure keeps two Vertices at least !!!", RunOut)
+        Assert.Equal({New Point3d(0, 20, 0), New Point3d(20, 40, 0), New Point3d(0, 40, 0)}, Vtx("2C").ToArray)
     End Sub
 
     <Fact>
