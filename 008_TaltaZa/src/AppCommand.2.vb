@@ -835,7 +835,7 @@ Partial Public Class AppCommand
                                 FltVal = SelRows(0)(FltFld)
                                 Select Case FltWrd(0)
                                   Case "Double"
-                                    FltTxt = Format(FltVal, FormatStr(CInt(FltWrd(1)), False))
+                                    FltTxt = Format(GenStrings.ToDouble(FltVal), FormatStr(CInt(FltWrd(1)), False))
                                   Case "Integer"
                                     FltTxt = FltVal
                                   Case "Station"

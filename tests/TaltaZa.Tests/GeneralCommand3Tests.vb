@@ -126,15 +126,18 @@ Public Class GeneralCommand3Tests
     End Sub
 
     <Fact>
-    Public Sub EntDatTblFillsTheLinkedTableFromTheObjectsDataLeavingAColumnWithoutSourceEmpty()
+    Public Sub EntDatTblFillsTheLinkedTableFromDataAndPropertiesLeavingAColumnWithoutSourceEmpty()
         DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "EntDatTbl", "TblUpd", False)
-        SpineRun.OpenRun(LotDwg & vbLf & "ACAD_TABLE handle=50 position=0,50,0 rows=3,3,3 columns=20,20 cell.0.0=Lots cell.1.0=Lot cell.1.1=Area",
-                         Lf("EntDatTbl", "@TblLod", "#50", "@DxfTyp=LWPOLYLINE", "@WrkGrd[0,ColSrc]=XD¦DSMW_XDATA.NAME", "@TblUpd", "@TblSav"))
+        SpineRun.OpenRun(LotDwg & vbLf & "ACAD_TABLE handle=50 position=0,50,0 rows=3,3,3 columns=20,20,20 cell.0.0=Lots cell.1.0=Lot cell.1.1=Area cell.1.2=Note",
+                         Lf("EntDatTbl", "@TblLod", "#50", "@DxfTyp=LWPOLYLINE", "@WrkGrd[0,ColSrc]=XD¦DSMW_XDATA.NAME",
+                            "@WrkGrd[1,ColTyp]=Double", "@WrkGrd[1,ColDec]=1", "@WrkGrd[1,ColSrc]=CP¦Area", "@TblUpd", "@TblSav"))
         Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             Dim TblObj As Table = SpineRun.Obj(Of Table)("50")
             Assert.Equal(4, TblObj.Rows.Count)
             Assert.Equal({"Lot1", "Lot2"}, {TblObj.Cells(2, 0).TextString, TblObj.Cells(3, 0).TextString})
-            Assert.Equal("", TblObj.Cells(2, 1).TextString)
+            ' * The property's text read as a number at the column's decimals (areas 100 and 50)
+            Assert.Equal({"100.0", "50.0"}, {TblObj.Cells(2, 1).TextString, TblObj.Cells(3, 1).TextString})
+            Assert.Equal("", TblObj.Cells(2, 2).TextString)
         End Using
     End Sub
 
