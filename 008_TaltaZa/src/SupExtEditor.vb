@@ -285,11 +285,19 @@ Public Module SupExtEditor
         DrwLst.Add(DrwEnt)
     End Sub
 
-    ''' <summary>Show the details of the survey point at a location on the command line</summary>
+    ''' <summary>
+    ''' Show the details of the survey point at a location on the command line; inside a transparent
+    ''' command (FFV) the location answers the prompt of the command it interrupted.
+    ''' </summary>
     Public Function PumpPntString(CurEdt As Editor, PntLoc As Point3d) As Boolean
         PumpPntString = False
         ' * The origin stands for "no point symbol here"
         If Not SupExtPoint3d.IsValid(PntLoc) Then Exit Function
+        If (CInt(Application.GetSystemVariable("CMDACTIVE")) And 2) <> 0 Then
+            Dim InvCul As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            CurEdt.Document.SendStringToExecute(PntLoc.X.ToString(InvCul) & "," & PntLoc.Y.ToString(InvCul) & "," & PntLoc.Z.ToString(InvCul) & " ", True, False, False)
+            Return True
+        End If
         ' * Find the point symbol at the location
         For Each CurPnt As SurveyPoint In Points.GetAll
             If CurPnt.Location.IsEqualTo(PntLoc) Then

@@ -56,6 +56,8 @@ Namespace Bricscad.StandIn
 
         ''' <summary>The command running now (CMDNAMES), or "".</summary>
         Friend CurrentCommand As String = ""
+        ''' <summary>How many transparent commands run inside a waiting prompt now (CMDACTIVE 2).</summary>
+        Friend TransparentDepth As Integer
         Friend LastPoint As Point3d
         ' * End and end direction of the last segment LINE or ARC drew, and in which drawing (kept when it is erased)
         Private LstSegDbs As Database, LstSegEnd As Point3d, LstSegDir As Vector3d
@@ -325,7 +327,12 @@ Namespace Bricscad.StandIn
             End If
             Dim PndCnt As Integer = PendQ.Count
             Dim OutCmd As String = CurrentCommand
-            RunCommand(CmdNam)
+            TransparentDepth += 1
+            Try
+                RunCommand(CmdNam)
+            Finally
+                TransparentDepth -= 1
+            End Try
             ' * Only what the transparent command sent answers the prompt; what was queued before waits
             For Idx As Integer = PendQ.Count - 1 To PndCnt Step -1
                 FrontQ.AddFirst(PendQ(Idx))

@@ -35,7 +35,7 @@ Namespace Bricscad.StandIn
             {"VIEWTWIST", 0.0}}
 
         ''' <summary>Computed, read-only variables.</summary>
-        Private ReadOnly RdoNam As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"CMDNAMES", "DWGNAME", "DWGPREFIX", "_VERNUM", "ACADVER", "PRODUCT", "_PKSER", "USERNAME"}
+        Private ReadOnly RdoNam As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"CMDNAMES", "CMDACTIVE", "DWGNAME", "DWGPREFIX", "_VERNUM", "ACADVER", "PRODUCT", "_PKSER", "USERNAME"}
 
         Private ReadOnly AppVar As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
@@ -56,6 +56,7 @@ Namespace Bricscad.StandIn
             Dim ActDoc As ApplicationServices.Document = ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Select Case VarNam.ToUpperInvariant
                 Case "CMDNAMES" : Return Host.CurrentCommand
+                Case "CMDACTIVE" : Return CShort(If(Host.CurrentCommand = "", 0, 1) + If(Host.TransparentDepth > 0, 2, 0))
                 Case "DWGNAME" : Return If(ActDoc Is Nothing, "", IO.Path.GetFileName(ActDoc.Name))
                 Case "DWGPREFIX"
                     If ActDoc Is Nothing Then Return ""

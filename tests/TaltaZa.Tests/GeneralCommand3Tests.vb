@@ -145,14 +145,15 @@ Public Class GeneralCommand3Tests
 
     <Fact>
     Public Sub FfvFollowsTheFigureFromEntryToExitInsideARunningCommand()
-        Dim PntDwg As String = "BLOCK handle=50 name=PNT" & vbLf & "ATTDEF owner=50 tag=POINT prompt=Point text=1 position=0.5,0.5,0 height=0.5" & vbLf &
-            String.Join(vbLf, {"0,0,10", "100,0,20", "100,100,30"}.Select(Function(PosTxt, PntIdx) "INSERT handle=" & (42 + PntIdx).ToString("X") & " block=PNT position=" & PosTxt & vbLf &
-                                                                          "ATTRIB owner=" & (42 + PntIdx).ToString("X") & " tag=POINT text=" & (PntIdx + 1) & " position=" & PosTxt & " height=0.5")) & vbLf &
-            "POLYLINE3D handle=60 v=0,0,10 v=100,0,20 v=100,100,30"
-        ' * At the running LINE's prompt: the exit first in the figure is followed backwards; a pick off the vertices is refused
-        Dim CmdOut As String = SpineRun.OpenRun(PntDwg, Lf("LINE", "'FFV", "#60", "100,100", "0,0", "'FFV", "#60", "0,0", "50,50", "*CANCEL*"))
-        Assert.Matches("DS> Following \(AcDb3dPolyline\) Object \(3\) Total Points\.\s+DS> Point: 3 [^\n]*\s+DS> Point: 2 [^\n]*\s+DS> Point: 1 ", CmdOut)
+        ' * At the running LINE's prompt: the exit first in the figure is followed backwards, its vertices
+        ' * answering LINE's prompts; a pick off the vertices is refused
+        Dim CmdOut As String = SpineRun.OpenRun("POLYLINE3D handle=60 v=0,0,10 v=100,0,20 v=100,100,30",
+                                                Lf("LINE", "'FFV", "#60", "100,100", "0,0", "'FFV", "#60", "0,0", "50,50", "*CANCEL*"))
+        Assert.Contains("DS> Following (AcDb3dPolyline) Object (3) Total Points.", CmdOut)
         Assert.Contains("DS> Could not find figure entry/exit points !!!", CmdOut)
+        Assert.Equal({"100,100,30 100,0,20", "100,0,20 0,0,10"},
+                     Ents(Of Line)().Select(Function(CurLin) String.Format(Globalization.CultureInfo.InvariantCulture, "{0},{1},{2} {3},{4},{5}",
+                         CurLin.StartPoint.X, CurLin.StartPoint.Y, CurLin.StartPoint.Z, CurLin.EndPoint.X, CurLin.EndPoint.Y, CurLin.EndPoint.Z)).ToArray)
     End Sub
 
     ' ------------------------------------------------------------------ images
