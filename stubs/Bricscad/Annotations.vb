@@ -594,6 +594,27 @@ Namespace Teigha.DatabaseServices
             VtxLst = VtxLst.Select(Function(P) Mat.Apply(P)).ToList()
             If MtxVal IsNot Nothing Then MtxVal.ApplyTransform(Mat)
         End Sub
+
+        ''' <summary>The vertices as v=, the MText's own keys as mtext.KEY=.</summary>
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            For Each PntVal As Point3d In VtxLst
+                Wtr.Add("v", PntVal)
+            Next
+            If MtxVal Is Nothing Then Return
+            Dim MtxWtr As New PropWriter
+            MtxVal.WriteProps(MtxWtr)
+            For Each Kvp As KeyValuePair(Of String, String) In MtxWtr.PrpLst
+                Wtr.Add("mtext." & Kvp.Key, Kvp.Value)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "v" Then VtxLst.Add(PropWriter.ToPoint(Val)) : Return True
+            If Not Key.StartsWith("mtext.") Then Return MyBase.ReadProp(Key, Val)
+            If MtxVal Is Nothing Then MtxVal = New MText
+            Return MtxVal.ReadProp(Key.Substring(6), Val)
+        End Function
     End Class
 
     ''' <summary>A leader: a polyline of vertices with an annotation object.</summary>
@@ -648,6 +669,23 @@ Namespace Teigha.DatabaseServices
         Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
             VtxLst = VtxLst.Select(Function(P) Mat.Apply(P)).ToList()
         End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            For Each PntVal As Point3d In VtxLst
+                Wtr.Add("v", PntVal)
+            Next
+            If Not AnnIdn.IsNull Then Wtr.Add("annotation", AnnIdn.Handle.ToString)
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            Select Case Key
+                Case "v" : VtxLst.Add(PropWriter.ToPoint(Val))
+                Case "annotation" : AnnIdn = New ObjectId(DrawingFile.Loading, Convert.ToInt64(Val, 16))
+                Case Else : Return MyBase.ReadProp(Key, Val)
+            End Select
+            Return True
+        End Function
     End Class
 
     ''' <summary>Base of dimensions: text override and style.</summary>
@@ -682,6 +720,16 @@ Namespace Teigha.DatabaseServices
         Public Property Dimse2 As Boolean
         Public Property Dimtih As Boolean = True
         Public Property Dimtoh As Boolean = True
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            If DimTxt <> "" Then Wtr.Add("text", DimTxt)
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "text" Then DimTxt = Val : Return True
+            Return MyBase.ReadProp(Key, Val)
+        End Function
     End Class
 
     ''' <summary>An aligned dimension between two extension line points.</summary>
@@ -740,6 +788,23 @@ Namespace Teigha.DatabaseServices
         Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
             PntA = Mat.Apply(PntA) : PntB = Mat.Apply(PntB) : DimPnt = Mat.Apply(DimPnt)
         End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            Wtr.Add("xline1", PntA)
+            Wtr.Add("xline2", PntB)
+            Wtr.Add("dimline", DimPnt)
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            Select Case Key
+                Case "xline1" : PntA = PropWriter.ToPoint(Val)
+                Case "xline2" : PntB = PropWriter.ToPoint(Val)
+                Case "dimline" : DimPnt = PropWriter.ToPoint(Val)
+                Case Else : Return MyBase.ReadProp(Key, Val)
+            End Select
+            Return True
+        End Function
     End Class
 
     ''' <summary>A geographic position marker: a point with a label.</summary>

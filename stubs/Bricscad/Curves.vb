@@ -1600,6 +1600,18 @@ Namespace Teigha.DatabaseServices
                 FitPts(PntIdx) = Mat.Apply(FitPts(PntIdx))
             Next
         End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            For Each FitPnt As Point3d In FitPts
+                Wtr.Add("fit", FitPnt)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "fit" Then FitPts.Add(PropWriter.ToPoint(Val)) : Return True
+            Return MyBase.ReadProp(Key, Val)
+        End Function
     End Class
 
 End Namespace

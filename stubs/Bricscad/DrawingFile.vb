@@ -43,7 +43,9 @@
 '     3DFACE v=P v=P v=P v=P     POSITIONMARKER position=P text=S
 '     SORTENTS    entity=H ... (the draw order of its block, first drawn first; owner= the block's xdict)
 '     AECC_VIEWFRAME name=S v=P v=P v=P v=P   (a Civil view frame: its outline corners and name)
-'     MULTILEADER, LEADER, DIMENSION: only the common keys are kept so far
+'     MULTILEADER v=P ... mtext.KEY=V ... (its MText's MTEXT keys)    LEADER v=P ... [annotation=H]
+'     DIMENSION   xline1=P xline2=P dimline=P [text=S]    3DSOLID v=P ... (bottom outline, then top)
+'     MLINE       scale=F vertex=P ... [closed=1]    MLINESTYLE name=S    SPLINE fit=P ...    WIPEOUT v=P ...
 '
 ' Example:   LINE handle=2A layer=0 start=0,0,0 end=10,0,0 x1001=DSMW_UPDATE x1000=CLM
 
@@ -197,7 +199,8 @@ Namespace Bricscad.StandIn
             {"XRECORD", GetType(Xrecord)}, {"GROUP", GetType(Group)}, {"LAYOUT", GetType(Layout)}, {"IMAGE", GetType(RasterImage)}, {"IMAGEDEF", GetType(RasterImageDef)},
             {"ACAD_TABLE", GetType(Table)}, {"MULTILEADER", GetType(MLeader)}, {"LEADER", GetType(Leader)},
             {"DIMENSION", GetType(AlignedDimension)}, {"POSITIONMARKER", GetType(GeoPositionMarker)}, {"3DFACE", GetType(Face)}, {"SORTENTS", GetType(DrawOrderTable)},
-            {"AECC_VIEWFRAME", GetType(ViewFrame)}}
+            {"AECC_VIEWFRAME", GetType(ViewFrame)}, {"3DSOLID", GetType(Solid3d)}, {"MLINE", GetType(Mline)}, {"MLINESTYLE", GetType(MlineStyle)},
+            {"SPLINE", GetType(Spline)}, {"WIPEOUT", GetType(Wipeout)}}
 
         ''' <summary>The database being read (ReadProp uses it to make ids).</summary>
         Friend Loading As Database

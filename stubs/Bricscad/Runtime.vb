@@ -168,7 +168,8 @@ Namespace Teigha.Runtime
             {"Solid3d", {"AcDb3dSolid", "3DSOLID"}}, {"Hatch", {"AcDbHatch", "HATCH"}}, {"MPolygon", {"AcDbMPolygon", "MPOLYGON"}}, {"DBObject", {"AcDbObject", ""}},
             {"RasterImage", {"AcDbRasterImage", "IMAGE"}}, {"RasterImageDef", {"AcDbRasterImageDef", "IMAGEDEF"}},
             {"SubDMesh", {"AcDbSubDMesh", "MESH"}},
-            {"Mline", {"AcDbMline", "MLINE"}}}
+            {"Mline", {"AcDbMline", "MLINE"}}, {"MlineStyle", {"AcDbMlineStyle", "MLINESTYLE"}}, {"Spline", {"AcDbSpline", "SPLINE"}},
+            {"Wipeout", {"AcDbWipeout", "WIPEOUT"}}}
 
         Private Shared ReadOnly ClsCch As New Dictionary(Of Type, RXClass)
 

@@ -177,6 +177,18 @@ Namespace Teigha.DatabaseServices
         Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
             HulPts = HulPts.Select(Function(P) Mat.Apply(P)).ToList()
         End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            For Each HulPnt As Point3d In HulPts
+                Wtr.Add("v", HulPnt)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "v" Then HulPts.Add(PropWriter.ToPoint(Val)) : Return True
+            Return MyBase.ReadProp(Key, Val)
+        End Function
     End Class
 
     ''' <summary>A wipeout: a closed boundary in a plane (the stand-in masks nothing).</summary>
@@ -202,6 +214,18 @@ Namespace Teigha.DatabaseServices
         Friend Overrides Sub ApplyTransform(Mat As Matrix3d)
             BndPts = BndPts.Select(Function(P) Mat.Apply(P)).ToList()
         End Sub
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            MyBase.WriteProps(Wtr)
+            For Each BndPnt As Point3d In BndPts
+                Wtr.Add("v", BndPnt)
+            Next
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "v" Then BndPts.Add(PropWriter.ToPoint(Val)) : Return True
+            Return MyBase.ReadProp(Key, Val)
+        End Function
     End Class
 
     Public Enum MlineJustification
@@ -314,12 +338,14 @@ Namespace Teigha.DatabaseServices
             For Each VtxPnt As Point3d In VtxLst
                 Wtr.Add("vertex", VtxPnt)
             Next
+            If CloFlg Then Wtr.Add("closed", "1")
         End Sub
 
         Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
             Select Case Key
                 Case "scale" : SclVal = PropWriter.ToDouble(Val)
                 Case "vertex" : VtxLst.Add(PropWriter.ToPoint(Val))
+                Case "closed" : CloFlg = (Val = "1")
                 Case Else : Return MyBase.ReadProp(Key, Val)
             End Select
             Return True
@@ -385,6 +411,15 @@ Namespace Teigha.DatabaseServices
         Public Property EndRoundCap As Boolean
         Public Property Filled As Boolean
         Public ReadOnly Property Elements As New MlineStyleElementCollection
+
+        Friend Overrides Sub WriteProps(Wtr As PropWriter)
+            Wtr.Add("name", Name)
+        End Sub
+
+        Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
+            If Key = "name" Then Name = Val : Return True
+            Return False
+        End Function
     End Class
 
     ''' <summary>A 2D solid: a filled face of three or four corners (the fourth equals the third for a triangle).</summary>

@@ -129,7 +129,9 @@ Public Class ProfilePipeImageTests
 
     <Fact>
     Public Sub SegmentPropertiesListEndsLengthAndSlope()
-        NetRun("")
+        ' * The network as a saved and reopened drawing keeps it
+        Dim DwgFil As String = Path.Combine(Path.GetTempPath, "pipe_saved.dwg")
+        Assert.DoesNotContain("Error", NetRun("SAVEAS " & DwgFil & vbLf & "OPEN " & DwgFil))
         Dim RunOut As String = HostRun.Run("PipSegPrp" & vbLf & "#" & HandleOf("NAME¦P1"))
         Assert.Contains("DS> From: S1  To: S2", RunOut)
         Assert.Contains("DS> Length: 100.000  Size: 0.300  Type: Cylinder", RunOut)
@@ -159,10 +161,11 @@ Public Class ProfilePipeImageTests
 
     <Fact>
     Public Sub SolidsDrawnForEveryPipeAndStructureOnce()
-        NetRun("PipDrwSol" & vbLf & "ALL" & vbLf & vbLf)
+        Dim DwgFil As String = Path.Combine(Path.GetTempPath, "pipe_solids.dwg")
+        Assert.DoesNotContain("Error", NetRun("PipDrwSol" & vbLf & "ALL" & vbLf & vbLf & "SAVEAS " & DwgFil & vbLf & "OPEN " & DwgFil))
         Dim RunOut As String = HostRun.Run("PipDrwSol" & vbLf & "ALL" & vbLf & vbLf)
         Assert.Contains("DS> Solids Drawn: (4) Pipes, (6) Structures", RunOut)
-        ' * A second run replaces the solids of the first
+        ' * A second run, in the saved and reopened drawing, replaces the solids of the first
         Assert.Equal(10, HostRun.Run("DUMP").Split(CChar(vbLf)).Count(Function(DmpLin) DmpLin.StartsWith("3DSOLID")))
     End Sub
 
