@@ -1112,6 +1112,13 @@ Namespace Teigha.DatabaseServices
             If erasing AndAlso ErsFlg Then Throw New Teigha.Runtime.Exception(ErrorStatus.WasErased)
             TouchMe()
             ErsFlg = erasing
+            ' * A block reference's attributes go (and come back) with it
+            Dim BlkRef As BlockReference = TryCast(Me, BlockReference)
+            If BlkRef Is Nothing Then Return
+            For Each AttIdn As ObjectId In BlkRef.AttLst
+                Dim AttObj As DBObject = Nothing
+                If Dbs.ObjTbl.TryGetValue(AttIdn.Hnd, AttObj) AndAlso AttObj.ErsFlg <> erasing Then AttObj.Erase(erasing)
+            Next
         End Sub
 
         Public Sub UpgradeOpen()

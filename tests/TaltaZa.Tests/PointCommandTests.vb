@@ -259,6 +259,10 @@ Public Class PointCommandTests
         ' * Point 3 (2C) goes, the coincident point numbered 2 stays
         Assert.False(PntNow().ContainsKey("3"))
         Assert.Equal(1, Ents(Of BlockReference)().Where(Function(BlkRef) BlkRef.Position.Y > 100).Count)
+        ' * The erased point's attributes went with it: the saved drawing opens again
+        Dim DwgFil As String = Path.Combine(Path.GetTempPath, "pntdup_saved.dwg")
+        Assert.DoesNotContain("Error", HostRun.Run("SAVEAS " & DwgFil & vbLf & "OPEN " & DwgFil))
+        Assert.False(PntNow().ContainsKey("3"))
     End Sub
 
     <Fact>
