@@ -31,10 +31,17 @@ Namespace Teigha.DatabaseServices
             Return RecLst.Contains(id) AndAlso Not id.IsErased
         End Function
 
-        ''' <summary>Adds a record; the name must be new.</summary>
+        ''' <summary>Adds a record; the name must be new. A block named *U is anonymous: it is named *U1, *U2, ...</summary>
         Public Function Add(value As SymbolTableRecord) As ObjectId
             If Dbs Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotInDatabase)
             If String.IsNullOrEmpty(value.Name) Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidSymbolTableName")
+            If TypeOf Me Is BlockTable AndAlso String.Equals(value.Name, "*U", StringComparison.OrdinalIgnoreCase) Then
+                Dim AnoNum As Integer = 1
+                Do While Has("*U" & AnoNum)
+                    AnoNum += 1
+                Loop
+                value.RecNam = "*U" & AnoNum
+            End If
             If Has(value.Name) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateKey, "eDuplicateRecordName")
             Return AddRecord(value)
         End Function

@@ -90,6 +90,9 @@ Public Class ProjectTreeTests
             ' * The middle letter stands 0.75 above the curve at x 20
             Assert.Equal(New Point3d(20, 0.75, 0), TxtLst(2).Position + TxtRef.Position.GetAsVector)
         End Using
+        ' * A second text gets an anonymous block of its own
+        Assert.Contains("DS> Text Placed along Curve.", HostRun.Run("DrwTxtAlo" & vbLf & "25,0" & vbLf & "BYE" & vbLf & "1" & vbLf & "Below"))
+        Assert.Equal(2, Ents(Of BlockReference)().Select(Function(CurRef) CurRef.Name).Distinct.Count)
     End Sub
 
     <Fact>
