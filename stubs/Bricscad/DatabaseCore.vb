@@ -629,6 +629,7 @@ Namespace Teigha.DatabaseServices
             Dim BlkIdn As ObjectId = TableEntry(BlkTbl, blockName)
             If Not BlkIdn.IsNull Then Return BlkIdn
             Dim BlkRec As New BlockTableRecord With {.Name = blockName, .Origin = CType(dataBase.HdrVar("INSBASE"), Point3d)}
+            BlkRec.DynLst.AddRange(CType(dataBase.ObjTbl(dataBase.CurrentSpaceId.Hnd), BlockTableRecord).DynLst)
             BlkIdn = CType(ObjTbl(BlkTbl.Hnd), BlockTable).AddRecord(BlkRec)
             For Each SrcEnt As Entity In dataBase.ModelEntities()
                 Dim CpyEnt As Entity = CType(SrcEnt.Clone(), Entity)

@@ -31,9 +31,12 @@
 '     POINT       position=P
 '     TEXT        position=P height=F text=S [rotation=A] [style=NAME] [alignment=P hmode=N vmode=N]
 '     MTEXT       location=P height=F contents=S [width=F] [rotation=A] [attachment=TopLeft|...]
-'     INSERT      block=NAME position=P [rotation=A] [scale=x,y,z]
+'     INSERT      block=NAME position=P [rotation=A] [scale=x,y,z] [dynblock=NAME dynprop=NAME|VALUE ...]
+'                 (a dynamic block's reference: its own anonymous block, the dynamic block, its values)
 '     ATTRIB      owner=INSERT-HANDLE tag=S text=S position=P height=F ...   ATTDEF  tag=S prompt=S text=S ...
-'     BLOCK       name=S [origin=P] [comments=S]     (entities of the block name it as owner)
+'     BLOCK       name=S [origin=P] [comments=S] [dynprop=NAME|DEFAULT ...]   (entities of the block name it
+'                 as owner; dynprop declares a dynamic property; a block file declares them on its
+'                 BLOCK name=*Model_Space line)
 '     LAYER       name=S color=C [linetype=NAME] [frozen=1] [off=1] [locked=1] [description=S]
 '     LTYPE name=S [comments=S]   STYLE name=S   APPID name=S   DIMSTYLE name=S   VIEW name=S
 '     BLOCKTABLE LAYERTABLE LTYPETABLE STYLETABLE APPIDTABLE DIMSTYLETABLE VIEWTABLE   (the tables)
@@ -117,6 +120,14 @@ Namespace Bricscad.StandIn
                     Return New TypedValue(Cod, New ObjectId(DrawingFile.Loading, Convert.ToInt64(Txt, 16)))
                 Case Else : Return New TypedValue(Cod, Txt)
             End Select
+        End Function
+
+        ''' <summary>A dynamic block property NAME|VALUE: a number value as a Double, else as text.</summary>
+        Friend Shared Function ToDynProp(Txt As String) As KeyValuePair(Of String, Object)
+            Dim BarPos As Integer = Txt.IndexOf("|"c)
+            Dim ValTxt As String = Txt.Substring(BarPos + 1), NumVal As Double
+            Dim PrpVal As Object = If(Double.TryParse(ValTxt, NumberStyles.Float, CultureInfo.InvariantCulture, NumVal), CObj(NumVal), ValTxt)
+            Return New KeyValuePair(Of String, Object)(Txt.Substring(0, BarPos), PrpVal)
         End Function
 
         ''' <summary>The pairs as text, values quoted where needed.</summary>

@@ -1049,6 +1049,8 @@ Namespace Teigha.DatabaseServices
         Friend BlkRot As Double
         Friend SclFac As New Scale3d(1, 1, 1)
         Friend AttLst As New List(Of ObjectId)
+        Friend DynIdn As ObjectId
+        Friend DynDic As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         Friend Sub New()
         End Sub
@@ -1101,24 +1103,60 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>The dynamic block the reference was made from; its own (anonymous) block once a property changed.</summary>
         Public ReadOnly Property DynamicBlockTableRecord As ObjectId
             Get
-                Return BlkIdn
+                Return If(DynIdn.IsNull, BlkIdn, DynIdn)
             End Get
         End Property
 
+        ''' <summary>A reference to a block that declares dynamic properties.</summary>
         Public ReadOnly Property IsDynamicBlock As Boolean
             Get
-                Return False
+                Return DynamicRecord() IsNot Nothing AndAlso DynamicRecord().DynLst.Count > 0
             End Get
         End Property
 
-        ''' <summary>The stand-in has no dynamic blocks: always an empty collection.</summary>
+        ''' <summary>The properties the dynamic block declares, with this reference's values.</summary>
         Public ReadOnly Property DynamicBlockReferencePropertyCollection As DynamicBlockReferencePropertyCollection
             Get
-                Return New DynamicBlockReferencePropertyCollection
+                Dim PrpCol As New DynamicBlockReferencePropertyCollection
+                If Not IsDynamicBlock Then Return PrpCol
+                For Each DynPrp As KeyValuePair(Of String, Object) In DynamicRecord().DynLst
+                    PrpCol.Add(New DynamicBlockReferenceProperty(Me, DynPrp.Key))
+                Next
+                Return PrpCol
             End Get
         End Property
+
+        Private Function DynamicRecord() As BlockTableRecord
+            Dim DynRec As ObjectId = DynamicBlockTableRecord
+            If Not DynRec.IsValid Then Return Nothing
+            Return TryCast(DynRec.Dbs.ObjTbl(DynRec.Hnd), BlockTableRecord)
+        End Function
+
+        ''' <summary>A dynamic property's value: the reference's own, else the block's default.</summary>
+        Friend Function DynamicValue(PrpNam As String) As Object
+            Dim PrpVal As Object = Nothing
+            If DynDic.TryGetValue(PrpNam, PrpVal) Then Return PrpVal
+            Return DynamicRecord().DynLst.First(Function(P) String.Equals(P.Key, PrpNam, StringComparison.OrdinalIgnoreCase)).Value
+        End Function
+
+        ''' <summary>Sets a dynamic property; the first change gives the reference an anonymous copy of the block as its own.</summary>
+        Friend Sub SetDynamic(PrpNam As String, PrpVal As Object)
+            TouchMe()
+            If DynIdn.IsNull AndAlso Dbs IsNot Nothing Then
+                Dim DynRec As BlockTableRecord = DynamicRecord()
+                Dim AnoRec As New BlockTableRecord With {.Name = "*U", .Origin = DynRec.OrgPnt}
+                CType(Dbs.ObjTbl(Dbs.BlkTbl.Hnd), BlockTable).Add(AnoRec)
+                For Each EntIdn As ObjectId In DynRec
+                    AnoRec.AppendEntity(CType(Dbs.ObjTbl(EntIdn.Hnd).Clone(), Entity))
+                Next
+                DynIdn = BlkIdn
+                BlkIdn = AnoRec.ObjectId
+            End If
+            DynDic(PrpNam) = PrpVal
+        End Sub
 
         ''' <summary>Copies of the block's entities placed by the reference's transform (not in a database).</summary>
         Public Sub Explode(entitySet As DBObjectCollection)
@@ -1218,6 +1256,10 @@ Namespace Teigha.DatabaseServices
             Wtr.Add("position", PosPnt)
             If BlkRot <> 0 Then Wtr.Add("rotation", BlkRot)
             If SclFac.X <> 1 OrElse SclFac.Y <> 1 OrElse SclFac.Z <> 1 Then Wtr.Add("scale", New Point3d(SclFac.X, SclFac.Y, SclFac.Z))
+            If Not DynIdn.IsNull Then Wtr.Add("dynblock", CType(Dbs.ObjTbl(DynIdn.Hnd), SymbolTableRecord).Name)
+            For Each DynPrp As KeyValuePair(Of String, Object) In DynDic
+                Wtr.Add("dynprop", DynPrp.Key & "|" & PropWriter.ValueText(DynPrp.Value))
+            Next
         End Sub
 
         Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
@@ -1228,6 +1270,12 @@ Namespace Teigha.DatabaseServices
                                           BlkIdn = LodDbs.TableEntry(LodDbs.BlkTbl, Val)
                                           If BlkIdn.IsNull Then Throw New FormatException("Unknown block " & Val)
                                       End Sub)
+                Case "dynblock"
+                    Dim LodDbs As Database = DrawingFile.Loading
+                    DrawingFile.Later(Sub() DynIdn = LodDbs.TableEntry(LodDbs.BlkTbl, Val))
+                Case "dynprop"
+                    Dim DynPrp As KeyValuePair(Of String, Object) = PropWriter.ToDynProp(Val)
+                    DynDic(DynPrp.Key) = DynPrp.Value
                 Case "position" : PosPnt = PropWriter.ToPoint(Val)
                 Case "rotation" : BlkRot = PropWriter.ToDouble(Val)
                 Case "scale"
@@ -1256,11 +1304,27 @@ Namespace Teigha.DatabaseServices
         End Sub
     End Class
 
-    ''' <summary>A property of a dynamic block reference (the stand-in has none).</summary>
+    ''' <summary>A property of a dynamic block reference: its value is the reference's.</summary>
     Public Class DynamicBlockReferenceProperty
-        Public Property PropertyName As String
+
+        Private ReadOnly BlkRef As BlockReference
+
+        Friend Sub New(OwnRef As BlockReference, PrpNam As String)
+            BlkRef = OwnRef
+            PropertyName = PrpNam
+        End Sub
+
+        Public ReadOnly Property PropertyName As String
+        Public ReadOnly Property [ReadOnly] As Boolean
+
         Public Property Value As Object
-        Public Property [ReadOnly] As Boolean
+            Get
+                Return BlkRef.DynamicValue(PropertyName)
+            End Get
+            Set(value As Object)
+                BlkRef.SetDynamic(PropertyName, value)
+            End Set
+        End Property
     End Class
 
     Public Class DynamicBlockReferencePropertyCollection

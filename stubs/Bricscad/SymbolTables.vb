@@ -141,6 +141,8 @@ Namespace Teigha.DatabaseServices
         Friend EntLst As New List(Of ObjectId)
         Friend OrgPnt As Point3d
         Friend CmtTxt As String = ""
+        ''' <summary>The dynamic properties the block declares, with their default values.</summary>
+        Friend DynLst As New List(Of KeyValuePair(Of String, Object))
 
         ''' <summary>The draw order of the block's entities, kept in its extension dictionary (ACAD_SORTENTS).</summary>
         Public ReadOnly Property DrawOrderTableId As ObjectId
@@ -216,12 +218,16 @@ Namespace Teigha.DatabaseServices
             MyBase.WriteProps(Wtr)
             If Not OrgPnt.IsEqualTo(Point3d.Origin) Then Wtr.Add("origin", OrgPnt)
             If CmtTxt <> "" Then Wtr.Add("comments", CmtTxt)
+            For Each DynPrp As KeyValuePair(Of String, Object) In DynLst
+                Wtr.Add("dynprop", DynPrp.Key & "|" & Bricscad.StandIn.PropWriter.ValueText(DynPrp.Value))
+            Next
         End Sub
 
         Friend Overrides Function ReadProp(Key As String, Val As String) As Boolean
             Select Case Key
                 Case "origin" : OrgPnt = Bricscad.StandIn.PropWriter.ToPoint(Val)
                 Case "comments" : CmtTxt = Val
+                Case "dynprop" : DynLst.Add(Bricscad.StandIn.PropWriter.ToDynProp(Val))
                 Case Else : Return MyBase.ReadProp(Key, Val)
             End Select
             Return True

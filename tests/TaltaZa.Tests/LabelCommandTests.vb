@@ -85,23 +85,38 @@ Public Class LabelCommandTests
         Dim RunOut As String = RunLab("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966" & vbLf &
                                       "ARC handle=2B center=50,0,0 radius=20 startangle=0 endangle=3.141592653589793",
                                       "LabCrvOne|7.0710678,7.0710678|50,20|200,200|")
-        ' * A miss is said and the loop goes on; a static curve label has no update data to run
+        ' * A miss is said and the loop goes on
         Assert.Contains("Nothing selected.", RunOut)
         Dim LabLst As List(Of BlockReference) = Ents(Of BlockReference)()
-        Assert.Equal({"LabCrvBlk", "LabCrvBlk"}, LabLst.Select(Function(BlkRef) BlkRef.Name).ToArray)
-        AssertAt(7.0710678, 7.0710678, LabLst(0).Position)
-        AssertAt(50, 20, LabLst(1).Position)
+        Using ActTrn As Transaction = LabLst(0).Database.TransactionManager.StartTransaction
+            Assert.Equal({"LabCrvBlk", "LabCrvBlk"}, LabLst.Select(Function(BlkRef) CType(BlkRef.DynamicBlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Name).ToArray)
+            ' * A dynamic label's label point (its offset from the insert) is the pick
+            Dim PikPnt As Point3d() = {New Point3d(7.0710678, 7.0710678, 0), New Point3d(50, 20, 0)}
+            For LabIdx As Integer = 0 To 1
+                Dim PrpDic As Dictionary(Of String, String) = SupExtBlockRef.GetProperties(LabLst(LabIdx))
+                AssertAt(PikPnt(LabIdx).X, PikPnt(LabIdx).Y, LabLst(LabIdx).Position + New Vector3d(GenStrings.ToDouble(PrpDic("LabPnt X")), GenStrings.ToDouble(PrpDic("LabPnt Y")), 0))
+            Next
+        End Using
     End Sub
 
     <Fact>
     Public Sub LabCrvPikPlacesTheCurveLabelAtTheLabelPoint()
         RunLab("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966",
                "LabCrvPik|10,0|0,10|6,8|0,10|-10,0|-6,8|")
+        ' * Saved and reopened, each dynamic label keeps its start point, properties and own block of curve texts
+        Dim DwgFil As String = Path.Combine(Path.GetTempPath, "labcrv_saved.dwg")
+        Assert.DoesNotContain("Error", HostRun.Run("SAVEAS " & DwgFil & vbLf & "OPEN " & DwgFil))
         Dim LabLst As List(Of BlockReference) = Ents(Of BlockReference)()
         Assert.Equal(2, LabLst.Count)
-        AssertAt(6, 8, LabLst(0).Position)
-        AssertAt(-6, 8, LabLst(1).Position)
+        AssertAt(10, 0, LabLst(0).Position)
+        AssertAt(0, 10, LabLst(1).Position)
         Assert.Equal(2.5, LabLst(0).ScaleFactors.X)
+        Using ActTrn As Transaction = LabLst(0).Database.TransactionManager.StartTransaction
+            Dim PrpDic As Dictionary(Of String, String) = SupExtBlockRef.GetProperties(LabLst(0))
+            Assert.Equal({"-4", "8"}, {PrpDic("LabPnt X"), PrpDic("LabPnt Y")})
+            Dim TxtLst As IEnumerable(Of String) = LabLst.Select(Function(BlkRef) String.Concat(CType(BlkRef.BlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Select(Function(TxtOid) CType(TxtOid.GetObject(OpenMode.ForRead), DBText).TextString)))
+            Assert.Equal({"R=10.00 L=15.71D=90°00'00"" CH=14.14", "R=10.00 L=15.71D=90°00'00"" CH=14.14"}, TxtLst.ToArray)
+        End Using
     End Sub
 
     ''' <summary>Two lines and an arc for the tag tables.</summary>
@@ -141,7 +156,7 @@ Public Class LabelCommandTests
     Public Sub LabLinObjLabelsLongSidesTagsShortOnesAndLabelsTheArea()
         RunLab("LWPOLYLINE handle=2A v=0,0 v=40,0 v=40,30,0.41421356 v=10,60 v=0,60 v=0,2 closed=1", "LabLinObj|#2A|")
         Dim LabLst As List(Of BlockReference) = Ents(Of BlockReference)()
-        Assert.Equal({"LabLinBlk", "LabLinBlk", "LabCrvBlk", "LabLinBlk", "LabLinBlk", "LabTagBlk"}, LabLst.Select(Function(BlkRef) BlkRef.Name).ToArray)
+        Assert.Equal({"LabLinBlk", "LabLinBlk", "*U1", "LabLinBlk", "LabLinBlk", "LabTagBlk"}, LabLst.Select(Function(BlkRef) BlkRef.Name).ToArray)
         Assert.Equal({"40.00", "30.00", "10.00", "58.00"}, LabLst.Where(Function(BlkRef) BlkRef.Name = "LabLinBlk").Select(Function(BlkRef) Atts(BlkRef)("BOTLINE")).ToArray)
         ' * The closing side of 2 is under the shortest labelled length: a tag for the line table
         Assert.Equal("L1", Atts(LabLst(5))("TAGATT"))
