@@ -1697,7 +1697,7 @@ Public Class TinFile
 			Case ".TN3"
 				Dim FmtStr As String
 				Dim Pnt1, Pnt2, Pnt3 As Point3d
-				Using Tn3Txt As New IO.StreamWriter(FilNam, False, Text.Encoding.Default)
+				Using Tn3Txt As New IO.StreamWriter(FilNam, False, Text.Encoding.ASCII)
 					Tn3Txt.WriteLine("TIN triangles")
 					FmtStr = " N {0}',E {1}',Z {2}'    N {3}',E {4}',Z {5}'    N {6}',E {7}',Z {8}'    "
 					For TriIdx As UInteger = 0 To CUInt(_TriLst.Count - 1)

@@ -115,19 +115,11 @@ Public Class SurfaceTests
         TinSur.ShowPrompt(False)
         TinSur.SetPoints(PlanePoints())
         TinSur.Build(False)
-        Dim PntIdx As New Dictionary(Of Point3d, Integer)
-        Dim TriLst As New List(Of TinSupport.TinTriangle)
-        For Each CurTri As Triangle In TinSur.Triangles(0.0)
-            Dim CrnIdx(2) As Integer
-            For CrnNum As Integer = 0 To 2
-                If Not PntIdx.ContainsKey(CurTri(CrnNum)) Then PntIdx.Add(CurTri(CrnNum), PntIdx.Count)
-                CrnIdx(CrnNum) = PntIdx(CurTri(CrnNum))
-            Next
-            TriLst.Add(New TinSupport.TinTriangle With {.Id1 = CrnIdx(0), .Id2 = CrnIdx(1), .Id3 = CrnIdx(2)})
-        Next
-        For Each FilExt As String In {".ts", ".ttm"}
-            Dim OutTin As New TinFile With {.EchoOutput = False, .Points = PntIdx.Keys.ToList, .Triangles = TriLst}
-            OutTin.Extents = SupExtPoint3d.Extents(OutTin.Points)
+        For Each FilExt As String In {".ts", ".ttm", ".tn3"}
+            ' * As SurFilExp and SurFilCvt write it: each corner once, the triangles and their edges
+            Dim OutTin As TinFile = SurFormUtils.TinFileOf(TinSur.Triangles(0.0), "plane")
+            OutTin.EchoOutput = False
+            Dim TriLst As List(Of TinSupport.TinTriangle) = OutTin.Triangles
             Dim SurFil As String = TmpFile(FilExt)
             Assert.True(OutTin.Export(SurFil))
             Dim InpTin As New TinFile With {.EchoOutput = False}
@@ -138,8 +130,8 @@ Public Class SurfaceTests
             Dim OldPnt As List(Of Point3d) = OutTin.Points, NewPnt As List(Of Point3d) = InpTin.Points
             For TriNum As Integer = 0 To TriLst.Count - 1
                 Dim OldTri As TinSupport.TinTriangle = TriLst(TriNum), NewTri As TinSupport.TinTriangle = InpTin.Triangles(TriNum)
-                Assert.True(NewPnt(NewTri.Id1).DistanceTo(OldPnt(OldTri.Id1)) < 0.001)
-                Assert.True(NewPnt(NewTri.Id3).DistanceTo(OldPnt(OldTri.Id3)) < 0.001)
+                Dim OldCrn As Point3d() = {OldPnt(OldTri.Id1), OldPnt(OldTri.Id2), OldPnt(OldTri.Id3)}
+                Assert.All({NewTri.Id1, NewTri.Id2, NewTri.Id3}, Sub(PntNum) Assert.Contains(OldCrn, Function(OldCor) NewPnt(PntNum).DistanceTo(OldCor) < 0.001))
             Next
             File.Delete(SurFil)
         Next
