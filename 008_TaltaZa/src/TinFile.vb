@@ -1638,7 +1638,7 @@ Public Class TinFile
 				ExpRes = True
 			Case ".NET"
 				Dim Lo1, Lo2, Lo3, Hi1, Hi2, Hi3 As Integer
-				Dim EdgOne, EdgTwo, EdgThr As Integer
+				Dim EdgOne, EdgTwo, EdgThr, EdgLo, EdgHi As Integer
 				Using NetTxt As New IO.StreamWriter(FilNam, False, Text.Encoding.Default)
 					NetTxt.WriteLine("NODES")
 					For NdeIdx As Integer = 0 To _PntLst.Count - 1
@@ -1646,7 +1646,7 @@ Public Class TinFile
 					Next NdeIdx
 					NetTxt.WriteLine("EDGES")
 					For EdgIdx As Integer = 0 To _EdgLst.Count - 1
-						NetTxt.WriteLine(String.Format("{0} {1} {2} {3}", EdgIdx + 1, _EdgLst(EdgIdx).Id1, _EdgLst(EdgIdx).Id2, GenBoolean.ToByte(_EdgLst(EdgIdx).Int)))
+						NetTxt.WriteLine(String.Format("{0} {1} {2} {3}", EdgIdx + 1, _EdgLst(EdgIdx).Id1 + 1, _EdgLst(EdgIdx).Id2 + 1, GenBoolean.ToByte(_EdgLst(EdgIdx).Int) + 1))
 					Next EdgIdx
 					NetTxt.WriteLine("TRIANGLES")
 					For TriIdx As Integer = 0 To _TriLst.Count - 1
@@ -1670,22 +1670,24 @@ Public Class TinFile
 						If Lo3 > Hi3 Then
 							GenSystem.SwapWith(Lo3, Hi3)
 						End If
-						' A side matches an edge only when the edge is stored as (lower, higher)
-						' index. A side with no match is written as 0.
+						' A side matches an edge stored either way round; edges are numbered from
+						' 1 as the reader takes them.
 						For EdgIdx As Integer = 0 To _EdgLst.Count - 1
-							If _EdgLst(EdgIdx).Id1 = Lo1 Then
-								If _EdgLst(EdgIdx).Id2 = Hi1 Then
-									EdgOne = EdgIdx
+							EdgLo = Math.Min(_EdgLst(EdgIdx).Id1, _EdgLst(EdgIdx).Id2)
+							EdgHi = Math.Max(_EdgLst(EdgIdx).Id1, _EdgLst(EdgIdx).Id2)
+							If EdgLo = Lo1 Then
+								If EdgHi = Hi1 Then
+									EdgOne = EdgIdx + 1
 								End If
 							End If
-							If _EdgLst(EdgIdx).Id1 = Lo2 Then
-								If _EdgLst(EdgIdx).Id2 = Hi2 Then
-									EdgTwo = EdgIdx
+							If EdgLo = Lo2 Then
+								If EdgHi = Hi2 Then
+									EdgTwo = EdgIdx + 1
 								End If
 							End If
-							If _EdgLst(EdgIdx).Id1 = Lo3 Then
-								If _EdgLst(EdgIdx).Id2 = Hi3 Then
-									EdgThr = EdgIdx
+							If EdgLo = Lo3 Then
+								If EdgHi = Hi3 Then
+									EdgThr = EdgIdx + 1
 								End If
 							End If
 						Next EdgIdx

@@ -115,7 +115,7 @@ Public Class SurfaceTests
         TinSur.ShowPrompt(False)
         TinSur.SetPoints(PlanePoints())
         TinSur.Build(False)
-        For Each FilExt As String In {".ts", ".ttm", ".tn3"}
+        For Each FilExt As String In {".ts", ".ttm", ".tn3", ".net"}
             ' * As SurFilExp and SurFilCvt write it: each corner once, the triangles and their edges
             Dim OutTin As TinFile = SurFormUtils.TinFileOf(TinSur.Triangles(0.0), "plane")
             OutTin.EchoOutput = False
@@ -126,7 +126,8 @@ Public Class SurfaceTests
             InpTin.Import(SurFil, False)
             Assert.Equal(25, InpTin.PointCount)
             Assert.Equal(TriLst.Count, InpTin.Triangles.Count)
-            ' * Each triangle comes back with the same corners (to the file's precision)
+            If FilExt = ".net" Then Assert.Equal(OutTin.Edges, InpTin.Edges)
+            ' * Each triangle comes back with the same corners (to the file's precision; .net gives them anticlockwise from its edges)
             Dim OldPnt As List(Of Point3d) = OutTin.Points, NewPnt As List(Of Point3d) = InpTin.Points
             For TriNum As Integer = 0 To TriLst.Count - 1
                 Dim OldTri As TinSupport.TinTriangle = TriLst(TriNum), NewTri As TinSupport.TinTriangle = InpTin.Triangles(TriNum)
