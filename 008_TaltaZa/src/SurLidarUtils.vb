@@ -957,7 +957,7 @@ Public Module SurLidarUtils
                         LstStrVal &= vbCrLf & "LAS " & LstWrkLvl.header.version_major & "." & LstWrkLvl.header.version_minor & " Format"
                         ' The DATE line appears only when the header has a creation year.
                         If LstWrkLvl.header.file_creation_year > 0 Then
-                            LstStrVal &= vbCrLf & "DATE: " & New Date(LstWrkLvl.header.file_creation_year, 1, 1).AddDays(LstWrkLvl.header.file_creation_day)
+                            LstStrVal &= vbCrLf & "DATE: " & New Date(LstWrkLvl.header.file_creation_year, 1, 1).AddDays(LstWrkLvl.header.file_creation_day - 1)
                         End If
                         If DotNetSupp.GenStrings.IsValid(SrcCrdSys) Then
                             LstStrVal &= vbCrLf & "PROJ: " & SrcCrdSys

@@ -154,9 +154,15 @@ Public Class LidarCommandTests
     <Fact>
     Public Sub SurLidTilDrawsTheFileBox()
         Dim LasFil As String = LasFile("til.las", ThrPnt)
+        ' * The header made on day 32 of 2024
+        Using LasStm As New FileStream(LasFil, FileMode.Open)
+            LasStm.Position = 90
+            LasStm.Write({32, 0, 232, 7}, 0, 4)
+        End Using
         Dim CmdOut As String = SpineRun.OpenRun("", Lf("SurLidTil", "@file=" & LasFil, "Yes"))
         Assert.Contains("DS> Grand Total (All Files) = 3 Points", CmdOut)
         Assert.Contains(Ents(Of Entity)(), Function(CurEnt) TypeOf CurEnt Is Polyline)
+        Assert.Contains("DATE: " & New Date(2024, 2, 1) & vbCrLf, Ents(Of MText)().Single.Contents)
     End Sub
 
     <Fact>
