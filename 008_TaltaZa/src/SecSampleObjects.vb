@@ -35,12 +35,12 @@ Partial Public Class SecSampleObjects
                         Dim ObjCrv As Curve = ObjOid.GetObject(OpenMode.ForRead)
                         Dim XdaDic As Dictionary(Of String, String) = SupExtEntity.GetExtended(ObjCrv, "DSMW_XDATA")
                         Dim DesStr As String = If(XdaDic.ContainsKey("NAME"), XdaDic("NAME"), ObjCrv.Layer)
-                        ' * Crossed in plan; the flat copy's parameter finds the point on the curve
+                        ' * Crossed in plan; the point of the curve above the crossing
                         Using FltCrv As Curve = SupExtCurve.Flattened(ObjCrv)
                             Dim IntCol As New Point3dCollection
                             CutLin.IntersectWith(FltCrv, Intersect.OnBothOperands, IntCol, IntPtr.Zero, IntPtr.Zero)
                             For Each IntPnt As Point3d In IntCol
-                                Dim CrvPnt As Point3d = ObjCrv.GetPointAtParameter(FltCrv.GetParameterAtPoint(IntPnt))
+                                Dim CrvPnt As Point3d = ObjCrv.GetClosestPointTo(IntPnt, Vector3d.ZAxis, False)
                                 Dim DstVal As Double
                                 SecLst.Add(New SecCmdUtils.SecPoint With {.OfsVal = SecCmdUtils.OffsetOf(SmpDat, CrvPnt, DstVal), .ElvVal = CrvPnt.Z, .DesStr = DesStr})
                             Next

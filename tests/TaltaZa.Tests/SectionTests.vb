@@ -7,7 +7,7 @@ Imports TaltaZa
 ''' The section commands of AppCommand.5 by their real names. The alignment Main runs east from
 ''' 0,0 to 100,0 from station 1000, so right of it is south; the surface EG falls from 20 in the
 ''' north to 10 in the south with a low point of 12 at 50,0. Sample lines every 50 reach 20 left
-''' and 30 right: E1, E3 and E4 at 1000, 1050 and 1100.
+''' and 30 right: E1, E3 and E4 at 1000, 1050 and 1100. The edge C1 rises from 11 to 31, C2 is flat at 13.
 ''' </summary>
 Public Class SectionTests
 
@@ -19,7 +19,7 @@ Public Class SectionTests
         "3DFACE owner=60 v=120,-40,10 v=120,40,20 v=50,0,12 v=50,0,12" & vbLf &
         "3DFACE owner=60 v=120,40,20 v=-20,40,20 v=50,0,12 v=50,0,12" & vbLf &
         "3DFACE owner=60 v=-20,40,20 v=-20,-40,10 v=50,0,12 v=50,0,12" & vbLf &
-        "LINE handle=C1 layer=EOP start=0,-5,11 end=100,-5,11" & vbLf &
+        "LINE handle=C1 layer=EOP start=0,-5,11 end=100,-5,31" & vbLf &
         "LINE handle=C2 layer=EOP start=0,5,13 end=100,5,13"
 
     ''' <summary>Sample lines every 50, 20 left and 30 right, sampled on the surface EG.</summary>
@@ -90,7 +90,7 @@ Public Class SectionTests
         Dim RunOut As String = SecRun(SmpSur & "SecIntObj" & vbLf & "@ObjSel" & vbLf & "#C1 #C2" & vbLf & vbLf & "@SecNam=" & vbLf & "@Accept" & vbLf & "@SecNam=EDGES" & vbLf & "@Accept")
         Assert.Contains("DS> Choose an alignment with sample lines and objects and give a section name", RunOut)
         Assert.Contains("DS> Sections Sampled: 3  Points: 6", RunOut)
-        Assert.Equal({"-5/13/EOP", "5/11/EOP"}, Section("E4", "EDGES"))
+        Assert.Equal({"-5/13/EOP", "5/31/EOP"}, Section("E4", "EDGES"))
     End Sub
 
     <Fact>
@@ -100,7 +100,7 @@ Public Class SectionTests
         Assert.Contains("DS> Section Lines: 2", RunOut)
         Dim PlnLst As List(Of String) = Dumped("POLYLINE3D")
         Assert.EndsWith("layer=EOP v=0,5,13 v=50,5,13 v=100,5,13", PlnLst(0).TrimEnd)
-        Assert.EndsWith("layer=EOP v=0,-5,11 v=50,-5,11 v=100,-5,11", PlnLst(1).TrimEnd)
+        Assert.EndsWith("layer=EOP v=0,-5,11 v=50,-5,21 v=100,-5,31", PlnLst(1).TrimEnd)
     End Sub
 
     <Fact>
