@@ -60,15 +60,15 @@ Public Class PrjExcelParse
             Dim NxtNum As Integer = Points.GetNext()
             For Each XlsRow As DataRow In XlsTab.Rows
                 Dim CrdX As Double, CrdY As Double, CrdZ As Double = 0
-                If Not PrjCoordEntry.ReadValue(CStr(XlsRow(ColLst(0))), IsGeo, CrdX) OrElse Not PrjCoordEntry.ReadValue(CStr(XlsRow(ColLst(1))), IsGeo, CrdY) Then
+                If Not PrjCoordEntry.ReadValue(XlsRow(ColLst(0)).ToString, IsGeo, CrdX) OrElse Not PrjCoordEntry.ReadValue(XlsRow(ColLst(1)).ToString, IsGeo, CrdY) Then
                     SkpCnt += 1
                     Continue For
                 End If
-                If GenStrings.IsValid(ColLst(2)) Then PrjCoordEntry.ReadValue(CStr(XlsRow(ColLst(2))), False, CrdZ)
-                Dim PntNam As String = If(GenStrings.IsValid(ColLst(3)), CStr(XlsRow(ColLst(3))), "")
+                If GenStrings.IsValid(ColLst(2)) Then PrjCoordEntry.ReadValue(XlsRow(ColLst(2)).ToString, False, CrdZ)
+                Dim PntNam As String = If(GenStrings.IsValid(ColLst(3)), XlsRow(ColLst(3)).ToString, "")
                 If GenStrings.IsInvalid(PntNam) Then PntNam = NxtNum.ToString : NxtNum += 1
                 Dim DwgPnt As Point3d = Project.TransformPoint(SysDet.AutCod, DwgCodeGet(), New Point3d(CrdX, CrdY, CrdZ))
-                PntLst.Add(New SurveyPoint With {.Point = PntNam, .Location = DwgPnt, .RawDescription = If(GenStrings.IsValid(ColLst(4)), CStr(XlsRow(ColLst(4))), "")})
+                PntLst.Add(New SurveyPoint With {.Point = PntNam, .Location = DwgPnt, .RawDescription = If(GenStrings.IsValid(ColLst(4)), XlsRow(ColLst(4)).ToString, "")})
             Next
             Points.Add(PntLst, False, "")
             ActTrn.Commit()

@@ -257,7 +257,7 @@ Public Class CoordinateSystemTests
         For Each ColNam As String In {"Name", "Lat", "Lon"}
             XlsTab.Columns.Add(ColNam)
         Next
-        XlsTab.Rows.Add("T1", "48.8584", "2.2945") : XlsTab.Rows.Add("T2", "", "2.3") : XlsTab.Rows.Add("T3", "48.86", "2.30")
+        XlsTab.Rows.Add("T1", "48.8584", "2.2945") : XlsTab.Rows.Add("T2", Nothing, "2.3") : XlsTab.Rows.Add("T3", "48.86", "2.30")
         DotNetSupp.GenDataTable.SaveXLSx(XlsSet, XlsFil, True)
         Dim CmdOut As String = RunSys(True, "", "PrjExlPrc" & vbLf & "@XlsFil=" & XlsFil & vbLf & "@ShtNam=" & vbLf & "@SrcSys=LL84" & vbLf & "@ColMap=Lon,Lat,,Name" & vbLf & "@BtnPrc" & vbLf)
         Assert.Contains("(2) Points Added, (1) Rows Skipped", CmdOut)
