@@ -118,7 +118,7 @@ Public Module PrjCmdUtils
             EchoString(ActEdt, "DS> Inverse Did Not Converge!", True)
             Exit Sub
         End If
-        Dim GrdDis As Double = OneRes.Value.DistanceTo(TwoRes.Value)
+        Dim GrdDis As Double = SupExtPoint3d.DistanceTo(OneRes.Value, TwoRes.Value, False)
         EchoString(ActEdt, "DS> Geodetic Distance: " & GeoDis.ToString("F3", InvCul) & " m, Grid Distance: " & GrdDis.ToString("F3", InvCul) &
                    ", Forward Azimuth: " & FwdAzi.ToString("F6", InvCul) & ", Back Azimuth: " & BakAzi.ToString("F6", InvCul), True)
     End Sub

@@ -151,8 +151,8 @@ Public Class CoordinateSystemTests
 
     <Fact>
     Public Sub PrjGeoInv()
-        Dim CmdOut As String = RunSys(True, "", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "448250,5412950" & vbLf)
-        ' * A grid kilometre north, about 1000.4 m on the ellipsoid here; azimuth near grid north
+        Dim CmdOut As String = RunSys(True, "", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "448250,5412950,100" & vbLf)
+        ' * A grid kilometre north in plan (the second point 100 up), about 1000.4 m on the ellipsoid here; azimuth near grid north
         Assert.Matches("Geodetic Distance: 100\d\.\d{3} m, Grid Distance: 1000\.000, Forward Azimuth: (0|359)\.\d+, Back Azimuth: (179|180)\.\d+", CmdOut)
     End Sub
 
