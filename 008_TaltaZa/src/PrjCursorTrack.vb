@@ -1,5 +1,6 @@
 Imports System.Globalization
 Imports Teigha.Geometry
+Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
 Imports DotNetSupp
 
@@ -10,12 +11,16 @@ Imports DotNetSupp
 Public Class PrjCursorTrack
 
     Private ReadOnly InvCul As CultureInfo = CultureInfo.InvariantCulture
-    Private TrkEdt As Editor
 
     Public Sub New()
         InitializeComponent()
-        TrkEdt = ActEdt()
-        AddHandler TrkEdt.PointMonitor, AddressOf CursorMoved
+        AddHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        DocCreated(Nothing, Nothing)
+    End Sub
+
+    ''' <summary>Follows the cursor of the active drawing, also of one opened later</summary>
+    Private Sub DocCreated(sender As Object, e As DocumentCollectionEventArgs)
+        AddHandler ActEdt().PointMonitor, AddressOf CursorMoved
     End Sub
 
     Private Sub CursorMoved(sender As Object, e As PointMonitorEventArgs)

@@ -296,6 +296,9 @@ Public Class CoordinateSystemTests
         Dim PalFrm As List(Of System.Windows.Forms.Control) = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).SelectMany(Function(F) F.Controls.Find("GeoCrd", True)).ToList
         Assert.StartsWith("48.85", PalFrm.Single.Text)
         Assert.Contains("2.29", PalFrm.Single.Text)
+        ' * It follows the cursor of a drawing opened next, one zone east
+        SpineRun.OpenRun("HEADER CGEOCS=UTM84-32N INSUNITS=6", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "*CANCEL*" & vbLf)
+        Assert.Contains(", 8.29", PalFrm.Single.Text)
     End Sub
 
     <Fact>
