@@ -142,9 +142,9 @@ Public Class AppStartup
 
         If AppSupport.AppDllUpd Then
             ' Days since the last update run. With UpdNumDay 7, a last run 8 days ago starts the
-            ' updater, and one 6 days ago does not, unless AppChkNow is set.
+            ' updater, and one 6 days ago does not, unless AppChkNow or UpdChkNow (Check on Close) is set.
             Dim TmpDif As Integer = CInt(DateDiff("d", MapDefault.UpdLstDat, Now))
-            If AppSupport.AppChkNow OrElse TmpDif >= MapDefault.UpdNumDay Then
+            If AppSupport.AppChkNow OrElse MapDefault.Current.UpdChkNow OrElse TmpDif >= MapDefault.UpdNumDay Then
                 ' No second updater is started while a process named Update is running, even when
                 ' Terminate runs twice.
                 If Process.GetProcessesByName("Update").Length = 0 Then

@@ -37,7 +37,13 @@ Public Class AppFormTests
             ' * Check on Close holds for this session only
             Assert.True(MapDefault.Current.UpdChkNow)
             Assert.Null(DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "Settings", "UpdChkNow", Nothing))
+            ' * and starts the update check when the CAD program closes, a day after the last of a weekly one (an updating install)
+            MapDefault.UpdNumDay = 7 : MapDefault.UpdLstDat = Now.AddDays(-1)
+            AppSupport.AppDllUpd = True
+            Call New AppStartup().Terminate()
+            Assert.True(Now.Subtract(MapDefault.UpdLstDat).TotalMinutes < 1)
         Finally
+            AppSupport.AppDllUpd = False
             MapDefault.Current.GenBrgSpc = OldSpc
             MapDefault.Current.UpdChkNow = False
             Using SetKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\AlreMex\TaltaZa\Settings")
