@@ -196,10 +196,17 @@ Partial Public Class AppCommand
 
   End Sub
 
+  ''' <summary>
+  ''' Loads the plug-in's menu (TaltaZa.cui) from the plug-in's folder, as Initialize does.
+  ''' </summary>
   <CommandMethod("GMCUI")> _
   Public Shared Sub GMCUI()
     Dim path As String = My.Application.Info.DirectoryPath + "\"
-
+    If IO.File.Exists(path & "TaltaZa.cui") Then
+      Application.AcadApplication.MenuGroups.Load(path & "TaltaZa.cui")
+    Else
+      EchoString(ActEdt(), "DS> Menu File Not Found [" & path & "TaltaZa.cui]", True)
+    End If
   End Sub
 #Region "Alignment Commands"
 

@@ -254,7 +254,9 @@ Namespace Bricscad.StandIn
 
         Private ReadOnly GrpLst As New List(Of ComMenuGroup)
 
+        ''' <summary>A menu file that does not exist is refused, as the CAD program does.</summary>
         Public Function Load(menuFileName As String) As ComMenuGroup
+            If Not IO.File.Exists(menuFileName) Then Throw New System.Runtime.InteropServices.COMException("Menu file not found: " & menuFileName)
             Dim NewGrp As New ComMenuGroup With {.Name = IO.Path.GetFileNameWithoutExtension(menuFileName)}
             GrpLst.Add(NewGrp)
             Return NewGrp

@@ -89,10 +89,21 @@ Public Class GeneralCommand3Tests
     End Sub
 
     <Fact>
-    Public Sub GmCuiLeavesTheDrawingAsItIs()
-        Dim CmdOut As String = SpineRun.OpenRun("LINE handle=2A start=0,0 end=10,0", "GMCUI")
-        Assert.DoesNotContain("Error", CmdOut)
-        Assert.Single(Ents(Of Entity)())
+    Public Sub GmCuiLoadsThePlugInsMenuAndSaysSoWhenItIsMissing()
+        SpineRun.LoadTaltaZa()
+        Dim MnuGrp As Object = Application.AcadApplication.MenuGroups
+        Dim GrpCnt As Integer = MnuGrp.Count
+        Assert.DoesNotContain("Error", SpineRun.OpenRun("", "GMCUI"))
+        Assert.Equal(GrpCnt + 1, CInt(MnuGrp.Count))
+        ' * Without the menu file beside the plug-in
+        Dim CuiFil As String = Path.Combine(AppSupport.AppTopFol, "TaltaZa.cui")
+        File.Move(CuiFil, CuiFil & ".off")
+        Try
+            Assert.Contains("DS> Menu File Not Found [", SpineRun.OpenRun("", "GMCUI"))
+        Finally
+            File.Move(CuiFil & ".off", CuiFil)
+        End Try
+        Assert.Equal(GrpCnt + 1, CInt(MnuGrp.Count))
     End Sub
 
     ' ------------------------------------------------------------------ entity data

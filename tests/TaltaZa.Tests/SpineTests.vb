@@ -15,6 +15,11 @@ Public Module SpineRun
     ''' <summary>Loads TaltaZa.dll once, behind its start-up check.</summary>
     Public Sub LoadTaltaZa()
         If IsLod Then Exit Sub
+        ' * xunit loads a shadow copy of TaltaZa.dll: the menu that ships beside it goes beside the DLL as loaded, as installed
+        Dim DllFol As String = Path.GetDirectoryName(GetType(AppStartup).Assembly.Location)
+        If DllFol <> Path.GetDirectoryName(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TaltaZa.dll")) Then
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TaltaZa.cui"), Path.Combine(DllFol, "TaltaZa.cui"), True)
+        End If
         Dim LodOut As String = ""
         Assert.True(HostRun.Load(GetType(AppStartup).Assembly.Location, True, LodOut))
         Assert.Contains("DS> AlreMex TaltaZa", LodOut)
