@@ -151,8 +151,8 @@ Public Class CoordinateSystemTests
 
     <Fact>
     Public Sub PrjGeoInv()
-        Dim CmdOut As String = RunSys(True, "", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "448250,5412950" & vbLf)
-        ' * A grid kilometre north, about 1000.4 m on the ellipsoid here; azimuth near grid north
+        Dim CmdOut As String = RunSys(True, "", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "448250,5412950,100" & vbLf)
+        ' * A grid kilometre north in plan (the second point 100 up), about 1000.4 m on the ellipsoid here; azimuth near grid north
         Assert.Matches("Geodetic Distance: 100\d\.\d{3} m, Grid Distance: 1000\.000, Forward Azimuth: (0|359)\.\d+, Back Azimuth: (179|180)\.\d+", CmdOut)
     End Sub
 
@@ -257,7 +257,7 @@ Public Class CoordinateSystemTests
         For Each ColNam As String In {"Name", "Lat", "Lon"}
             XlsTab.Columns.Add(ColNam)
         Next
-        XlsTab.Rows.Add("T1", "48.8584", "2.2945") : XlsTab.Rows.Add("T2", "", "2.3") : XlsTab.Rows.Add("T3", "48.86", "2.30")
+        XlsTab.Rows.Add("T1", "48.8584", "2.2945") : XlsTab.Rows.Add("T2", Nothing, "2.3") : XlsTab.Rows.Add("T3", "48.86", "2.30")
         DotNetSupp.GenDataTable.SaveXLSx(XlsSet, XlsFil, True)
         Dim CmdOut As String = RunSys(True, "", "PrjExlPrc" & vbLf & "@XlsFil=" & XlsFil & vbLf & "@ShtNam=" & vbLf & "@SrcSys=LL84" & vbLf & "@ColMap=Lon,Lat,,Name" & vbLf & "@BtnPrc" & vbLf)
         Assert.Contains("(2) Points Added, (1) Rows Skipped", CmdOut)
@@ -296,6 +296,9 @@ Public Class CoordinateSystemTests
         Dim PalFrm As List(Of System.Windows.Forms.Control) = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).SelectMany(Function(F) F.Controls.Find("GeoCrd", True)).ToList
         Assert.StartsWith("48.85", PalFrm.Single.Text)
         Assert.Contains("2.29", PalFrm.Single.Text)
+        ' * It follows the cursor of a drawing opened next, one zone east
+        SpineRun.OpenRun("HEADER CGEOCS=UTM84-32N INSUNITS=6", "PrjGeoInv" & vbLf & "448250,5411950" & vbLf & "*CANCEL*" & vbLf)
+        Assert.Contains(", 8.29", PalFrm.Single.Text)
     End Sub
 
     <Fact>
