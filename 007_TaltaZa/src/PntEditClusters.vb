@@ -222,10 +222,10 @@ Partial Public Class PntEditClusters
                                             WrkGrd.Item(CellNum, WrkGrd.RowCount - 1).Style.ForeColor = Color.Red
                                         Next
                                     End If
+                                    ' The tag carries the ObjectId that Accept uses to find the point
+                                    ' in TotLst or to delete it.
+                                    WrkGrd.Item(0, WrkGrd.RowCount - 1).Tag = TmpInf.ObjectId
                                 End If
-                                ' The tag carries the ObjectId that Accept uses to find the point
-                                ' in TotLst or to delete it.
-                                WrkGrd.Item(0, WrkGrd.RowCount - 1).Tag = TmpInf.ObjectId
                             Next
                         End If
                     End If

@@ -257,7 +257,8 @@ Public Class SurfaceTests
         OpenDrawing("BLOCK handle=50 name=PNT" & vbLf & "ATTDEF owner=50 tag=POINT prompt=Point text=1 position=0.5,0.5,0 height=1" & vbLf &
                     "INSERT handle=2A block=PNT position=0,0,10" & vbLf & "ATTRIB owner=2A tag=POINT text=101 position=0.5,0.5,10 height=1" & vbLf &
                     "INSERT handle=2B block=PNT position=0.6,0,12" & vbLf & "ATTRIB owner=2B tag=POINT text=102 position=1.1,0.5,12 height=1" & vbLf &
-                    "INSERT handle=2C block=PNT position=20,20,5" & vbLf & "ATTRIB owner=2C tag=POINT text=103 position=20.5,20.5,5 height=1")
+                    "INSERT handle=2C block=PNT position=20,20,5" & vbLf & "ATTRIB owner=2C tag=POINT text=103 position=20.5,20.5,5 height=1" & vbLf &
+                    "INSERT handle=2D block=PNT position=0.2,0,11" & vbLf & "ATTRIB owner=2D tag=POINT text=A7 position=0.7,0.5,11 height=1")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             SupExtGroup.AddObjectIds(SupExtGroup.GroupAdd("G1", ""), Points.GetAll.Select(Function(SurPnt) SurPnt.ObjectId).ToList)
             ActTrn.Commit()
@@ -265,7 +266,8 @@ Public Class SurfaceTests
         HostRun.Run("PntEdtClu" & vbLf & "@FndRad=1.0" & vbLf & "@PntLow=1" & vbLf & "@Accept")
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim PntLst As List(Of SurveyPoint) = Points.GetAll
-            Assert.Equal({"101", "103"}, PntLst.Select(Function(SurPnt) SurPnt.Point).OrderBy(Function(PntNam) PntNam))
+            ' * The named point A7 gets no row and is left as it is
+            Assert.Equal({"101", "103", "A7"}, PntLst.Select(Function(SurPnt) SurPnt.Point).OrderBy(Function(PntNam) PntNam))
             Assert.True(PntLst(PointList.IndexOf(PntLst, "101")).Location.IsEqualTo(New Point3d(0.3, 0, 11)))
         End Using
     End Sub
