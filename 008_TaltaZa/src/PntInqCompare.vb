@@ -390,8 +390,6 @@ Public Class PntInqCompare
                         Dim DimTxt As String = ""
                         Dim DirAng As Double = ExtMath.Azimuth(StartPnt.Location, EndPnt.Location)
                         Dim PntDst As Double = ExtMath.Distance(StartPnt.Location, EndPnt.Location, False)
-                        WrkGrd.Item(8, WrkGrd.RowCount - 1).Value = GenFormat.FmtDmsAng(DirAng, 0)
-                        WrkGrd.Item(9, WrkGrd.RowCount - 1).Value = Format(PntDst, "0.000")
                         ' \P is the MText paragraph break, so the azimuth goes on the first line
                         ' and "HD:12.345  VD:-0.120" on the second.
                         DimTxt &= "AZ:" & GenFormat.FmtDmsAng(DirAng, 0) & "\P"

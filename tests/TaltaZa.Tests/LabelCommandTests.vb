@@ -193,16 +193,20 @@ Public Class LabelCommandTests
     Public Sub PntInqCmpMarksTheSecondaryPointsNearThePrimaries()
         Dim PntDwg As String = "BLOCK handle=50 name=PNT" & vbLf & "ATTDEF owner=50 tag=POINT prompt=P text=0 position=0.5,0.5,0 height=1" & vbLf &
                                "ATTDEF owner=50 tag=DESC prompt=D text=0 position=0.5,-0.5,0 height=1"
-        For Each PntRow As String() In {({"2A", "1", "0,0,10"}), ({"2B", "2", "100,0,20"}), ({"2C", "11", "0.3,0.4,10.5"}), ({"2D", "12", "50,50,20"})}
+        For Each PntRow As String() In {({"2A", "1", "0,0,10"}), ({"2B", "2", "100,0,20"}), ({"2C", "11", "1.2,0.9,10.5"}), ({"2D", "12", "100.3,0.4,20.5"}), ({"2E", "13", "50,50,20"})}
             PntDwg &= vbLf & "INSERT handle=" & PntRow(0) & " block=PNT position=" & PntRow(2) & vbLf &
                       "ATTRIB owner=" & PntRow(0) & " tag=POINT text=" & PntRow(1) & " position=" & PntRow(2) & " height=1" & vbLf &
                       "ATTRIB owner=" & PntRow(0) & " tag=DESC text=IP position=" & PntRow(2) & " height=1"
         Next
-        RunLab(PntDwg, "PntGrpCmd|Add|Old|#2A #2B||PntGrpCmd|Add|New|#2C #2D||PntInqCmp|@PriLst=Old|@SecLst=New|@FndRad=1|@TbrOld=1|@GenRep|@TbrLab")
+        Dim RunOut As String = RunLab(PntDwg, "PntGrpCmd|Add|Old|#2A #2B||PntGrpCmd|Add|New|#2C #2D #2E||PntInqCmp|@PriLst=Old|@SecLst=New|@FndRad=2|@TbrGap=1|@TbrOld=1|@GenRep|@TbrLab|@TbrExl")
         Dim MrkRef As BlockReference = Ents(Of BlockReference)().Single(Function(BlkRef) BlkRef.Name = "PntInqCmp")
-        ' * Point 11 lies 0.5 from point 1 (12 is beyond the radius): one marker halfway
-        AssertAt(0.15, 0.2, MrkRef.Position)
+        ' * Point 12 lies 0.5 from point 2 (13 is beyond the radius): one marker halfway; 11, 1.5 from point 1, is dimensioned
+        AssertAt(100.15, 0.2, MrkRef.Position)
         Assert.Equal({"0.400 N", "0.300 E", "0.500 +"}, {Atts(MrkRef)("VERT"), Atts(MrkRef)("HORZ"), Atts(MrkRef)("ELEV")})
+        ' * Labelling leaves each pair's direction and distance in its own row of the report
+        Dim CsvLin As String() = File.ReadAllLines(RunOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Excel: ")).Substring(7).Trim)
+        Assert.EndsWith("53°07'48"""""",1.500", CsvLin(2))
+        Assert.EndsWith("36°52'12"""""",0.500", CsvLin(4))
     End Sub
 
     <Fact>
