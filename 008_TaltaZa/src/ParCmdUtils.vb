@@ -375,8 +375,8 @@ Module ParCmdUtils
                             Dim dubCls As Double = ExtMath.Distance(larPts(larPts.Count - 1), larPts(0), False)
                             ' Closure ratio is total traversed length over the misclosure. For
                             ' example, 1000.0 travelled with a 0.05 gap back to the start gives
-                            ' 1/20000.
-                            Dim intRat As Integer = CInt(dubTot / dubCls)
+                            ' 1/20000. A closure exact to rounding gives 0.
+                            Dim intRat As Integer = If(dubTot / dubCls < Integer.MaxValue, CInt(dubTot / dubCls), 0)
                             Dim strClo As String = "CloAzi: " & GenFormat.FmtDmsAng(dubClo, 0) &
                                 " CloDis: " & dubCls.ToString("n4")
                             Dim strDis As String = "TotDis: " & dubTot.ToString("n4") &
@@ -417,6 +417,13 @@ Module ParCmdUtils
                                 Dim intCnt As Integer = larCrv.Count
                                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Removing Segment " & CStr(intCnt) & " ... ", False)
                                 SupExtEditor.DrawClear(SupExtEditor.ActEdt)
+                                ' The segment leaves the drawing and the total length.
+                                Using traCur As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+                                    Dim crvCur As Curve = larCrv(larCrv.Count - 1).GetObject(OpenMode.ForWrite)
+                                    dubTot -= crvCur.GetDistanceAtParameter(crvCur.EndParam)
+                                    crvCur.Erase()
+                                    traCur.Commit()
+                                End Using
                                 larCrv.RemoveAt(larCrv.Count - 1)
                                 Dim intRem As Integer = larTur(larTur.Count - 1)
                                 ' Trims exactly the items the last segment wrote, so the saved

@@ -135,10 +135,10 @@ Public Class LabelParcelTests
         Dim RunOut As String
         Try
             MapDefault.GenUseAzi = True
-            ' * North 100, a right curve of 90 degrees and radius 50, east 50, south 150, west 99.99
+            ' * North 100, a right curve of 90 degrees and radius 50, east 50, south 150, west 99.99 (north 10 undone)
             RunOut = OpenRun("", "ParDedInp" & vbLf & "LotA" & vbLf & "0,0" & vbLf & "0" & vbLf & "100" & vbLf &
                              "Curve" & vbLf & "Right" & vbLf & "DR" & vbLf & "90" & vbLf & "50" & vbLf &
-                             "90" & vbLf & "50" & vbLf & "180" & vbLf & "150" & vbLf & "270" & vbLf & "99.99" & vbLf & "End")
+                             "90" & vbLf & "50" & vbLf & "180" & vbLf & "150" & vbLf & "270" & vbLf & "99.99" & vbLf & "0" & vbLf & "10" & vbLf & "Undo" & vbLf & "End")
         Finally
             MapDefault.GenUseAzi = OldAzi
         End Try
@@ -147,6 +147,7 @@ Public Class LabelParcelTests
             Dim CrvArc As Arc = SupExtDatabase.ModelSpace(CurDbs, OpenMode.ForRead).Cast(Of ObjectId).Select(Function(CurOid) CurOid.GetObject(OpenMode.ForRead)).OfType(Of Arc).Single
             Assert.True(CrvArc.Center.IsEqualTo(New Point3d(50, 100, 0), New Tolerance(0.000001, 0.000001)), CrvArc.Center.ToString)
             Assert.True(CrvArc.EndPoint.IsEqualTo(New Point3d(50, 150, 0), New Tolerance(0.000001, 0.000001)) OrElse CrvArc.StartPoint.IsEqualTo(New Point3d(50, 150, 0), New Tolerance(0.000001, 0.000001)))
+            Assert.Equal(4, SupExtDatabase.ModelSpace(CurDbs, OpenMode.ForRead).Cast(Of ObjectId).Count(Function(CurOid) TypeOf CurOid.GetObject(OpenMode.ForRead) Is Line))
         End Using
         Assert.Contains("CloAzi: 270°00'00"" CloDis: 0.0100", RunOut)
         Assert.Contains("TotDis: 478.5298 CloRat: 1/47853", RunOut)
@@ -154,6 +155,15 @@ Public Class LabelParcelTests
         Dim ScrLin As String() = File.ReadAllLines(Path.Combine(Path.GetTempPath, "LotA.scr"))
         Assert.Equal({"ParDedInp", "LotA", "0,0", "0", "100", "C", "R", "DR", "90", "50"}, ScrLin.Take(10).ToArray)
         Assert.StartsWith("; CloAzi: ", ScrLin(ScrLin.Length - 2))
+    End Sub
+
+    <Fact>
+    Public Sub DeedEntryClosingExactlyReportsTheClosure()
+        ' * A 60 x 100 rectangle by bearings
+        Dim RunOut As String = OpenRun("", "ParDedInp" & vbLf & "LotB" & vbLf & "0,0" & vbLf & "N00.0000E" & vbLf & "100" & vbLf & "N90.0000E" & vbLf & "60" & vbLf &
+                                       "S00.0000E" & vbLf & "100" & vbLf & "N90.0000W" & vbLf & "60" & vbLf & "End")
+        Assert.Contains("CloDis: 0.0000", RunOut)
+        Assert.Contains("TotDis: 320.0000 CloRat: 1/0", RunOut)
     End Sub
 
     <Fact>
