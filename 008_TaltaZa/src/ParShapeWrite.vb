@@ -5,7 +5,7 @@ Imports DotNetSupp
 
 ''' <summary>
 ''' The drawing's parcels written to a polygon shapefile: one record per parcel with its name,
-''' description and area. A curve course is written by its end vertices.
+''' description and area. A curve course is written by points along its arc, one every 10 degrees.
 ''' </summary>
 Public Class ParShapeWrite
 
@@ -51,8 +51,7 @@ Public Class ParShapeWrite
                     Dim ParInf As Parcels.ParcelInfo = Parcels.GetData(ParNam, False)
                     If ParInf.PlnObj Is Nothing Then Continue For
                     Using ParInf.PlnObj
-                        Dim RngPnt As New List(Of Point3d)
-                        For VtxIdx As Integer = 0 To ParInf.PlnObj.NumberOfVertices - 1 : RngPnt.Add(ParInf.PlnObj.GetPoint3dAt(VtxIdx)) : Next
+                        Dim RngPnt As List(Of Point3d) = SupExtEntity.Points(ParInf.PlnObj, New PointParms).Closed(False, 0.0)
                         CurShp.WritePoints(New List(Of List(Of Point3d)) From {RngPnt})
                         CurShp.WriteData(New Dictionary(Of String, String) From {
                             {"NAME", ParNam}, {"DESC", Parcels.Description(ParNam)},

@@ -120,6 +120,9 @@ Public Class ParcelContourTests
             Assert.Equal(2, CurShp.Count)
             Dim RecDic As Dictionary(Of String, String) = Enumerable.Range(0, 2).Select(Function(RecIdx) CurShp.ReadData(RecIdx)).Single(Function(CurRec) CurRec("NAME") = "LotA")
             Assert.Equal(5000.0, Double.Parse(RecDic("AREA"), Globalization.CultureInfo.InvariantCulture))
+            ' * LotB's curved course is written along its arc, out to 350,50
+            Dim RngPnt As List(Of Point3d) = CurShp.ReadPoints(Enumerable.Range(0, 2).Single(Function(RecIdx) CurShp.ReadData(RecIdx)("NAME") = "LotB"))(0)
+            Assert.Equal(350.0, RngPnt.Max(Function(CurPnt) CurPnt.X), 6)
         End Using
     End Sub
 
