@@ -353,6 +353,7 @@ Partial Module FigCmdUtils
                 End If
                 SupExtEditor.DrawClear(SupExtEditor.ActEdt)
             End If
+            BrxMgd.Application.SetSystemVariable("OSMODE", InitOSMode)
         End If
     End Sub
 

@@ -146,9 +146,10 @@ Public Class GeneralCommand3Tests
     <Fact>
     Public Sub FfvFollowsTheFigureFromEntryToExitInsideARunningCommand()
         ' * At the running LINE's prompt: the exit first in the figure is followed backwards, its vertices
-        ' * answering LINE's prompts; a pick off the vertices is refused
+        ' * answering LINE's prompts; a pick off the vertices is refused; the object snaps are put back
         Dim CmdOut As String = SpineRun.OpenRun("POLYLINE3D handle=60 v=0,0,10 v=100,0,20 v=100,100,30",
-                                                Lf("LINE", "'FFV", "#60", "100,100", "0,0", "'FFV", "#60", "0,0", "50,50", "*CANCEL*"))
+                                                Lf("OSMODE", "35", "LINE", "'FFV", "#60", "100,100", "0,0", "'FFV", "#60", "0,0", "50,50", "*CANCEL*"))
+        Assert.Equal(35, CInt(Application.GetSystemVariable("OSMODE")))
         Assert.Contains("DS> Following (AcDb3dPolyline) Object (3) Total Points.", CmdOut)
         Assert.Contains("DS> Could not find figure entry/exit points !!!", CmdOut)
         Assert.Equal({"100,100,30 100,0,20", "100,0,20 0,0,10"},
