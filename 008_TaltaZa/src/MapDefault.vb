@@ -15,6 +15,7 @@ Public Module MapDefault
     ''' <summary>
     ''' Reads every stored value into a new AppSetClass; values never stored take the working
     ''' default of AppDefaults.csv beside the add-in (Setting,Default), or else the class default.
+    ''' A folder default (a setting ending in Fol) names a folder beside the add-in.
     ''' </summary>
     Private Function Load() As AppSetClass
         Dim AppSet As New AppSetClass
@@ -24,7 +25,7 @@ Public Module MapDefault
         DotNetSupp.SupGenDictionary.ReadCsvFile(DefDic, IO.Path.Combine(DllFol, "AppDefaults.csv"), True)
         For Each SetPrp In GetType(AppSetClass).GetProperties
             Dim RegVal As Object = RegGetValue("TaltaZa", "Settings", SetPrp.Name, Nothing)
-            If RegVal Is Nothing AndAlso DefDic.ContainsKey(SetPrp.Name) Then RegVal = DefDic(SetPrp.Name)
+            If RegVal Is Nothing AndAlso DefDic.ContainsKey(SetPrp.Name) Then RegVal = If(SetPrp.Name.EndsWith("Fol"), IO.Path.Combine(DllFol, DefDic(SetPrp.Name)), DefDic(SetPrp.Name))
             If RegVal IsNot Nothing Then
                 SetPrp.SetValue(AppSet, System.Convert.ChangeType(RegVal, SetPrp.PropertyType, CultureInfo.InvariantCulture))
             End If

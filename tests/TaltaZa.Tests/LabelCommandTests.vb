@@ -94,6 +94,32 @@ Public Class LabelCommandTests
     End Sub
 
     <Fact>
+    Public Sub LabCrvOneOfANewUserTakesItsBlockFromTheSupportFolder()
+        ' * A new user's first session (its own application domain): no data folder was ever stored
+        Dim NewDom As AppDomain = AppDomain.CreateDomain("NewUser", Nothing, AppDomain.CurrentDomain.BaseDirectory, "", False)
+        Try
+            NewDom.DoCallBack(AddressOf NewUserCurveLabel)
+            Assert.Equal("LabCrvBlk", NewDom.GetData("BlkNam"))
+        Finally
+            AppDomain.Unload(NewDom)
+        End Try
+    End Sub
+
+    ''' <summary>In a fresh session: the stored data folder removed, then an arc labelled.</summary>
+    Private Shared Sub NewUserCurveLabel()
+        Using SetKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\AlreMex\TaltaZa\Settings")
+            SetKey.DeleteValue("GenDatFol", False)
+        End Using
+        CurveLabelRun()
+    End Sub
+
+    ''' <summary>The curve label's run (after the stored folder is gone): the name of the block placed.</summary>
+    Private Shared Sub CurveLabelRun()
+        SpineRun.OpenRun("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966", "LabCrvOne" & vbLf & "7.0710678,7.0710678" & vbLf & vbLf)
+        AppDomain.CurrentDomain.SetData("BlkNam", String.Join(",", Ents(Of BlockReference)().Select(Function(BlkRef) BlkRef.Name)))
+    End Sub
+
+    <Fact>
     Public Sub LabCrvPikPlacesTheCurveLabelAtTheLabelPoint()
         RunLab("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966",
                "LabCrvPik|10,0|0,10|6,8|0,10|-10,0|-6,8|")
