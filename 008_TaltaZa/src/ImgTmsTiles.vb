@@ -477,7 +477,7 @@ Public Class ImgTmsTiles
                 ' The zoom is padded to two digits for the cache name only. For example, "9"
                 ' becomes "09". The URL below gets the raw ZomLev text.
                 Dim ZomTxt As String = Format(CSng(ZomLev.Text), "00")
-                Dim WebFol As String = MapDefault.GenWebFol & "\" 'cache folder
+                Dim WebFol As String = MapDefault.GenWebFol & IO.Path.DirectorySeparatorChar 'cache folder
 
                 'setup the image to draw the individual tiles on
                 Dim BmpOut As New Bitmap(TilWin.ColCnt * 256, TilWin.RowCnt * 256)
@@ -598,8 +598,8 @@ Public Class ImgTmsTiles
 
             'calculate the image pts
             Dim TmpBeg As Double = (ExtMath.Azimuth(WrkExt(0), WrkExt(3)) + ExtMath.Azimuth(WrkExt(1), WrkExt(2))) / 2
-            Dim TmpHgt As Double = (ExtMath.Distance(WrkExt(0), WrkExt(3), False) + ExtMath.Distance(WrkExt(1), WrkExt(2), False)) / 2
-            Dim TmpWid As Double = (ExtMath.Distance(WrkExt(0), WrkExt(1), False) + ExtMath.Distance(WrkExt(2), WrkExt(3), False)) / 2
+            Dim TmpHgt As Double = (ExtMath.Distance(WrkExt(0), WrkExt(1), False) + ExtMath.Distance(WrkExt(2), WrkExt(3), False)) / 2
+            Dim TmpWid As Double = (ExtMath.Distance(WrkExt(0), WrkExt(3), False) + ExtMath.Distance(WrkExt(1), WrkExt(2), False)) / 2
 
             'attach the new image file to the new image
             IO.File.Copy(TmpFil, ImgFil, True)

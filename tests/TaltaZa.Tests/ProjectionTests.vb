@@ -98,11 +98,47 @@ Public Class ProjectionTests
     End Sub
 
     <Fact>
-    Public Sub TileDialogOpensWithItsIcons()
-        SpineRun.LoadTaltaZa()
-        ' * The designer fills the icon list from the form's resources and names each icon
-        Dim DlgOut As String = Run("ImgTmsTil" & vbLf)
-        Assert.False(DlgOut.Contains("Error"), DlgOut)
+    Public Sub TilesOfANewUserAreCachedBesideTheAddInAndInsertedColumnsWide()
+        ' * A new user's first session (its own application domain): no web folder was ever stored
+        Dim CacFil As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Support", "EWI-15-16592-11273.jpg")
+        File.Delete(CacFil)
+        Using WebSrv As StubServer = StubServer.Start()
+            Dim NewDom As AppDomain = AppDomain.CreateDomain("NewUser", Nothing, AppDomain.CurrentDomain.BaseDirectory, "", False)
+            Try
+                NewDom.SetData("SrvUrl", WebSrv.BaseUrl & "tile/[z]/[y]/[x].jpg")
+                NewDom.DoCallBack(AddressOf NewUserTiles)
+                ' * The designer fills the icon list from the form's resources and names each icon
+                Dim DlgOut As String = CStr(NewDom.GetData("DlgOut"))
+                Assert.False(DlgOut.Contains("Error"), DlgOut)
+                Assert.Contains("2 Rows, 5 Cols, 10 Tiles", DlgOut)
+                Assert.True(File.Exists(CacFil))
+                ' * Five columns across, two rows up
+                Assert.InRange(CDbl(NewDom.GetData("ImgWid")) / CDbl(NewDom.GetData("ImgHgt")), 2.45, 2.55)
+            Finally
+                AppDomain.Unload(NewDom)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>In a fresh session: the stored web folder removed, then the tiles made.</summary>
+    Private Shared Sub NewUserTiles()
+        Using SetKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\AlreMex\TaltaZa\Settings")
+            SetKey.DeleteValue("GenWebFol", False)
+        End Using
+        TilesRun()
+    End Sub
+
+    ''' <summary>The zoom 15 tiles over a 3 km line in UTM zone 31 made and inserted (run after the stored folder is gone).</summary>
+    Private Shared Sub TilesRun()
+        AppDomain.CurrentDomain.SetData("DlgOut", SpineRun.OpenRun("HEADER CGEOCS=UTM84-31N" & vbLf & "LINE handle=2A start=448000,5411000 end=451000,5411400",
+                                                                   "ZOOM" & vbLf & "E" & vbLf & "ImgTmsTil" & vbLf & "@SrvUrl=" & CStr(AppDomain.CurrentDomain.GetData("SrvUrl")) & vbLf &
+                                                                   "@ZomLev=15" & vbLf & "@GenImg" & vbLf & "@ImgIns" & vbLf))
+        Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Dim TilImg As RasterImage = SupExtDatabase.ModelSpace(CurDbs, OpenMode.ForRead).Cast(Of ObjectId).Select(Function(CurOid) CurOid.GetObject(OpenMode.ForRead)).OfType(Of RasterImage).Single
+            AppDomain.CurrentDomain.SetData("ImgWid", TilImg.Orientation.Xaxis.Length)
+            AppDomain.CurrentDomain.SetData("ImgHgt", TilImg.Orientation.Yaxis.Length)
+        End Using
     End Sub
 
     ''' <summary>Loads the commands and opens a drawing holding an 8x4 pixel image (handle A3) at 100,200, 16 by 8 units.</summary>
