@@ -100,6 +100,32 @@ Public Class LabelCommandTests
     End Sub
 
     <Fact>
+    Public Sub LabCrvOneOfANewUserTakesItsBlockFromTheSupportFolder()
+        ' * A new user's first session (its own application domain): no data folder was ever stored
+        Dim NewDom As AppDomain = AppDomain.CreateDomain("NewUser", Nothing, AppDomain.CurrentDomain.BaseDirectory, "", False)
+        Try
+            NewDom.DoCallBack(AddressOf NewUserCurveLabel)
+            Assert.Equal("LabCrvBlk", NewDom.GetData("BlkNam"))
+        Finally
+            AppDomain.Unload(NewDom)
+        End Try
+    End Sub
+
+    ''' <summary>In a fresh session: the stored data folder removed, then an arc labelled.</summary>
+    Private Shared Sub NewUserCurveLabel()
+        Using SetKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\AlreMex\TaltaZa\Settings")
+            SetKey.DeleteValue("GenDatFol", False)
+        End Using
+        CurveLabelRun()
+    End Sub
+
+    ''' <summary>The curve label's run (after the stored folder is gone): the name of the block placed.</summary>
+    Private Shared Sub CurveLabelRun()
+        SpineRun.OpenRun("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966", "LabCrvOne" & vbLf & "7.0710678,7.0710678" & vbLf & vbLf)
+        AppDomain.CurrentDomain.SetData("BlkNam", String.Join(",", Ents(Of BlockReference)().Select(Function(BlkRef) BlkRef.Name)))
+    End Sub
+
+    <Fact>
     Public Sub LabCrvPikPlacesTheCurveLabelAtTheLabelPoint()
         RunLab("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966",
                "LabCrvPik|10,0|0,10|6,8|0,10|-10,0|-6,8|")
@@ -208,16 +234,20 @@ Public Class LabelCommandTests
     Public Sub PntInqCmpMarksTheSecondaryPointsNearThePrimaries()
         Dim PntDwg As String = "BLOCK handle=50 name=PNT" & vbLf & "ATTDEF owner=50 tag=POINT prompt=P text=0 position=0.5,0.5,0 height=1" & vbLf &
                                "ATTDEF owner=50 tag=DESC prompt=D text=0 position=0.5,-0.5,0 height=1"
-        For Each PntRow As String() In {({"2A", "1", "0,0,10"}), ({"2B", "2", "100,0,20"}), ({"2C", "11", "0.3,0.4,10.5"}), ({"2D", "12", "50,50,20"})}
+        For Each PntRow As String() In {({"2A", "1", "0,0,10"}), ({"2B", "2", "100,0,20"}), ({"2C", "11", "1.2,0.9,10.5"}), ({"2D", "12", "100.3,0.4,20.5"}), ({"2E", "13", "50,50,20"})}
             PntDwg &= vbLf & "INSERT handle=" & PntRow(0) & " block=PNT position=" & PntRow(2) & vbLf &
                       "ATTRIB owner=" & PntRow(0) & " tag=POINT text=" & PntRow(1) & " position=" & PntRow(2) & " height=1" & vbLf &
                       "ATTRIB owner=" & PntRow(0) & " tag=DESC text=IP position=" & PntRow(2) & " height=1"
         Next
-        RunLab(PntDwg, "PntGrpCmd|Add|Old|#2A #2B||PntGrpCmd|Add|New|#2C #2D||PntInqCmp|@PriLst=Old|@SecLst=New|@FndRad=1|@TbrOld=1|@GenRep|@TbrLab")
+        Dim RunOut As String = RunLab(PntDwg, "PntGrpCmd|Add|Old|#2A #2B||PntGrpCmd|Add|New|#2C #2D #2E||PntInqCmp|@PriLst=Old|@SecLst=New|@FndRad=2|@TbrGap=1|@TbrOld=1|@GenRep|@TbrLab|@TbrExl")
         Dim MrkRef As BlockReference = Ents(Of BlockReference)().Single(Function(BlkRef) BlkRef.Name = "PntInqCmp")
-        ' * Point 11 lies 0.5 from point 1 (12 is beyond the radius): one marker halfway
-        AssertAt(0.15, 0.2, MrkRef.Position)
+        ' * Point 12 lies 0.5 from point 2 (13 is beyond the radius): one marker halfway; 11, 1.5 from point 1, is dimensioned
+        AssertAt(100.15, 0.2, MrkRef.Position)
         Assert.Equal({"0.400 N", "0.300 E", "0.500 +"}, {Atts(MrkRef)("VERT"), Atts(MrkRef)("HORZ"), Atts(MrkRef)("ELEV")})
+        ' * Labelling leaves each pair's direction and distance in its own row of the report
+        Dim CsvLin As String() = File.ReadAllLines(RunOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Excel: ")).Substring(7).Trim)
+        Assert.EndsWith("53°07'48"""""",1.500", CsvLin(2))
+        Assert.EndsWith("36°52'12"""""",0.500", CsvLin(4))
     End Sub
 
     <Fact>
