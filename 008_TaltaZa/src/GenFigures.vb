@@ -166,7 +166,7 @@ Public Module GenFigures
                     Dim MinSep As Double = Math.Min(Math.Min(EndEnd, EndBeg), Math.Min(BegBeg, BegEnd))
                     If MinSep > MaxSep Then Continue For
                     If MinSep = BegBeg OrElse MinSep = BegEnd Then OneLst = Reversed(OneLst)
-                    If MinSep = EndEnd OrElse MinSep = BegBeg Then TwoLst = Reversed(TwoLst)
+                    If MinSep = EndEnd OrElse MinSep = BegEnd Then TwoLst = Reversed(TwoLst)
                     ChnVtx(OneIdx) = JoinEnds(OneLst, TwoLst, JoiMth)
                     ChnErs(OneIdx).Add(ChnOid(TwoIdx))
                     ChnErs(OneIdx).AddRange(ChnErs(TwoIdx))

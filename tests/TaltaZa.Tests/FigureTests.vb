@@ -116,15 +116,17 @@ Public Class FigureTests
 
     <Fact>
     Public Sub JoinSegmentsJoinsEndsWithinSeparation()
-        ' * Two lines 0.14 apart end to start join at their average point; a third one far off stays apart
+        ' * Two lines 0.14 apart end to end join at their average point, a fourth meets the start of
+        ' * the first by its end; a third one far off stays apart
         OpenRun("LINE handle=2A start=0,0 end=10,0" & vbLf & "LINE handle=2B start=20,0 end=10.1,0.1" & vbLf &
-                "LINE handle=2C start=50,50 end=60,50",
+                "LINE handle=2C start=50,50 end=60,50" & vbLf & "LINE handle=2D start=-10,5 end=-0.1,0.1",
                 "FigSegJoi" & vbLf & "ALL" & vbLf & vbLf & "0.25" & vbLf & "Average" & vbLf & "No")
         Dim FigLst As List(Of List(Of Point3d)) = Figures()
         Assert.Equal(2, FigLst.Count)
-        Dim JoiPts As List(Of Point3d) = FigLst.First(Function(F) F.Count = 3)
+        Dim JoiPts As List(Of Point3d) = FigLst.First(Function(F) F.Count = 4)
         Assert.True(JoiPts(1).IsEqualTo(New Point3d(10.05, 0.05, 0)), JoiPts(1).ToString)
-        Assert.True(JoiPts(2).IsEqualTo(New Point3d(20, 0, 0)), JoiPts(2).ToString)
+        Assert.True(JoiPts(2).IsEqualTo(New Point3d(-0.05, 0.05, 0)), JoiPts(2).ToString)
+        Assert.True(JoiPts(3).IsEqualTo(New Point3d(-10, 5, 0)), JoiPts(3).ToString)
     End Sub
 
 End Class
