@@ -37,12 +37,14 @@ Public Module ExtCircularArc
         Return CurArc.Radius * InteriorAngle(CurArc)
     End Function
 
-    ''' <summary>Return points along an arc between its ends (ends excluded), one per angle step in radians</summary>
+    ''' <summary>Return points along an arc between its ends (ends excluded), in equal chords that lie within the middle ordinate of the arc</summary>
     <Extension>
-    Public Function Points(CurArc As CircularArc3d, Optional AngStp As Double = Math.PI / 36) As List(Of Point3d)
+    Public Function Points(CurArc As CircularArc3d, Optional MidOrd As Double = 0.01) As List(Of Point3d)
         Points = New List(Of Point3d)
         Dim IncAng As Double = InteriorAngle(CurArc)
-        If IncAng = 0 OrElse AngStp <= 0 Then Exit Function
+        If IncAng = 0 OrElse MidOrd <= 0 Then Exit Function
+        ' * A chord over the angle A lies R (1 - cos(A / 2)) inside the arc
+        Dim AngStp As Double = 2 * Math.Acos(Math.Max(-1, 1 - MidOrd / CurArc.Radius))
         Dim StpCnt As Integer = CInt(Math.Ceiling(IncAng / AngStp))
         ' * Points turn from the reference vector about the normal, by the arc's angles
         Dim AxsX As Vector3d = CurArc.ReferenceVector.GetNormal

@@ -99,13 +99,15 @@ Public Class FigureCommandTests
     <Fact>
     Public Sub ConvertToThreeDPolylinesKeepsNameAndSkipsThoseAlreadyThree()
         OpenRun("LINE handle=2A start=0,0,5 end=10,0,6 x1001=DSMW_XDATA x1000=NAME¦EP" & vbLf & "LWPOLYLINE handle=2B v=0,10 v=10,10 v=10,20" & vbLf &
-                "POLYLINE3D handle=2C v=0,30,1 v=5,30,2", "FigCnvTyp|ALL||3dPoly")
-        Assert.Empty(AllOf(Of Line)) : Assert.Empty(AllOf(Of Polyline))
+                "POLYLINE3D handle=2C v=0,30,1 v=5,30,2" & vbLf & "ARC handle=2D center=0,50 radius=10 startangle=0 endangle=1.5707963267949", "FigCnvTyp|ALL||3dPoly")
+        Assert.Empty(AllOf(Of Line)) : Assert.Empty(AllOf(Of Polyline)) : Assert.Empty(AllOf(Of Arc))
         Dim PlnLst As List(Of Polyline3d) = AllOf(Of Polyline3d)()
-        Assert.Equal(3, PlnLst.Count)
+        Assert.Equal(4, PlnLst.Count)
         Assert.Equal("2C", PlnLst(0).Handle.ToString)
         Assert.Equal("EP", GenFigures.GetNameDesc(PlnLst(1)).Item1)
         Assert.Equal({New Point3d(0, 0, 5), New Point3d(10, 0, 6)}, Vtx(PlnLst(1).Handle.ToString).ToArray)
+        ' * The quarter arc in six chords within the default middle ordinate 0.1 of radius 10
+        Assert.Equal(7, Vtx(PlnLst(3).Handle.ToString).Count)
     End Sub
 
     <Fact>
@@ -316,8 +318,10 @@ Public Class FigureCommandTests
         ' * Each square corner 2 back along both sides, a quarter circle between (bulge tan 22.5)
         Assert.Equal(8, Vtx("2B").Count)
         Assert.Equal(Math.Tan(Math.PI / 8), SpineRun.Obj(Of Polyline)("2B").GetBulgeAt(0), 9)
-        ' * The 3D corner's arc of radius 2 about 18,2 as vertices; helper lines and arc are gone
+        ' * The 3D corner's arc of radius 2 about 18,2 in three chords within the middle ordinate 0.1;
+        ' * helper lines and arc are gone
         Dim FigPts As List(Of Point3d) = Vtx("2A")
+        Assert.Equal(6, FigPts.Count)
         Assert.Equal(New Point3d(18, 0, 5), FigPts(1))
         Assert.True(FigPts.Skip(1).Take(FigPts.Count - 2).All(Function(P) Math.Abs(P.DistanceTo(New Point3d(18, 2, 5)) - 2) < 0.000001))
         Assert.Equal(New Point3d(20, 20, 5), FigPts.Last)
