@@ -229,11 +229,11 @@ Partial Module FigCmdUtils
                                                     ' Every vertex must share one state; a figure with
                                                     ' mixed states matches none of Above, Below or
                                                     ' Draped.
-                                                    If GenInteger.AllEquals(ListElev, 1) Then
+                                                    If GenInteger.AllEquals(ListElev, -1) Then
                                                         ColFigureId.Add(FigId)
                                                     End If
                                                 Case "Below"
-                                                    If GenInteger.AllEquals(ListElev, -1) Then
+                                                    If GenInteger.AllEquals(ListElev, 1) Then
                                                         ColFigureId.Add(FigId)
                                                     End If
                                                 Case "Draped"

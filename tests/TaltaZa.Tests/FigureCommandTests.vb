@@ -241,10 +241,12 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub SelectByAreaAndLengthRanges()
+    Public Sub SelectByAreaAndLengthRangesAndAboveSurface()
         Dim RunOut As String = OpenRun(RoaDwg, "FigSelCmd|ALL||Area|50||FigSelCmd|ALL||Length|100|200")
         Assert.Contains("DS> Total of (1) Figures Selected", RunOut)
         Assert.Contains("DS> No Qualifying Figures Found !!!", RunOut)
+        ' * The road edge and the rising edge lie above the ground, the triangle under it
+        Assert.Contains("DS> Total of (2) Figures Selected", OpenRun(RoaDwg, "FigSelCmd|ALL||Surface|G|Above"))
     End Sub
 
     <Fact>
