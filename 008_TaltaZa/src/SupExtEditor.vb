@@ -476,40 +476,37 @@ Public Module SupExtEditor
         Return If(VueSiz > 0, VueSiz / 100, 1)
     End Function
 
-    ''' <summary>Draw a transient dot (small circle) at a point in a colour index</summary>
-    Public Sub DrawDot(CurEdt As Editor, DotPnt As Point3d, ColIdx As Integer)
-        Dim DrwCir As New Circle(DotPnt, Vector3d.ZAxis, MarkerSize() / 2)
-        DrwCir.ColorIndex = ColIdx
+    ''' <summary>Draw a transient dot (small circle) at a point, its size (diameter) in drawing units</summary>
+    Public Sub DrawDot(CurEdt As Editor, DotPnt As Point3d, MrkSiz As Double)
+        Dim DrwCir As New Circle(DotPnt, Vector3d.ZAxis, MrkSiz / 2)
         DrawAdd(DrwCir)
     End Sub
 
-    ''' <summary>Draw a transient triangle around a point in a colour index</summary>
-    Public Sub DrawTriangle(CurEdt As Editor, TriPnt As Point3d, ColIdx As Integer)
-        Dim MrkSiz As Double = MarkerSize()
+    ''' <summary>Draw a transient triangle around a point, its corners a size in drawing units from it</summary>
+    Public Sub DrawTriangle(CurEdt As Editor, TriPnt As Point3d, MrkSiz As Double)
         Dim CrnLst As New List(Of Point3d)
         For Each CrnAzi As Double In {0.0, 120.0, 240.0}
             CrnLst.Add(ExtMath.PntPolar(TriPnt, CrnAzi, MrkSiz))
         Next
         For CrnIdx As Integer = 0 To 2
-            DrawLine(CurEdt, CrnLst(CrnIdx), CrnLst((CrnIdx + 1) Mod 3), ColIdx)
+            DrawLine(CurEdt, CrnLst(CrnIdx), CrnLst((CrnIdx + 1) Mod 3), 256)
         Next
     End Sub
 
-    ''' <summary>Draw a transient square around a point in a colour index</summary>
-    Public Sub DrawSquare(CurEdt As Editor, SqrPnt As Point3d, ColIdx As Integer)
-        Dim MrkSiz As Double = MarkerSize() / 2
-        Dim CrnLst As New List(Of Point3d)({SqrPnt + New Vector3d(-MrkSiz, -MrkSiz, 0), SqrPnt + New Vector3d(MrkSiz, -MrkSiz, 0),
-                                            SqrPnt + New Vector3d(MrkSiz, MrkSiz, 0), SqrPnt + New Vector3d(-MrkSiz, MrkSiz, 0)})
+    ''' <summary>Draw a transient square around a point, its side a size in drawing units</summary>
+    Public Sub DrawSquare(CurEdt As Editor, SqrPnt As Point3d, MrkSiz As Double)
+        Dim HlfSiz As Double = MrkSiz / 2
+        Dim CrnLst As New List(Of Point3d)({SqrPnt + New Vector3d(-HlfSiz, -HlfSiz, 0), SqrPnt + New Vector3d(HlfSiz, -HlfSiz, 0),
+                                            SqrPnt + New Vector3d(HlfSiz, HlfSiz, 0), SqrPnt + New Vector3d(-HlfSiz, HlfSiz, 0)})
         For CrnIdx As Integer = 0 To 3
-            DrawLine(CurEdt, CrnLst(CrnIdx), CrnLst((CrnIdx + 1) Mod 4), ColIdx)
+            DrawLine(CurEdt, CrnLst(CrnIdx), CrnLst((CrnIdx + 1) Mod 4), 256)
         Next
     End Sub
 
-    ''' <summary>Draw a transient plus sign on a point in a colour index</summary>
-    Public Sub DrawPlus(CurEdt As Editor, PlsPnt As Point3d, ColIdx As Integer)
-        Dim MrkSiz As Double = MarkerSize()
-        DrawLine(CurEdt, PlsPnt + New Vector3d(-MrkSiz, 0, 0), PlsPnt + New Vector3d(MrkSiz, 0, 0), ColIdx)
-        DrawLine(CurEdt, PlsPnt + New Vector3d(0, -MrkSiz, 0), PlsPnt + New Vector3d(0, MrkSiz, 0), ColIdx)
+    ''' <summary>Draw a transient plus sign on a point, its arms a size in drawing units long</summary>
+    Public Sub DrawPlus(CurEdt As Editor, PlsPnt As Point3d, MrkSiz As Double)
+        DrawLine(CurEdt, PlsPnt + New Vector3d(-MrkSiz, 0, 0), PlsPnt + New Vector3d(MrkSiz, 0, 0), 256)
+        DrawLine(CurEdt, PlsPnt + New Vector3d(0, -MrkSiz, 0), PlsPnt + New Vector3d(0, MrkSiz, 0), 256)
     End Sub
 
     ''' <summary>Draw a transient arrow with its head on a point, pointing along an azimuth (degrees)</summary>
@@ -520,14 +517,13 @@ Public Module SupExtEditor
         DrawLine(CurEdt, ArrPnt, ExtMath.PntPolar(ArrPnt, ArrAzi + 210, MrkSiz), ColIdx)
     End Sub
 
-    ''' <summary>Draw a transient pointer (arrow head only) on a point along an azimuth (degrees)</summary>
-    Public Sub DrawPointer(CurEdt As Editor, PtrPnt As Point3d, PtrAzi As Double, ColIdx As Integer)
-        Dim MrkSiz As Double = MarkerSize() * 1.5
-        Dim LftPnt As Point3d = ExtMath.PntPolar(PtrPnt, PtrAzi + 160, MrkSiz)
-        Dim RgtPnt As Point3d = ExtMath.PntPolar(PtrPnt, PtrAzi + 200, MrkSiz)
-        DrawLine(CurEdt, PtrPnt, LftPnt, ColIdx)
-        DrawLine(CurEdt, LftPnt, RgtPnt, ColIdx)
-        DrawLine(CurEdt, RgtPnt, PtrPnt, ColIdx)
+    ''' <summary>Draw a transient pointer (arrow head only) on a point along an azimuth (degrees), a size in drawing units long</summary>
+    Public Sub DrawPointer(CurEdt As Editor, PtrPnt As Point3d, PtrAzi As Double, MrkSiz As Double)
+        Dim LftPnt As Point3d = ExtMath.PntPolar(PtrPnt, PtrAzi + 160, MrkSiz * 1.5)
+        Dim RgtPnt As Point3d = ExtMath.PntPolar(PtrPnt, PtrAzi + 200, MrkSiz * 1.5)
+        DrawLine(CurEdt, PtrPnt, LftPnt, 256)
+        DrawLine(CurEdt, LftPnt, RgtPnt, 256)
+        DrawLine(CurEdt, RgtPnt, PtrPnt, 256)
     End Sub
 
     ''' <summary>Draw a transient arc through three points in a colour index</summary>

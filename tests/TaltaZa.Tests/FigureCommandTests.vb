@@ -206,10 +206,11 @@ Public Class FigureCommandTests
     <Fact>
     Public Sub MarkElevationCrossingsWithDots()
         OpenRun("POLYLINE3D handle=2A v=10,10,5 v=20,10,15 v=30,10,5" & vbLf & "POLYLINE3D handle=2B v=30,10,5 v=30,30,5 v=10,30,25",
-                "FigMrkOpt|ALL||Type|Dot|3|FigMrkOpt|ALL||Elevation|10")
-        ' * The markers SupExtEditor keeps until GMCLEAR
+                "FigMrkOpt|ALL||Type|Dot|300|FigMrkOpt|ALL||Elevation|10")
+        ' * The markers SupExtEditor keeps until GMCLEAR, 300 across
         Dim MrkLst As List(Of Entity) = GetType(SupExtEditor).GetField("DrwLst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Assert.Equal({New Point3d(15, 10, 10), New Point3d(25, 10, 10), New Point3d(25, 30, 10)}, MrkLst.Cast(Of Circle).Select(Function(CurCir) CurCir.Center).ToArray)
+        Assert.True(MrkLst.Cast(Of Circle).All(Function(CurCir) CurCir.Radius = 150))
     End Sub
 
     <Fact>
