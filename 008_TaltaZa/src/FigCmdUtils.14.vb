@@ -591,6 +591,21 @@ Partial Module FigCmdUtils
 
                                         If oPrtDistRes.Value > 0.0 Then
 
+                                            ' * The vertices from the first pick to the second go up by the distance
+                                            Using oDBTrans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+                                                Dim oEnt As Entity = DirectCast(oPrtRes.ObjectId.GetObject(OpenMode.ForWrite), Entity)
+                                                Dim oData As List(Of Vertex3d) = GenFigures.GetData(oEnt)
+                                                Dim oBeg As Integer = Vertex3dList.IndexOf(oData, oPrtPtRes.Value)
+                                                Dim oEnd As Integer = Vertex3dList.IndexOf(oData, oPrtPtRes2.Value)
+                                                If oBeg >= 0 AndAlso oEnd >= 0 Then
+                                                    For oIndex As Integer = Math.Min(oBeg, oEnd) To Math.Max(oBeg, oEnd)
+                                                        oData(oIndex).Point += New Vector3d(0, 0, oPrtDistRes.Value)
+                                                    Next
+                                                    GenFigures.SetData(oEnt, oData)
+                                                End If
+                                                oDBTrans.Commit()
+                                            End Using
+
                                         Else
                                             ' Zero and negative distances both end here.
                                             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Value Zero, Nothing to Do !!!", True)

@@ -296,8 +296,10 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub VertexEditZeroLeavesFigureAndDeleteRemovesPickedVertexKeepingTwo()
-        ' * Edit is left unfinished in the first commit: nothing to do but the zero message
+    Public Sub VertexEditRaisesBetweenPicksZeroLeavesFigureAndDeleteRemovesPickedVertexKeepingTwo()
+        ' * A positive distance raises the vertices from the first pick to the second
+        OpenRun(FigDwg, "FigVtxEdt|#2B|20,20,7|40,20,9|Vertical|2")
+        Assert.Equal({5.0, 9.0, 11.0}, Vtx("2B").Select(Function(P) P.Z).ToArray)
         Dim RunOut As String = OpenRun(SegDwg, "FigVtxEdt|#2A|10,0,0|50,0,30|Vertical|0|FigVtxDel|#2C|20,20||FigVtxDel|#2A|10,0|")
         Assert.Contains("DS> Value Zero, Nothing to Do !!!", RunOut)
         Assert.Equal({New Point3d(10, 0, 0), New Point3d(50, 0, 30)}, Vtx("2A").ToArray)
