@@ -207,8 +207,12 @@ Public Module SupExtEntity
         Next
     End Function
 
-    ''' <summary>Return True for a closed curve (a polyline, circle, closed spline ...)</summary>
+    ''' <summary>Return True for a closed curve (a polyline flagged as closed, circle, closed spline ...)</summary>
     Public Function IsClosed(CurEnt As Entity) As Boolean
+        ' * A polyline's closed flag: its ends may meet while it is open
+        If TypeOf CurEnt Is Polyline Then Return CType(CurEnt, Polyline).Closed
+        If TypeOf CurEnt Is Polyline2d Then Return CType(CurEnt, Polyline2d).Closed
+        If TypeOf CurEnt Is Polyline3d Then Return CType(CurEnt, Polyline3d).Closed
         Dim CurCrv As Curve = TryCast(CurEnt, Curve)
         Return CurCrv IsNot Nothing AndAlso CurCrv.Closed
     End Function

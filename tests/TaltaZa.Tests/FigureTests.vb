@@ -88,10 +88,14 @@ Public Class FigureTests
     End Sub
 
     <Fact>
-    Public Sub AuditFindsSelfIntersectionButNotSidesMeetingAtVertices()
+    Public Sub AuditFindsSelfIntersectionButNotSidesMeetingAtVerticesAndOpenFigureEndingOnItsStart()
         Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,10 closed=1",
                                        "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
         Assert.Contains("DS> No errors detected in selected geometry.", RunOut)
+        ' * Not flagged as closed, its last vertex on its first
+        RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,0",
+                         "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Closing")
+        Assert.Contains("DS> Use the GMCLEAR command to remove markers.", RunOut)
         ' * A bow-tie: its first and third sides cross
         RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,10 v=10,0 v=0,10",
                          "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
