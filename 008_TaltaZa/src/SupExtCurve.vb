@@ -12,9 +12,9 @@ Public Module SupExtCurve
         Return "ARC,CIRCLE,ELLIPSE,LINE,LWPOLYLINE,POLYLINE,SPLINE"
     End Function
 
-    ''' <summary>Return the curve parameter at the point of a curve nearest to a point, e.g. 2.4 on segment 2</summary>
+    ''' <summary>Return the curve parameter at the point of a curve nearest to a point in plan, e.g. 2.4 on segment 2</summary>
     Public Function Segment(CurCrv As Curve, PicPnt As Point3d) As Double
-        Return CurCrv.GetParameterAtPoint(CurCrv.GetClosestPointTo(PicPnt, False))
+        Return CurCrv.GetParameterAtPoint(CurCrv.GetClosestPointTo(PicPnt, Vector3d.ZAxis, False))
     End Function
 
     ''' <summary>Return an unsaved copy of a curve lying at Z 0, with the same parameters</summary>

@@ -252,7 +252,8 @@ Public Class FigureCommandTests
 
     <Fact>
     Public Sub SegmentAdjustToThreeDDistanceAlongGradeAndFlatRefused()
-        Dim RunOut As String = OpenRun(SegDwg, "FigSegAdj|45,0|Distance|100|FigSegAdj|45,10|Elevation")
+        ' * The pick is 5/8 along the grade in plan (3D nearest point 2/5 along): its end vertex moves
+        Dim RunOut As String = OpenRun(SegDwg, "FigSegAdj|35,0|Distance|100|FigSegAdj|45,10|Elevation")
         Near(New Point3d(90, 0, 60), Vtx("2A")(1))
         Assert.Contains("DS> Flat Segment, Elevation Option Not Applicable !!!", RunOut)
     End Sub
