@@ -57,15 +57,15 @@ Public Module Surfaces
     End Function
 
     ''' <summary>
-    ''' Return where the line from one point through another first meets the surface, searching
-    ''' up to twice the distance between them; the origin when it does not.
+    ''' Return where the segment from one point to another first meets the surface; the origin
+    ''' when it does not.
     ''' </summary>
     Public Function Intersection(SurNam As String, BegPnt As Point3d, EndPnt As Point3d) As Point3d
         Const StpCnt As Integer = 200
         Dim PrvDif As Double = Double.NaN
         Dim PrvPnt As Point3d = BegPnt
         For StpIdx As Integer = 0 To StpCnt
-            Dim StpFac As Double = 2.0 * StpIdx / StpCnt
+            Dim StpFac As Double = StpIdx / StpCnt
             Dim CurPnt As Point3d = BegPnt + (EndPnt - BegPnt) * StpFac
             Dim SurElv As Double = ElevAtPoint(CurPnt, SurNam)
             If SurElv <= OffSur Then PrvDif = Double.NaN : Continue For

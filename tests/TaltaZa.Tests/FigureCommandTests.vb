@@ -242,12 +242,15 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub SelectByAreaAndLengthRangesAndAboveSurface()
+    Public Sub SelectByAreaAndLengthRangesAndSurface()
         Dim RunOut As String = OpenRun(RoaDwg, "FigSelCmd|ALL||Area|50||FigSelCmd|ALL||Length|100|200")
         Assert.Contains("DS> Total of (1) Figures Selected", RunOut)
         Assert.Contains("DS> No Qualifying Figures Found !!!", RunOut)
         ' * The road edge and the rising edge lie above the ground, the triangle under it
         Assert.Contains("DS> Total of (2) Figures Selected", OpenRun(RoaDwg, "FigSelCmd|ALL||Surface|G|Above"))
+        ' * Of two edges falling toward the ground only the one reaching it crosses it
+        Assert.Contains("DS> Total of (1) Figures Selected", OpenRun(SurDwg() & vbLf & "POLYLINE3D handle=2A v=20,60,14 v=50,60,11.5" & vbLf &
+                                                                     "POLYLINE3D handle=2B v=20,70,12 v=50,70,9", "FigSelCmd|ALL||Surface|G|Intersect"))
     End Sub
 
     <Fact>
