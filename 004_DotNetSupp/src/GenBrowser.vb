@@ -162,9 +162,18 @@ Public NotInheritable Class GenBrowser
         End If
         AppendPairs(HtmBld, FtrDic)
         HtmBld.AppendLine("</body></html>")
-        RepHtm.Remove(WebObj)
-        RepHtm.Add(WebObj, HtmBld.ToString)
+        ReportKeep(WebObj, HtmBld.ToString)
         WebObj.DocumentText = HtmBld.ToString
+    End Sub
+
+    ''' <summary>
+    ''' Keeps a report shown in a browser for sending (a browser without an engine gives no page
+    ''' back): ReportGenerate keeps its own; a form that writes its report into the browser itself
+    ''' hands it in here.
+    ''' </summary>
+    Public Shared Sub ReportKeep(WebObj As WebBrowser, HtmStr As String)
+        RepHtm.Remove(WebObj)
+        RepHtm.Add(WebObj, HtmStr)
     End Sub
 
     ''' <summary>

@@ -501,6 +501,7 @@ Public Class FigDetReport
             sbHtml.Append("</body></html>")
             WebWin.SuspendLayout()
             WebWin.DocumentText = sbHtml.ToString
+            DotNetSupp.GenBrowser.ReportKeep(WebWin, sbHtml.ToString)
             ' DocumentText loads asynchronously. Pumping messages until the control is idle
             ' ensures that save, copy and send act on the new report.
             While WebWin.IsBusy

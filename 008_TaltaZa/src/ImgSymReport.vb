@@ -441,6 +441,7 @@ Public Class ImgSymReport
         '------------------------------------------------------------------------------------
         WebWin.SuspendLayout()
         WebWin.Navigate(TmpHtm)
+        GenBrowser.ReportKeep(WebWin, RepSte.ToString)
         ' Pumps messages until navigation finishes, so copy, save and export act on the newly
         ' loaded report.
         Do While WebWin.IsBusy

@@ -150,12 +150,13 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub DetailReportOfAPickedFigureIsMadeAndTheDialogGoesOn()
+    Public Sub DetailReportOfAPickedFigureIsMadeAndSentToWord()
         ' * The report waits for its page: the dialog must come back to take the next line
-        Dim CmdOut As String = OpenRun(FigDwg, "FigDetRep|@FigSel|#2A|@ShoDis")
+        Dim CmdOut As String = OpenRun(FigDwg, "FigDetRep|@FigSel|#2A|@ShoDis|@TbrWrd")
         Assert.Contains("DS> Select Figure: #2A", CmdOut)
-        Assert.Contains("@ShoDis", CmdOut)
         Assert.DoesNotContain("Error", CmdOut)
+        Dim DocFil As String = CmdOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Word: ")).Substring(6).Trim
+        Assert.Contains("139.270", File.ReadAllText(DocFil))
     End Sub
 
     <Fact>

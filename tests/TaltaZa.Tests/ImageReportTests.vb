@@ -22,7 +22,7 @@ Public Class ImageReportTests
                                                 "INSERT handle=2D block=CAM position=130,230 hyperlink=sym_20.png|Tree|" & vbLf &
                                                 "LINE handle=2E start=0,0 end=1,1 hyperlink=sym_40.png||" & vbLf &
                                                 "INSERT handle=2F block=CAM position=140,240",
-                                                "ImgSymRep" & vbLf & "@NumDec=2" & vbLf & "@NamTog=1" & vbLf & "@CrdTog=1" & vbLf & "@PixTog=1")
+                                                "ImgSymRep" & vbLf & "@NumDec=2" & vbLf & "@NamTog=1" & vbLf & "@CrdTog=1" & vbLf & "@PixTog=1" & vbLf & "@TbrExl")
         ' * A second symbol under the same link name is left out with a message; a line, and an insert without a link, are not found
         Assert.Contains("DS> Link Name [sym_20.png] Already In Dictionary", RunOut)
         Dim RepTxt As String = File.ReadAllText(RepFil)
@@ -32,6 +32,9 @@ Public Class ImageReportTests
         Assert.Matches("North Face</a>.*&nbsp;200.00&nbsp;.*&nbsp;100.00&nbsp;.*40x30", RowLst(0))
         Assert.Matches("sym_64.png</a>.*&nbsp;210.00&nbsp;.*&nbsp;110.00&nbsp;.*&nbsp;6.00&nbsp;.*64x48", RowLst(1))
         Assert.Matches("Tree</a>.*&nbsp;220.00&nbsp;.*20x20", RowLst(2))
+        ' * The report sent to Excel is the one shown
+        Dim XlsFil As String = RunOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Excel: ")).Substring(7).Trim
+        Assert.Equal(RepTxt, File.ReadAllText(XlsFil))
     End Sub
 
 End Class
