@@ -99,13 +99,15 @@ Public Class FigureCommandTests
     <Fact>
     Public Sub ConvertToThreeDPolylinesKeepsNameAndSkipsThoseAlreadyThree()
         OpenRun("LINE handle=2A start=0,0,5 end=10,0,6 x1001=DSMW_XDATA x1000=NAME¦EP" & vbLf & "LWPOLYLINE handle=2B v=0,10 v=10,10 v=10,20" & vbLf &
-                "POLYLINE3D handle=2C v=0,30,1 v=5,30,2", "FigCnvTyp|ALL||3dPoly")
-        Assert.Empty(AllOf(Of Line)) : Assert.Empty(AllOf(Of Polyline))
+                "POLYLINE3D handle=2C v=0,30,1 v=5,30,2" & vbLf & "ARC handle=2D center=0,50 radius=10 startangle=0 endangle=1.5707963267949", "FigCnvTyp|ALL||3dPoly")
+        Assert.Empty(AllOf(Of Line)) : Assert.Empty(AllOf(Of Polyline)) : Assert.Empty(AllOf(Of Arc))
         Dim PlnLst As List(Of Polyline3d) = AllOf(Of Polyline3d)()
-        Assert.Equal(3, PlnLst.Count)
+        Assert.Equal(4, PlnLst.Count)
         Assert.Equal("2C", PlnLst(0).Handle.ToString)
         Assert.Equal("EP", GenFigures.GetNameDesc(PlnLst(1)).Item1)
         Assert.Equal({New Point3d(0, 0, 5), New Point3d(10, 0, 6)}, Vtx(PlnLst(1).Handle.ToString).ToArray)
+        ' * The quarter arc in six chords within the default middle ordinate 0.1 of radius 10
+        Assert.Equal(7, Vtx(PlnLst(3).Handle.ToString).Count)
     End Sub
 
     <Fact>
@@ -148,12 +150,13 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub DetailReportOfAPickedFigureIsMadeAndTheDialogGoesOn()
+    Public Sub DetailReportOfAPickedFigureIsMadeAndSentToWord()
         ' * The report waits for its page: the dialog must come back to take the next line
-        Dim CmdOut As String = OpenRun(FigDwg, "FigDetRep|@FigSel|#2A|@ShoDis")
+        Dim CmdOut As String = OpenRun(FigDwg, "FigDetRep|@FigSel|#2A|@ShoDis|@TbrWrd")
         Assert.Contains("DS> Select Figure: #2A", CmdOut)
-        Assert.Contains("@ShoDis", CmdOut)
         Assert.DoesNotContain("Error", CmdOut)
+        Dim DocFil As String = CmdOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Word: ")).Substring(6).Trim
+        Assert.Contains("139.270", File.ReadAllText(DocFil))
     End Sub
 
     <Fact>
@@ -204,10 +207,11 @@ Public Class FigureCommandTests
     <Fact>
     Public Sub MarkElevationCrossingsWithDots()
         OpenRun("POLYLINE3D handle=2A v=10,10,5 v=20,10,15 v=30,10,5" & vbLf & "POLYLINE3D handle=2B v=30,10,5 v=30,30,5 v=10,30,25",
-                "FigMrkOpt|ALL||Type|Dot|3|FigMrkOpt|ALL||Elevation|10")
-        ' * The markers SupExtEditor keeps until GMCLEAR
+                "FigMrkOpt|ALL||Type|Dot|300|FigMrkOpt|ALL||Elevation|10")
+        ' * The markers SupExtEditor keeps until GMCLEAR, 300 across
         Dim MrkLst As List(Of Entity) = GetType(SupExtEditor).GetField("DrwLst", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Assert.Equal({New Point3d(15, 10, 10), New Point3d(25, 10, 10), New Point3d(25, 30, 10)}, MrkLst.Cast(Of Circle).Select(Function(CurCir) CurCir.Center).ToArray)
+        Assert.True(MrkLst.Cast(Of Circle).All(Function(CurCir) CurCir.Radius = 150))
     End Sub
 
     <Fact>
@@ -239,15 +243,21 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub SelectByAreaAndLengthRanges()
+    Public Sub SelectByAreaAndLengthRangesAndSurface()
         Dim RunOut As String = OpenRun(RoaDwg, "FigSelCmd|ALL||Area|50||FigSelCmd|ALL||Length|100|200")
         Assert.Contains("DS> Total of (1) Figures Selected", RunOut)
         Assert.Contains("DS> No Qualifying Figures Found !!!", RunOut)
+        ' * The road edge and the rising edge lie above the ground, the triangle under it
+        Assert.Contains("DS> Total of (2) Figures Selected", OpenRun(RoaDwg, "FigSelCmd|ALL||Surface|G|Above"))
+        ' * Of two edges falling toward the ground only the one reaching it crosses it
+        Assert.Contains("DS> Total of (1) Figures Selected", OpenRun(SurDwg() & vbLf & "POLYLINE3D handle=2A v=20,60,14 v=50,60,11.5" & vbLf &
+                                                                     "POLYLINE3D handle=2B v=20,70,12 v=50,70,9", "FigSelCmd|ALL||Surface|G|Intersect"))
     End Sub
 
     <Fact>
     Public Sub SegmentAdjustToThreeDDistanceAlongGradeAndFlatRefused()
-        Dim RunOut As String = OpenRun(SegDwg, "FigSegAdj|45,0|Distance|100|FigSegAdj|45,10|Elevation")
+        ' * The pick is 5/8 along the grade in plan (3D nearest point 2/5 along): its end vertex moves
+        Dim RunOut As String = OpenRun(SegDwg, "FigSegAdj|35,0|Distance|100|FigSegAdj|45,10|Elevation")
         Near(New Point3d(90, 0, 60), Vtx("2A")(1))
         Assert.Contains("DS> Flat Segment, Elevation Option Not Applicable !!!", RunOut)
     End Sub
@@ -291,8 +301,10 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
-    Public Sub VertexEditZeroLeavesFigureAndDeleteRemovesPickedVertexKeepingTwo()
-        ' * Edit is left unfinished in the first commit: nothing to do but the zero message
+    Public Sub VertexEditRaisesBetweenPicksZeroLeavesFigureAndDeleteRemovesPickedVertexKeepingTwo()
+        ' * A positive distance raises the vertices from the first pick to the second
+        OpenRun(FigDwg, "FigVtxEdt|#2B|20,20,7|40,20,9|Vertical|2")
+        Assert.Equal({5.0, 9.0, 11.0}, Vtx("2B").Select(Function(P) P.Z).ToArray)
         Dim RunOut As String = OpenRun(SegDwg, "FigVtxEdt|#2A|10,0,0|50,0,30|Vertical|0|FigVtxDel|#2C|20,20||FigVtxDel|#2A|10,0|")
         Assert.Contains("DS> Value Zero, Nothing to Do !!!", RunOut)
         Assert.Equal({New Point3d(10, 0, 0), New Point3d(50, 0, 30)}, Vtx("2A").ToArray)
@@ -316,8 +328,10 @@ Public Class FigureCommandTests
         ' * Each square corner 2 back along both sides, a quarter circle between (bulge tan 22.5)
         Assert.Equal(8, Vtx("2B").Count)
         Assert.Equal(Math.Tan(Math.PI / 8), SpineRun.Obj(Of Polyline)("2B").GetBulgeAt(0), 9)
-        ' * The 3D corner's arc of radius 2 about 18,2 as vertices; helper lines and arc are gone
+        ' * The 3D corner's arc of radius 2 about 18,2 in three chords within the middle ordinate 0.1;
+        ' * helper lines and arc are gone
         Dim FigPts As List(Of Point3d) = Vtx("2A")
+        Assert.Equal(6, FigPts.Count)
         Assert.Equal(New Point3d(18, 0, 5), FigPts(1))
         Assert.True(FigPts.Skip(1).Take(FigPts.Count - 2).All(Function(P) Math.Abs(P.DistanceTo(New Point3d(18, 2, 5)) - 2) < 0.000001))
         Assert.Equal(New Point3d(20, 20, 5), FigPts.Last)

@@ -51,7 +51,7 @@ Public Class FigureTests
     End Sub
 
     <Fact>
-    Public Sub BreakByDistanceAndByElevation()
+    Public Sub BreakByDistanceElevationAndSurface()
         ' * Every 100 units along a 250 long figure: three pieces, the original gone
         OpenRun("LWPOLYLINE handle=2A v=0,0 v=250,0 x1001=DSMW_XDATA x1000=NAME¦EP",
                 "FigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Distance" & vbLf & "100")
@@ -65,6 +65,12 @@ Public Class FigureTests
         Assert.Equal(2, FigLst.Count)
         Dim BrkPnt As Point3d = FigLst.First(Function(F) F(0).X = 0).Last
         Assert.True(BrkPnt.IsEqualTo(New Point3d(25, 0, 105)), BrkPnt.ToString)
+        ' * Flat ground at 10: an edge falling toward it but staying above stays whole, one dipping under it breaks in three
+        OpenRun("BLOCK handle=50 name=G comments=""" & AppSupport.AppSurBlk & """" & vbLf &
+                "3DFACE owner=50 v=0,0,10 v=100,0,10 v=100,100,10 v=100,100,10" & vbLf & "3DFACE owner=50 v=0,0,10 v=100,100,10 v=0,100,10 v=0,100,10" & vbLf &
+                "POLYLINE3D handle=2A v=10,50,14 v=40,50,11.5 v=70,60,11.5" & vbLf & "POLYLINE3D handle=2B v=10,80,12 v=40,80,8 v=70,80,12",
+                "FigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Surface" & vbLf & "G")
+        Assert.Equal({3, 2, 3, 2}, Figures().Select(Function(F) F.Count).ToArray)
     End Sub
 
     <Fact>
@@ -88,10 +94,14 @@ Public Class FigureTests
     End Sub
 
     <Fact>
-    Public Sub AuditFindsSelfIntersectionButNotSidesMeetingAtVertices()
+    Public Sub AuditFindsSelfIntersectionButNotSidesMeetingAtVerticesAndOpenFigureEndingOnItsStart()
         Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,10 closed=1",
                                        "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
         Assert.Contains("DS> No errors detected in selected geometry.", RunOut)
+        ' * Not flagged as closed, its last vertex on its first
+        RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,0 v=10,10 v=0,0",
+                         "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Closing")
+        Assert.Contains("DS> Use the GMCLEAR command to remove markers.", RunOut)
         ' * A bow-tie: its first and third sides cross
         RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=10,10 v=10,0 v=0,10",
                          "FigGeoAud" & vbLf & "ALL" & vbLf & vbLf & "Intersects")
@@ -116,15 +126,17 @@ Public Class FigureTests
 
     <Fact>
     Public Sub JoinSegmentsJoinsEndsWithinSeparation()
-        ' * Two lines 0.14 apart end to start join at their average point; a third one far off stays apart
+        ' * Two lines 0.14 apart end to end join at their average point, a fourth meets the start of
+        ' * the first by its end; a third one far off stays apart
         OpenRun("LINE handle=2A start=0,0 end=10,0" & vbLf & "LINE handle=2B start=20,0 end=10.1,0.1" & vbLf &
-                "LINE handle=2C start=50,50 end=60,50",
+                "LINE handle=2C start=50,50 end=60,50" & vbLf & "LINE handle=2D start=-10,5 end=-0.1,0.1",
                 "FigSegJoi" & vbLf & "ALL" & vbLf & vbLf & "0.25" & vbLf & "Average" & vbLf & "No")
         Dim FigLst As List(Of List(Of Point3d)) = Figures()
         Assert.Equal(2, FigLst.Count)
-        Dim JoiPts As List(Of Point3d) = FigLst.First(Function(F) F.Count = 3)
+        Dim JoiPts As List(Of Point3d) = FigLst.First(Function(F) F.Count = 4)
         Assert.True(JoiPts(1).IsEqualTo(New Point3d(10.05, 0.05, 0)), JoiPts(1).ToString)
-        Assert.True(JoiPts(2).IsEqualTo(New Point3d(20, 0, 0)), JoiPts(2).ToString)
+        Assert.True(JoiPts(2).IsEqualTo(New Point3d(-0.05, 0.05, 0)), JoiPts(2).ToString)
+        Assert.True(JoiPts(3).IsEqualTo(New Point3d(-10, 5, 0)), JoiPts(3).ToString)
     End Sub
 
 End Class
