@@ -122,7 +122,10 @@ Public Class LabelCommandTests
     ''' <summary>The curve label's run (after the stored folder is gone): the name of the block placed.</summary>
     Private Shared Sub CurveLabelRun()
         SpineRun.OpenRun("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966", "LabCrvOne" & vbLf & "7.0710678,7.0710678" & vbLf & vbLf)
-        AppDomain.CurrentDomain.SetData("BlkNam", String.Join(",", Ents(Of BlockReference)().Select(Function(BlkRef) BlkRef.Name)))
+        Dim LabLst As List(Of BlockReference) = Ents(Of BlockReference)()
+        Using ActTrn As Transaction = LabLst(0).Database.TransactionManager.StartTransaction
+            AppDomain.CurrentDomain.SetData("BlkNam", String.Join(",", LabLst.Select(Function(BlkRef) CType(BlkRef.DynamicBlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Name)))
+        End Using
     End Sub
 
     <Fact>
