@@ -762,6 +762,11 @@ Namespace Bricscad.EditorInput
             Application.SetSystemVariable("VIEWTWIST", value.ViewTwist)
         End Sub
 
+        ''' <summary>ZOOM Extents: the view shows the model's extents again.</summary>
+        Friend Sub ZoomExtents()
+            VueSet = Nothing
+        End Sub
+
         ''' <summary>No display: a temporary vector is not drawn.</summary>
         Public Sub DrawVector(from As Point3d, [to] As Point3d, color As Integer, drawHighlighted As Boolean)
         End Sub

@@ -726,13 +726,21 @@ Namespace Bricscad.StandIn
             Application.SetSystemVariable(VarNam, NewTxt.Trim)
         End Sub
 
+        ''' <summary>ZOOM: Window makes the window the current view; Extents, All or Enter show the model's extents again.</summary>
         Private Sub NativeZoom()
+            Dim ActEdt As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Dim OptTxt As String = ReadAnswer("Zoom [All/Center/Extents/Previous/Window/Object] <Extents>: ")
             If OptTxt Is Nothing Then Exit Sub
             Select Case OptTxt.Trim.TrimStart("_"c).ToUpperInvariant
                 Case "W", "WINDOW"
-                    If ReadAnswer("First corner: ") Is Nothing Then Exit Sub
-                    If ReadAnswer("Opposite corner: ") Is Nothing Then Exit Sub
+                    Dim FstRes As PromptPointResult = ActEdt.GetPoint("First corner: ")
+                    If FstRes.Status <> PromptStatus.OK Then Exit Sub
+                    Dim OppRes As PromptPointResult = ActEdt.GetPoint("Opposite corner: ")
+                    If OppRes.Status <> PromptStatus.OK Then Exit Sub
+                    ActEdt.SetCurrentView(New ViewTableRecord With {.CenterPoint = New Point2d((FstRes.Value.X + OppRes.Value.X) / 2, (FstRes.Value.Y + OppRes.Value.Y) / 2),
+                                                                     .Width = Math.Abs(OppRes.Value.X - FstRes.Value.X), .Height = Math.Abs(OppRes.Value.Y - FstRes.Value.Y)})
+                Case "", "E", "EXTENTS", "A", "ALL"
+                    ActEdt.ZoomExtents()
                 Case "C", "CENTER"
                     If ReadAnswer("Center point: ") Is Nothing Then Exit Sub
                     If ReadAnswer("Magnification or height: ") Is Nothing Then Exit Sub

@@ -191,10 +191,10 @@ Public Class ProfilePipeImageTests
         Using WebSrv As StubServer = StubServer.Start()
             RegPutValue("TaltaZa", "ImgWmsGet", "SrvUrl", "")
             Dim RunOut As String = SpineRun.OpenRun("HEADER CGEOCS=TX83-CF" & vbLf & "LINE handle=2A start=0,0 end=1000,500",
-                                                    "ZOOM" & vbLf & "E" & vbLf & "ImgWmsGet" & vbLf & "@LayNam=roads" & vbLf & "@ImgWid=400" & vbLf & "@WmsGet" & vbLf &
+                                                    "ZOOM" & vbLf & "W" & vbLf & "0,0" & vbLf & "200,160" & vbLf & "ImgWmsGet" & vbLf & "@LayNam=roads" & vbLf & "@ImgWid=400" & vbLf & "@WmsGet" & vbLf &
                                                     "@SrvUrl=" & WebSrv.BaseUrl & "wms" & vbLf & "@WmsGet")
             Assert.Contains("DS> Server, Layers And Image Width Needed !!!", RunOut)
-            Dim ImgFil As String = System.Text.RegularExpressions.Regex.Match(RunOut, "DS> WMS Image Inserted \[(.+)\] 400 x (\d+)").Groups(1).Value
+            Dim ImgFil As String = System.Text.RegularExpressions.Regex.Match(RunOut, "DS> WMS Image Inserted \[(.+)\] 400 x 320").Groups(1).Value
             Assert.True(File.Exists(ImgFil), RunOut)
             Assert.True(File.Exists(Path.ChangeExtension(ImgFil, ".pgw")))
             Using ImgBmp As New Bitmap(ImgFil) : Assert.Equal(400, ImgBmp.Width) : End Using
