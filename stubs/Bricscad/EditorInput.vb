@@ -802,6 +802,7 @@ Namespace Bricscad.EditorInput
                 If InpTxt.Trim = "" Then Return New PromptPointResult(PromptStatus.None, "", Point3d.Origin)
                 Dim PntVal As Point3d
                 If Host.TryPoint(InpTxt, PntVal) Then
+                    PntVal = RunningSnap(PntVal)
                     Host.LastPoint = PntVal
                     RaisePointMonitor(PntVal)
                     Return New PromptPointResult(PromptStatus.OK, "", PntVal)
@@ -811,6 +812,16 @@ Namespace Bricscad.EditorInput
                 If options.AllowArbitraryInput Then Return New PromptPointResult(PromptStatus.Keyword, InpTxt.Trim, Point3d.Origin)
                 Host.PrintLine("Point or option keyword required.")
             Loop
+        End Function
+
+        ''' <summary>The running object snap Nearest (OSMODE 512, unless 16384 turns snaps off): a point picked in
+        ''' plan moves onto the nearest curve within the pick tolerance, at the curve's height.</summary>
+        Private Function RunningSnap(PntVal As Point3d) As Point3d
+            Dim OsnMod As Integer = CInt(Application.GetSystemVariable("OSMODE"))
+            If (OsnMod And 512) = 0 OrElse (OsnMod And 16384) <> 0 Then Return PntVal
+            Dim NerCrv As Curve = Host.EntitiesNear(EdtDoc.Database, PntVal).Select(Function(I) TryCast(EdtDoc.Database.ObjTbl(I.Hnd), Curve)).FirstOrDefault(Function(C) C IsNot Nothing)
+            If NerCrv Is Nothing Then Return PntVal
+            Return NerCrv.GetClosestPointTo(PntVal, Vector3d.ZAxis, False)
         End Function
 
         ''' <summary>The other corner of a window: read like a point.</summary>

@@ -163,7 +163,7 @@ Public Class LabelCommandTests
 
     <Fact>
     Public Sub LabPerOfsDimensionsEachVertexSquareToTheTarget()
-        RunLab("LINE handle=2A start=60,0 end=60,50" & vbLf & "LWPOLYLINE handle=2B v=70,10 v=80,10 v=80,40", "LabPerOfs|#2A|#2B|")
+        RunLab("LINE handle=2A start=60,0,10 end=60,50,15" & vbLf & "LWPOLYLINE handle=2B v=70,10 v=80,10 v=80,40", "LabPerOfs|#2A|#2B|")
         Dim DimLst As List(Of AlignedDimension) = Ents(Of AlignedDimension)()
         Assert.Equal(3, DimLst.Count)
         ' * From each figure vertex to its foot on the target line
@@ -183,7 +183,7 @@ Public Class LabelCommandTests
 
     <Fact>
     Public Sub LabSegLeaWritesTheSegmentUnderTheLeaderStart()
-        RunLab("LINE handle=2A start=60,0 end=60,50" & vbLf & "LWPOLYLINE handle=2B v=70,10 v=80,10 v=80,40",
+        RunLab("LINE handle=2A start=60,0,10 end=60,50,15" & vbLf & "LWPOLYLINE handle=2B v=70,10 v=80,10 v=80,40",
                "LabSegLea|60,20|70,25|LabSegLea|80,25|90,20|LabSegLea|*CANCEL*")
         Assert.Equal({"S 00°00'00"" E\P50.00", "N 00°00'00"" E\P30.00"}, Ents(Of MText)().Select(Function(LabTxt) LabTxt.Contents).ToArray)
         Assert.Equal(2, Ents(Of Leader)().Count)
