@@ -82,6 +82,19 @@ Namespace Bricscad.StandIn
                     ArgIdx += 1
                 End If
             Loop
+            ' * As in the CAD program, no managed program starts the plug-in: the host runs in a domain of its
+            ' * own whose base is the plug-in's folder, so the plug-in's My.Application.Info is the plug-in itself
+            If PlgLst.Count > 0 AndAlso Assembly.GetEntryAssembly() IsNot Nothing Then
+                Dim DomSet As New AppDomainSetup With {.ApplicationBase = IO.Path.GetDirectoryName(IO.Path.GetFullPath(PlgLst(0))),
+                                                       .ConfigurationFile = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+                Dim PlgDom As AppDomain = AppDomain.CreateDomain("Bricscad", Nothing, DomSet)
+                Try
+                    Return CType(PlgDom.CreateInstanceFromAndUnwrap(GetType(PluginDomain).Assembly.Location, GetType(PluginDomain).FullName), PluginDomain).Start(Args, BehindCheck)
+                Finally
+                    ' * Unloading finalizes what the domain kept open, e.g. writes the registry keys set in it
+                    AppDomain.Unload(PlgDom)
+                End Try
+            End If
             Try
                 EnsureDocument(DwgFil)
             Catch ExcVal As System.Exception
@@ -98,6 +111,15 @@ Namespace Bricscad.StandIn
             Console.Out.Flush()
             Return If(AllLod, 0, 1)
         End Function
+
+        ''' <summary>Starts the host inside the plug-in's own application domain (see Start).</summary>
+        Public Class PluginDomain
+            Inherits MarshalByRefObject
+
+            Public Function Start(Args As String(), BehindCheck As Boolean) As Integer
+                Return Host.Start(Args, BehindCheck)
+            End Function
+        End Class
 
         ''' <summary>NETLOADs a plug-in: registers its CommandMethod / LispFunction methods and calls
         ''' Initialize of its IExtensionApplication classes. False when the load was aborted.</summary>

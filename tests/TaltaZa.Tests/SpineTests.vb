@@ -60,6 +60,10 @@ Public Class SpineTests
         Dim PrcInf As New ProcessStartInfo(If(Type.GetType("Mono.Runtime") Is Nothing, HstExe, "mono"),
                                            If(Type.GetType("Mono.Runtime") Is Nothing, "", """" & HstExe & """ ") & """" & TzaDll & """")
         PrcInf.UseShellExecute = False : PrcInf.RedirectStandardInput = True : PrcInf.RedirectStandardOutput = True
+        ' * A registry of its own, where the start registers the plug-in for autoloading
+        Dim HomDir As String = Path.Combine(Path.GetTempPath, "NormalStartHome")
+        If Directory.Exists(HomDir) Then Directory.Delete(HomDir, True)
+        PrcInf.EnvironmentVariables("HOME") = HomDir
         Using HstPrc As Process = Process.Start(PrcInf)
             HstPrc.StandardInput.Write("PickTest" & vbLf & "QUIT" & vbLf)
             HstPrc.StandardInput.Close()
@@ -69,6 +73,9 @@ Public Class SpineTests
             Assert.Contains("loading of TaltaZa.dll was aborted", HstOut)
             Assert.Contains("Unknown command ""PICKTEST""", HstOut)
         End Using
+        ' * The plug-in is registered under its own name and folder, not the host program's
+        Dim RegFil As String = Directory.GetFiles(HomDir, "values.xml", SearchOption.AllDirectories).Single(Function(CurFil) CurFil.Contains(Path.Combine("applications", "taltaza")))
+        Assert.Contains(Path.GetDirectoryName(TzaDll) & "\TaltaZa.dll", File.ReadAllText(RegFil))
     End Sub
 
     <Fact>
