@@ -19,6 +19,7 @@
 '   it sends (SendStringToExecute) answer the prompt.
 ' - Lines starting with @ act on an open dialog or palette (see Dialogs.vb).
 ' Everything is written to Console.Out, so tests can capture it with Console.SetOut.
+' Standard input is read on a thread of its own, so open dialogs and palettes are painted while the host waits.
 
 Imports System.Globalization
 Imports System.IO
@@ -105,7 +106,7 @@ Namespace Bricscad.StandIn
             For Each PlgFil As String In PlgLst
                 If Not NetLoad(PlgFil, BehindCheck) Then AllLod = False
             Next
-            InpRdr = Console.In
+            InpRdr = New PumpedReader(Console.In)
             RunLoop()
             Shutdown()
             Console.Out.Flush()
@@ -303,6 +304,35 @@ Namespace Bricscad.StandIn
             If RdrTxt IsNot Nothing Then RdrTxt = RdrTxt.TrimEnd(ChrW(13))
             Return RdrTxt
         End Function
+
+        ''' <summary>Standard input read by a thread of its own: while the host waits for the next line, open
+        ''' dialogs and palettes are still painted (the UI thread goes on pumping their messages).</summary>
+        Private Class PumpedReader
+            Inherits TextReader
+
+            Private ReadOnly LinQue As New Concurrent.BlockingCollection(Of String)
+
+            Friend Sub New(SrcRdr As TextReader)
+                Dim RdrThr As New Threading.Thread(Sub()
+                                                       Dim LinTxt As String = SrcRdr.ReadLine()
+                                                       Do While LinTxt IsNot Nothing
+                                                           LinQue.Add(LinTxt)
+                                                           LinTxt = SrcRdr.ReadLine()
+                                                       Loop
+                                                       LinQue.CompleteAdding()
+                                                   End Sub) With {.IsBackground = True}
+                RdrThr.Start()
+            End Sub
+
+            Public Overrides Function ReadLine() As String
+                Dim LinTxt As String = Nothing
+                Do Until LinQue.TryTake(LinTxt, 20)
+                    If LinQue.IsCompleted Then Return Nothing
+                    If System.Windows.Forms.Application.OpenForms.Count > 0 Then System.Windows.Forms.Application.DoEvents()
+                Loop
+                Return LinTxt
+            End Function
+        End Class
 
         ''' <summary>Puts a line back to be read next.</summary>
         Friend Sub PushBack(LinTxt As String)
