@@ -9,7 +9,7 @@
 '   @Grid[row,col]     double-clicks a grid cell
 '   @Grid[Name]=v      sets the property Name of the object a property grid shows (v as its
 '                      type converter reads it, invariant culture)
-'   @Name              clicks a button, menu or tool strip item
+'   @Name              clicks a button, menu or tool strip item (a disabled one takes no click)
 '   @file=PATH         answers the next Open/Save/Folder dialog (also at the command prompt, for a
 '                      file dialog the next command opens)
 ' A line without @ closes the topmost dialog as Cancel and is then read as usual; at the end of the
@@ -360,6 +360,11 @@ Namespace Bricscad.StandIn
         End Function
 
         Private Sub Click(CtlVal As Object)
+            ' * A disabled button or item takes no click, as for a user
+            If (TypeOf CtlVal Is Control AndAlso Not CType(CtlVal, Control).Enabled) OrElse (TypeOf CtlVal Is ToolStripItem AndAlso Not CType(CtlVal, ToolStripItem).Enabled) Then
+                Host.PrintLine(CtlVal.Name & " is disabled.")
+                Exit Sub
+            End If
             If TypeOf CtlVal Is ToolStripItem Then
                 CType(CtlVal, ToolStripItem).PerformClick()
             ElseIf TypeOf CtlVal Is Button AndAlso CType(CtlVal, Button).CanSelect Then

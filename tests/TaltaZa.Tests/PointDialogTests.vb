@@ -171,8 +171,9 @@ Public Class PointDialogTests
     Public Sub PntShpWrtWritesAPointZRecordPerPoint()
         Dim ShpFil As String = Path.Combine(Path.GetTempPath, "pntshpwrt.shp")
         If File.Exists(ShpFil) Then File.Delete(ShpFil)
+        ' * Accept waits for a file: a click on it before does nothing
         Dim CmdOut As String = OpenRun(SymDwg & PntDwg("2A", "1", 10, 20, 5, "EP") & PntDwg("2B", "2", 30, 40, 6, "CURB"),
-            "PntShpWrt" & vbLf & "@file=" & ShpFil & vbLf & "@FilSel" & vbLf & "@Accept")
+            "PntShpWrt" & vbLf & "@Accept" & vbLf & "@file=" & ShpFil & vbLf & "@FilSel" & vbLf & "@Accept")
         Assert.Contains("DS> (2) Points Written to pntshpwrt.shp.", CmdOut)
         Using ShpDat As New ShapeFile
             ShpDat.Open(ShpFil)
