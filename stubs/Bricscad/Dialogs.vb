@@ -126,8 +126,9 @@ Namespace Bricscad.StandIn
         Private Function TopDialog() As Form
             Dim FrmLst As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(F) F.Visible AndAlso Not F.IsDisposed AndAlso Not PalLst.Contains(F)).ToList()
             If Environment.GetEnvironmentVariable("STANDIN_DIALOGS") IsNot Nothing Then Host.PrintLine("forms: " & String.Join(", ", FrmLst.Select(Function(F) F.GetType.FullName & If(F.Modal, "(modal)", ""))))
-            Dim FilFrm As Form = FrmLst.LastOrDefault(Function(F) IsFileDialog(F))
-            If FilFrm IsNot Nothing Then Return FilFrm
+            Dim FilIdx As Integer = FrmLst.FindLastIndex(AddressOf IsFileDialog)
+            ' * Mono's own question over a file dialog (a file that is not there, a file to overwrite) is on top
+            If FilIdx >= 0 Then Return If(FrmLst.Skip(FilIdx + 1).LastOrDefault(Function(F) F.Modal), FrmLst(FilIdx))
             Dim ModFrm As Form = FrmLst.LastOrDefault(Function(F) F.Modal)
             If ModFrm IsNot Nothing Then Return ModFrm
             Return ModLst.LastOrDefault(Function(F) F.Visible)
@@ -152,6 +153,18 @@ Namespace Bricscad.StandIn
             End If
             IsBusy = True
             Try
+                If TopFrm.GetType.FullName.Contains("MessageBox") AndAlso Application.OpenForms.Cast(Of Form)().Any(AddressOf IsFileDialog) Then
+                    ' * Answered as a user would: Yes to overwrite a file, OK to a file that is not there (the dialog stays)
+                    Dim AllBtn As New List(Of Control)
+                    Collect(TopFrm, AllBtn)
+                    Dim AnsBtn As Button = AllBtn.OfType(Of Button).OrderBy(Function(B) If(B.Text.Replace("&", "") = "Yes", 0, 1)).FirstOrDefault(Function(B) {"Yes", "OK"}.Contains(B.Text.Replace("&", "")))
+                    If AnsBtn IsNot Nothing Then
+                        Dim AskFld As FieldInfo = TopFrm.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                        Host.PrintLine("(file dialog: " & If(AskFld Is Nothing, TopFrm.Text, CStr(AskFld.GetValue(TopFrm))).Replace(vbLf, " ") & " " & AnsBtn.Text.Replace("&", "") & ")")
+                        Later(TopFrm, Sub() AnsBtn.PerformClick())
+                        Exit Sub
+                    End If
+                End If
                 If IsFileDialog(TopFrm) AndAlso NextFile IsNot Nothing Then
                     Dim FilNam As String = NextFile
                     NextFile = Nothing

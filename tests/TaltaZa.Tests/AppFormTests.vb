@@ -81,8 +81,9 @@ Public Class AppFormTests
                           "<PlanFeatures><PlanFeature name=""B1"" desc=""Bldg""><CoordGeom><IrregularLine>" &
                           "<PntList3D>0 0 5 0 8 5 6 8 5 0 0 5</PntList3D></IrregularLine></CoordGeom></PlanFeature></PlanFeatures></LandXML>")
         Assert.Contains("DS> 1 Points, 1 Figures Imported", Run("DwgXmlImp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
-        ' * A point number the drawing has is not added again
-        Assert.Contains("DS> 0 Points, 1 Figures Imported", Run("DwgXmlImp" & vbLf & "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
+        ' * A point number the drawing has is not added again; the file dialog refuses a file that is not there
+        Assert.Contains("DS> 0 Points, 1 Figures Imported", Run("DwgXmlImp" & vbLf & "@file=" & XmlFil & ".none" & vbLf & "@FilSel" & vbLf & "@Cancel" & vbLf &
+                                                               "@FilNam=" & XmlFil & vbLf & "@Accept" & vbLf))
         Dim CurDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
             Dim SurPnt As SurveyPoint = Points.GetAll().Single

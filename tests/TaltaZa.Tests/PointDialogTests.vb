@@ -170,7 +170,8 @@ Public Class PointDialogTests
     <Fact>
     Public Sub PntShpWrtWritesAPointZRecordPerPoint()
         Dim ShpFil As String = Path.Combine(Path.GetTempPath, "pntshpwrt.shp")
-        If File.Exists(ShpFil) Then File.Delete(ShpFil)
+        ' * The file there is overwritten (the save dialog's question confirmed)
+        File.WriteAllText(ShpFil, "")
         ' * Accept waits for a file: a click on it before does nothing
         Dim CmdOut As String = OpenRun(SymDwg & PntDwg("2A", "1", 10, 20, 5, "EP") & PntDwg("2B", "2", 30, 40, 6, "CURB"),
             "PntShpWrt" & vbLf & "@Accept" & vbLf & "@file=" & ShpFil & vbLf & "@FilSel" & vbLf & "@Accept")
