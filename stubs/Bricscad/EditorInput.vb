@@ -1030,14 +1030,17 @@ Namespace Bricscad.EditorInput
             Return GetSelection(New SelectionFilter(Nothing))
         End Function
 
-        ''' <summary>Reads selection lines (ALL, L, #H ..., W p1 p2, C p1 p2, a point) until an empty line.</summary>
+        ''' <summary>The last selection made at a prompt, for P.</summary>
+        Private PrvIdn As New List(Of ObjectId)
+
+        ''' <summary>Reads selection lines (ALL, L, P, #H ..., W p1 p2, C p1 p2, a point) until an empty line.</summary>
         Public Function GetSelection(filter As SelectionFilter) As PromptSelectionResult
             Dim SelLst As New List(Of ObjectId)
             Do
                 Dim InpTxt As String = Host.ReadAnswer("Select entities: ")
                 If InpTxt Is Nothing OrElse InpTxt.Trim.ToUpperInvariant = "*CANCEL*" Then Return New PromptSelectionResult(PromptStatus.Cancel, Nothing)
                 If InpTxt.Trim = "" Then Exit Do
-                Dim AddLst As List(Of ObjectId) = Host.SelectByInput(EdtDoc.Database, InpTxt)
+                Dim AddLst As List(Of ObjectId) = Host.SelectByInput(EdtDoc.Database, InpTxt, PrvIdn.Where(Function(I) I.IsValid AndAlso Not I.IsErased).ToList())
                 If AddLst Is Nothing Then
                     Host.PrintLine("Invalid selection.")
                     Continue Do
@@ -1051,6 +1054,7 @@ Namespace Bricscad.EditorInput
                 Next
                 Host.PrintLine(NewCnt & " found, " & SelLst.Count & " total")
             Loop
+            If SelLst.Count > 0 Then PrvIdn = SelLst
             Return MakeResult(SelLst)
         End Function
 

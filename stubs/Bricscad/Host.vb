@@ -7,7 +7,7 @@
 '   Enter, as when typing), except for the host commands below which take the rest of the line.
 ' - Answers: points x,y[,z]; numbers; keywords (a unique beginning is enough); an empty line is Enter;
 '   *CANCEL* is Esc. Entity pick: #HANDLE (hex) or a point (the nearest entity). Selection lines:
-'   ALL, L (last), #H #H ..., W x1,y1 x2,y2 (window), C x1,y1 x2,y2 (crossing), a point; an empty
+'   ALL, L (last), P (previous), #H #H ..., W x1,y1 x2,y2 (window), C x1,y1 x2,y2 (crossing), a point; an empty
 '   line ends the selection.
 ' - (name arg ...) calls a LispFunction: strings in quotes, numbers, points as (x y z), nil, T.
 ' - Host commands: OPEN FILE, SAVEAS FILE, DUMP, NETLOAD FILE, QUIT. Native commands the plug-in
@@ -1167,7 +1167,7 @@ Namespace Bricscad.StandIn
         End Function
 
         ''' <summary>The entities one selection line names; Nothing when the line is not valid.</summary>
-        Friend Function SelectByInput(Dbs As Database, InpTxt As String) As List(Of ObjectId)
+        Friend Function SelectByInput(Dbs As Database, InpTxt As String, PrvLst As List(Of ObjectId)) As List(Of ObjectId)
             Dim TokLst As String() = InpTxt.Trim.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
             Dim ResLst As New List(Of ObjectId)
             Dim Idx As Integer = 0
@@ -1180,6 +1180,8 @@ Namespace Bricscad.StandIn
                     Case "L", "LAST"
                         Dim MdlLst As List(Of Entity) = Dbs.ModelEntities()
                         If MdlLst.Count > 0 Then ResLst.Add(MdlLst(MdlLst.Count - 1).ObjectId)
+                    Case "P", "PREVIOUS"
+                        ResLst.AddRange(PrvLst)
                     Case "W", "C", "WINDOW", "CROSSING"
                         Dim PntA As Point3d, PntB As Point3d
                         If Idx + 2 >= TokLst.Length OrElse Not TryPoint(TokLst(Idx + 1), PntA) OrElse Not TryPoint(TokLst(Idx + 2), PntB) Then Return Nothing

@@ -278,7 +278,8 @@ Public Class PointCommandTests
 
     <Fact>
     Public Sub PntEdtRenRenumbersInNumberOrderAvoidingOtherPoints()
-        Dim CmdOut As String = RunPnt("PntEdtRen|#2D #2C||1|PntEdtRen|#2D #2C||3")
+        ' * The second time the previous selection is taken again
+        Dim CmdOut As String = RunPnt("PntEdtRen|#2D #2C||1|PntEdtRen|P||3")
         Assert.Contains("DS> Point Number 1 Exists !", CmdOut)
         Assert.Contains("DS> Renumbered 2 Points: 3-4 -> 3-4", CmdOut)
         RunPnt("PntEdtRen|#2D #2C||30")
