@@ -762,6 +762,11 @@ Namespace Bricscad.EditorInput
             Application.SetSystemVariable("VIEWTWIST", value.ViewTwist)
         End Sub
 
+        ''' <summary>ZOOM Extents: the view shows the model's extents again.</summary>
+        Friend Sub ZoomExtents()
+            VueSet = Nothing
+        End Sub
+
         ''' <summary>No display: a temporary vector is not drawn.</summary>
         Public Sub DrawVector(from As Point3d, [to] As Point3d, color As Integer, drawHighlighted As Boolean)
         End Sub
@@ -797,6 +802,7 @@ Namespace Bricscad.EditorInput
                 If InpTxt.Trim = "" Then Return New PromptPointResult(PromptStatus.None, "", Point3d.Origin)
                 Dim PntVal As Point3d
                 If Host.TryPoint(InpTxt, PntVal) Then
+                    PntVal = RunningSnap(PntVal)
                     Host.LastPoint = PntVal
                     RaisePointMonitor(PntVal)
                     Return New PromptPointResult(PromptStatus.OK, "", PntVal)
@@ -806,6 +812,16 @@ Namespace Bricscad.EditorInput
                 If options.AllowArbitraryInput Then Return New PromptPointResult(PromptStatus.Keyword, InpTxt.Trim, Point3d.Origin)
                 Host.PrintLine("Point or option keyword required.")
             Loop
+        End Function
+
+        ''' <summary>The running object snap Nearest (OSMODE 512, unless 16384 turns snaps off): a point picked in
+        ''' plan moves onto the nearest curve within the pick tolerance, at the curve's height.</summary>
+        Private Function RunningSnap(PntVal As Point3d) As Point3d
+            Dim OsnMod As Integer = CInt(Application.GetSystemVariable("OSMODE"))
+            If (OsnMod And 512) = 0 OrElse (OsnMod And 16384) <> 0 Then Return PntVal
+            Dim NerCrv As Curve = Host.EntitiesNear(EdtDoc.Database, PntVal).Select(Function(I) TryCast(EdtDoc.Database.ObjTbl(I.Hnd), Curve)).FirstOrDefault(Function(C) C IsNot Nothing)
+            If NerCrv Is Nothing Then Return PntVal
+            Return NerCrv.GetClosestPointTo(PntVal, Vector3d.ZAxis, False)
         End Function
 
         ''' <summary>The other corner of a window: read like a point.</summary>
@@ -1014,14 +1030,17 @@ Namespace Bricscad.EditorInput
             Return GetSelection(New SelectionFilter(Nothing))
         End Function
 
-        ''' <summary>Reads selection lines (ALL, L, #H ..., W p1 p2, C p1 p2, a point) until an empty line.</summary>
+        ''' <summary>The last selection made at a prompt, for P.</summary>
+        Private PrvIdn As New List(Of ObjectId)
+
+        ''' <summary>Reads selection lines (ALL, L, P, #H ..., W p1 p2, C p1 p2, a point) until an empty line.</summary>
         Public Function GetSelection(filter As SelectionFilter) As PromptSelectionResult
             Dim SelLst As New List(Of ObjectId)
             Do
                 Dim InpTxt As String = Host.ReadAnswer("Select entities: ")
                 If InpTxt Is Nothing OrElse InpTxt.Trim.ToUpperInvariant = "*CANCEL*" Then Return New PromptSelectionResult(PromptStatus.Cancel, Nothing)
                 If InpTxt.Trim = "" Then Exit Do
-                Dim AddLst As List(Of ObjectId) = Host.SelectByInput(EdtDoc.Database, InpTxt)
+                Dim AddLst As List(Of ObjectId) = Host.SelectByInput(EdtDoc.Database, InpTxt, PrvIdn.Where(Function(I) I.IsValid AndAlso Not I.IsErased).ToList())
                 If AddLst Is Nothing Then
                     Host.PrintLine("Invalid selection.")
                     Continue Do
@@ -1035,6 +1054,7 @@ Namespace Bricscad.EditorInput
                 Next
                 Host.PrintLine(NewCnt & " found, " & SelLst.Count & " total")
             Loop
+            If SelLst.Count > 0 Then PrvIdn = SelLst
             Return MakeResult(SelLst)
         End Function
 

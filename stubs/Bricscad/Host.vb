@@ -7,7 +7,7 @@
 '   Enter, as when typing), except for the host commands below which take the rest of the line.
 ' - Answers: points x,y[,z]; numbers; keywords (a unique beginning is enough); an empty line is Enter;
 '   *CANCEL* is Esc. Entity pick: #HANDLE (hex) or a point (the nearest entity). Selection lines:
-'   ALL, L (last), #H #H ..., W x1,y1 x2,y2 (window), C x1,y1 x2,y2 (crossing), a point; an empty
+'   ALL, L (last), P (previous), #H #H ..., W x1,y1 x2,y2 (window), C x1,y1 x2,y2 (crossing), a point; an empty
 '   line ends the selection.
 ' - (name arg ...) calls a LispFunction: strings in quotes, numbers, points as (x y z), nil, T.
 ' - Host commands: OPEN FILE, SAVEAS FILE, DUMP, NETLOAD FILE, QUIT. Native commands the plug-in
@@ -19,6 +19,7 @@
 '   it sends (SendStringToExecute) answer the prompt.
 ' - Lines starting with @ act on an open dialog or palette (see Dialogs.vb).
 ' Everything is written to Console.Out, so tests can capture it with Console.SetOut.
+' Standard input is read on a thread of its own, so open dialogs and palettes are painted while the host waits.
 
 Imports System.Globalization
 Imports System.IO
@@ -82,6 +83,19 @@ Namespace Bricscad.StandIn
                     ArgIdx += 1
                 End If
             Loop
+            ' * As in the CAD program, no managed program starts the plug-in: the host runs in a domain of its
+            ' * own whose base is the plug-in's folder, so the plug-in's My.Application.Info is the plug-in itself
+            If PlgLst.Count > 0 AndAlso Assembly.GetEntryAssembly() IsNot Nothing Then
+                Dim DomSet As New AppDomainSetup With {.ApplicationBase = IO.Path.GetDirectoryName(IO.Path.GetFullPath(PlgLst(0))),
+                                                       .ConfigurationFile = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+                Dim PlgDom As AppDomain = AppDomain.CreateDomain("Bricscad", Nothing, DomSet)
+                Try
+                    Return CType(PlgDom.CreateInstanceFromAndUnwrap(GetType(PluginDomain).Assembly.Location, GetType(PluginDomain).FullName), PluginDomain).Start(Args, BehindCheck)
+                Finally
+                    ' * Unloading finalizes what the domain kept open, e.g. writes the registry keys set in it
+                    AppDomain.Unload(PlgDom)
+                End Try
+            End If
             Try
                 EnsureDocument(DwgFil)
             Catch ExcVal As System.Exception
@@ -92,12 +106,21 @@ Namespace Bricscad.StandIn
             For Each PlgFil As String In PlgLst
                 If Not NetLoad(PlgFil, BehindCheck) Then AllLod = False
             Next
-            InpRdr = Console.In
+            InpRdr = New PumpedReader(Console.In)
             RunLoop()
             Shutdown()
             Console.Out.Flush()
             Return If(AllLod, 0, 1)
         End Function
+
+        ''' <summary>Starts the host inside the plug-in's own application domain (see Start).</summary>
+        Public Class PluginDomain
+            Inherits MarshalByRefObject
+
+            Public Function Start(Args As String(), BehindCheck As Boolean) As Integer
+                Return Host.Start(Args, BehindCheck)
+            End Function
+        End Class
 
         ''' <summary>NETLOADs a plug-in: registers its CommandMethod / LispFunction methods and calls
         ''' Initialize of its IExtensionApplication classes. False when the load was aborted.</summary>
@@ -281,6 +304,35 @@ Namespace Bricscad.StandIn
             If RdrTxt IsNot Nothing Then RdrTxt = RdrTxt.TrimEnd(ChrW(13))
             Return RdrTxt
         End Function
+
+        ''' <summary>Standard input read by a thread of its own: while the host waits for the next line, open
+        ''' dialogs and palettes are still painted (the UI thread goes on pumping their messages).</summary>
+        Private Class PumpedReader
+            Inherits TextReader
+
+            Private ReadOnly LinQue As New Concurrent.BlockingCollection(Of String)
+
+            Friend Sub New(SrcRdr As TextReader)
+                Dim RdrThr As New Threading.Thread(Sub()
+                                                       Dim LinTxt As String = SrcRdr.ReadLine()
+                                                       Do While LinTxt IsNot Nothing
+                                                           LinQue.Add(LinTxt)
+                                                           LinTxt = SrcRdr.ReadLine()
+                                                       Loop
+                                                       LinQue.CompleteAdding()
+                                                   End Sub) With {.IsBackground = True}
+                RdrThr.Start()
+            End Sub
+
+            Public Overrides Function ReadLine() As String
+                Dim LinTxt As String = Nothing
+                Do Until LinQue.TryTake(LinTxt, 20)
+                    If LinQue.IsCompleted Then Return Nothing
+                    If System.Windows.Forms.Application.OpenForms.Count > 0 Then System.Windows.Forms.Application.DoEvents()
+                Loop
+                Return LinTxt
+            End Function
+        End Class
 
         ''' <summary>Puts a line back to be read next.</summary>
         Friend Sub PushBack(LinTxt As String)
@@ -726,13 +778,21 @@ Namespace Bricscad.StandIn
             Application.SetSystemVariable(VarNam, NewTxt.Trim)
         End Sub
 
+        ''' <summary>ZOOM: Window makes the window the current view; Extents, All or Enter show the model's extents again.</summary>
         Private Sub NativeZoom()
+            Dim ActEdt As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Dim OptTxt As String = ReadAnswer("Zoom [All/Center/Extents/Previous/Window/Object] <Extents>: ")
             If OptTxt Is Nothing Then Exit Sub
             Select Case OptTxt.Trim.TrimStart("_"c).ToUpperInvariant
                 Case "W", "WINDOW"
-                    If ReadAnswer("First corner: ") Is Nothing Then Exit Sub
-                    If ReadAnswer("Opposite corner: ") Is Nothing Then Exit Sub
+                    Dim FstRes As PromptPointResult = ActEdt.GetPoint("First corner: ")
+                    If FstRes.Status <> PromptStatus.OK Then Exit Sub
+                    Dim OppRes As PromptPointResult = ActEdt.GetPoint("Opposite corner: ")
+                    If OppRes.Status <> PromptStatus.OK Then Exit Sub
+                    ActEdt.SetCurrentView(New ViewTableRecord With {.CenterPoint = New Point2d((FstRes.Value.X + OppRes.Value.X) / 2, (FstRes.Value.Y + OppRes.Value.Y) / 2),
+                                                                     .Width = Math.Abs(OppRes.Value.X - FstRes.Value.X), .Height = Math.Abs(OppRes.Value.Y - FstRes.Value.Y)})
+                Case "", "E", "EXTENTS", "A", "ALL"
+                    ActEdt.ZoomExtents()
                 Case "C", "CENTER"
                     If ReadAnswer("Center point: ") Is Nothing Then Exit Sub
                     If ReadAnswer("Magnification or height: ") Is Nothing Then Exit Sub
@@ -1107,7 +1167,7 @@ Namespace Bricscad.StandIn
         End Function
 
         ''' <summary>The entities one selection line names; Nothing when the line is not valid.</summary>
-        Friend Function SelectByInput(Dbs As Database, InpTxt As String) As List(Of ObjectId)
+        Friend Function SelectByInput(Dbs As Database, InpTxt As String, PrvLst As List(Of ObjectId)) As List(Of ObjectId)
             Dim TokLst As String() = InpTxt.Trim.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
             Dim ResLst As New List(Of ObjectId)
             Dim Idx As Integer = 0
@@ -1120,6 +1180,8 @@ Namespace Bricscad.StandIn
                     Case "L", "LAST"
                         Dim MdlLst As List(Of Entity) = Dbs.ModelEntities()
                         If MdlLst.Count > 0 Then ResLst.Add(MdlLst(MdlLst.Count - 1).ObjectId)
+                    Case "P", "PREVIOUS"
+                        ResLst.AddRange(PrvLst)
                     Case "W", "C", "WINDOW", "CROSSING"
                         Dim PntA As Point3d, PntB As Point3d
                         If Idx + 2 >= TokLst.Length OrElse Not TryPoint(TokLst(Idx + 1), PntA) OrElse Not TryPoint(TokLst(Idx + 2), PntB) Then Return Nothing
