@@ -4,9 +4,9 @@ Imports Teigha.Geometry
 
 ''' <summary>
 ''' Two surfaces combined into a new one: merged (the second replaces the first where it lies),
-''' or the lower (minimum) or higher (maximum) of the two wherever both lie. The new surface is
-''' triangulated from the points of both, their elevations taken by the process (a merge keeps
-''' the second surface's triangles).
+''' or the lower (minimum) or higher (maximum) of the two wherever both lie. A merge is
+''' triangulated from the points of both and keeps the second surface's triangles; the minimum
+''' and maximum keep the triangle sides of both and follow the surfaces across where they cross.
 ''' </summary>
 Partial Public Class SurMultiProc
 
@@ -26,17 +26,25 @@ Partial Public Class SurMultiProc
             EchoString(ActEdt, "DS> Surface Name Missing!", True)
             Exit Sub
         End If
-        Dim PntLst As List(Of Point3d)
+        Dim OneTin As TinSurface, TwoTin As TinSurface
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
-            PntLst = Combine(SurFormUtils.SurfaceTin(OneNam.Text), SurFormUtils.SurfaceTin(TwoNam.Text), PrcMth.SelectedIndex)
+            OneTin = SurFormUtils.SurfaceTin(OneNam.Text)
+            TwoTin = SurFormUtils.SurfaceTin(TwoNam.Text)
         End Using
-        EchoString(ActEdt, "DS> [" & OneNam.Text & "] and [" & TwoNam.Text & "] " & PrcMth.Text & ": (" & PntLst.Count & ") Points", True)
         Dim TinSur As New TinSurface
         TinSur.Name = NewNam.Text.Trim
-        TinSur.SetPoints(PntLst)
-        ' * A merge keeps the second surface as it is: its triangles' sides are break lines
-        If PrcMth.SelectedIndex = 0 Then TinSur.BreakLines = SurFormUtils.SurfaceTin(TwoNam.Text).Triangles(0.0).Select(Function(CurTri) CurTri.Points.Concat({CurTri.PointA}).ToList).ToList
-        TinSur.Build(True)
+        Dim PntCnt As Integer
+        If PrcMth.SelectedIndex = 0 Then
+            TinSur.SetPoints(Combine(OneTin, TwoTin))
+            ' * A merge keeps the second surface as it is: its triangles' sides are break lines
+            TinSur.BreakLines = SideLines(TwoTin)
+            PntCnt = TinSur.Points.Count
+        Else
+            TinSur.SetTriangles(Process(OneTin, TwoTin, PrcMth.SelectedIndex))
+            PntCnt = TinSur.Triangles(0.0).SelectMany(Function(CurTri) CurTri.Points).Distinct.Count
+        End If
+        EchoString(ActEdt, "DS> [" & OneNam.Text & "] and [" & TwoNam.Text & "] " & PrcMth.Text & ": (" & PntCnt & ") Points", True)
+        If PrcMth.SelectedIndex = 0 Then TinSur.Build(True) Else TinSur.WriteBlock()
         SurFormUtils.DrawSettings(TinSur.Name)
         Me.Close()
     End Sub
@@ -74,27 +82,61 @@ Partial Public Class SurMultiProc
 
 #Region " Surface Procedures "
 
+    ''' <summary>The points of a merge: the second surface's points and those of the first outside it</summary>
+    Friend Shared Function Combine(OneTin As TinSurface, TwoTin As TinSurface) As List(Of Point3d)
+        Combine = TwoTin.Triangles(0.0).SelectMany(Function(CurTri) CurTri.Points).ToList
+        Combine.AddRange(OneTin.Triangles(0.0).SelectMany(Function(CurTri) CurTri.Points).Where(Function(CurPnt) TwoTin.TriangleAt(CurPnt) Is Nothing))
+    End Function
+
+    ''' <summary>The sides of a surface's triangles, each triangle as a closed line</summary>
+    Friend Shared Function SideLines(CurTin As TinSurface) As List(Of List(Of Point3d))
+        Return CurTin.Triangles(0.0).Select(Function(CurTri) CurTri.Points.Concat({CurTri.PointA}).ToList).ToList
+    End Function
+
     ''' <summary>
-    ''' The points of the combined surface: for a merge (0) the second surface's points and those
-    ''' of the first outside it; for the minimum (1) or maximum (2) the points of both, each at
-    ''' the lower or higher of the two surfaces where both lie.
+    ''' The triangles of the minimum (1), maximum (2) or mean (3, SurOfsAvg's Average) of two
+    ''' surfaces. The triangle sides of both, cut where they cross, are triangulated as break lines,
+    ''' so that each new triangle lies in one triangle of each surface; where both lie its corners
+    ''' take the lower, higher or mean of the two, and the minimum and maximum cut it again where the
+    ''' surfaces cross. Where one surface lies alone the minimum and maximum keep it (a step where the
+    ''' other one ends above or below it), the mean leaves it out.
     ''' </summary>
-    Friend Shared Function Combine(OneTin As TinSurface, TwoTin As TinSurface, PrcIdx As Integer) As List(Of Point3d)
-        Combine = New List(Of Point3d)
-        Dim OnePts As List(Of Point3d) = OneTin.Triangles(0.0).SelectMany(Function(CurTri) CurTri.Points).ToList
-        Dim TwoPts As List(Of Point3d) = TwoTin.Triangles(0.0).SelectMany(Function(CurTri) CurTri.Points).ToList
-        If PrcIdx = 0 Then
-            Combine.AddRange(TwoPts)
-            Combine.AddRange(OnePts.Where(Function(CurPnt) TwoTin.TriangleAt(CurPnt) Is Nothing))
-            Exit Function
-        End If
-        For Each CurPnt As Point3d In OnePts.Concat(TwoPts)
-            Dim OneElv As Double = OneTin.ElevationAt(CurPnt), TwoElv As Double = TwoTin.ElevationAt(CurPnt)
-            Dim NewElv As Double = CurPnt.Z
-            If OneElv <> Surfaces.OffSur AndAlso TwoElv <> Surfaces.OffSur Then
-                NewElv = If(PrcIdx = 1, Math.Min(OneElv, TwoElv), Math.Max(OneElv, TwoElv))
-            End If
-            Combine.Add(New Point3d(CurPnt.X, CurPnt.Y, NewElv))
+    Friend Shared Function Process(OneTin As TinSurface, TwoTin As TinSurface, PrcIdx As Integer) As List(Of Triangle)
+        Process = New List(Of Triangle)
+        Dim CutTin As New TinSurface
+        CutTin.ShowPrompt(False)
+        CutTin.BreakLines = Triangulation.CutLines(SideLines(OneTin), SideLines(TwoTin))
+        CutTin.Build(False)
+        Dim CutLst As List(Of Triangle) = CutTin.Triangles(0.0)
+        Dim OneLst As List(Of Triangle) = CutLst.Select(Function(CutTri) OneTin.TriangleAt(CutTri(3))).ToList
+        Dim TwoLst As List(Of Triangle) = CutLst.Select(Function(CutTri) TwoTin.TriangleAt(CutTri(3))).ToList
+        ' * The elevation where both lie, from the planes of the surfaces' triangles holding a new one
+        Dim BthElv = Function(TriIdx As Integer, CrnPnt As Point3d) As Double
+                         Dim OneElv As Double = OneLst(TriIdx).ElevationAt(CrnPnt), TwoElv As Double = TwoLst(TriIdx).ElevationAt(CrnPnt)
+                         Return If(PrcIdx = 1, Math.Min(OneElv, TwoElv), If(PrcIdx = 2, Math.Max(OneElv, TwoElv), (OneElv + TwoElv) / 2))
+                     End Function
+        For TriIdx As Integer = 0 To CutLst.Count - 1
+            Dim OwnTri As Triangle = If(OneLst(TriIdx), TwoLst(TriIdx))
+            Dim BthOnn As Boolean = OneLst(TriIdx) IsNot Nothing AndAlso TwoLst(TriIdx) IsNot Nothing
+            If OwnTri Is Nothing OrElse (PrcIdx = 3 AndAlso Not BthOnn) Then Continue For
+            ' * The corners in turn, with the points between where the surfaces cross (their gap changes sign)
+            Dim CrnLst As New List(Of Point3d)
+            Dim FanIdx As Integer = 0
+            For CrnIdx As Integer = 0 To 2
+                Dim BegPnt As Point3d = CutLst(TriIdx)(CrnIdx), EndPnt As Point3d = CutLst(TriIdx)((CrnIdx + 1) Mod 3)
+                CrnLst.Add(New Point3d(BegPnt.X, BegPnt.Y, If(BthOnn, BthElv(TriIdx, BegPnt), OwnTri.ElevationAt(BegPnt))))
+                If PrcIdx = 3 OrElse Not BthOnn Then Continue For
+                Dim BegGap As Double = OneLst(TriIdx).ElevationAt(BegPnt) - TwoLst(TriIdx).ElevationAt(BegPnt)
+                Dim EndGap As Double = OneLst(TriIdx).ElevationAt(EndPnt) - TwoLst(TriIdx).ElevationAt(EndPnt)
+                If BegGap * EndGap >= 0 Then Continue For
+                If FanIdx = 0 Then FanIdx = CrnLst.Count
+                Dim CrsPnt As Point3d = BegPnt + (EndPnt - BegPnt) * (BegGap / (BegGap - EndGap))
+                CrnLst.Add(New Point3d(CrsPnt.X, CrsPnt.Y, BthElv(TriIdx, CrsPnt)))
+            Next
+            ' * A fan from the first crossing point has the crossing line as a side
+            For StpIdx As Integer = 1 To CrnLst.Count - 2
+                Process.Add(New Triangle(CrnLst(FanIdx), CrnLst((FanIdx + StpIdx) Mod CrnLst.Count), CrnLst((FanIdx + StpIdx + 1) Mod CrnLst.Count)))
+            Next
         Next
     End Function
 

@@ -252,6 +252,55 @@ Public Module Triangulation
     End Function
 
     ''' <summary>
+    ''' Two sets of break lines cut in plan where a line of one crosses or touches a line of the
+    ''' other, so that both can be mesh edges (crossing break lines cannot): every segment becomes
+    ''' a line of its own through its cut points, elevations taken along it; the first set's first.
+    ''' </summary>
+    Friend Function CutLines(OneLst As List(Of List(Of Point3d)), TwoLst As List(Of List(Of Point3d))) As List(Of List(Of Point3d))
+        Dim OneSeg As List(Of Point3d()) = OneLst.SelectMany(Function(CurLin) CurLin.Take(CurLin.Count - 1).Select(Function(CurPnt, PntIdx) {CurPnt, CurLin(PntIdx + 1)})).ToList
+        Dim TwoSeg As List(Of Point3d()) = TwoLst.SelectMany(Function(CurLin) CurLin.Take(CurLin.Count - 1).Select(Function(CurPnt, PntIdx) {CurPnt, CurLin(PntIdx + 1)})).ToList
+        Dim OneFac As List(Of List(Of Double)) = OneSeg.Select(Function(CurSeg) New List(Of Double) From {0.0, 1.0}).ToList
+        Dim TwoFac As List(Of List(Of Double)) = TwoSeg.Select(Function(CurSeg) New List(Of Double) From {0.0, 1.0}).ToList
+        ' * The factor along a segment of a point on its line in plan, -1 when the point lies beside the segment
+        Dim FacOf = Function(CurSeg As Point3d(), ChkPnt As Point3d) As Double
+                        Dim SegX As Double = CurSeg(1).X - CurSeg(0).X, SegY As Double = CurSeg(1).Y - CurSeg(0).Y
+                        Dim LenSqr As Double = SegX * SegX + SegY * SegY
+                        If LenSqr = 0 Then Return -1
+                        Dim ChkX As Double = ChkPnt.X - CurSeg(0).X, ChkY As Double = ChkPnt.Y - CurSeg(0).Y
+                        If Math.Abs(SegX * ChkY - SegY * ChkX) > 0.000000001 * LenSqr Then Return -1
+                        Return (SegX * ChkX + SegY * ChkY) / LenSqr
+                    End Function
+        For OneIdx As Integer = 0 To OneSeg.Count - 1
+            Dim OneBeg As Point3d = OneSeg(OneIdx)(0), OneEnd As Point3d = OneSeg(OneIdx)(1)
+            For TwoIdx As Integer = 0 To TwoSeg.Count - 1
+                Dim TwoBeg As Point3d = TwoSeg(TwoIdx)(0), TwoEnd As Point3d = TwoSeg(TwoIdx)(1)
+                If Math.Max(OneBeg.X, OneEnd.X) < Math.Min(TwoBeg.X, TwoEnd.X) OrElse Math.Min(OneBeg.X, OneEnd.X) > Math.Max(TwoBeg.X, TwoEnd.X) OrElse
+                   Math.Max(OneBeg.Y, OneEnd.Y) < Math.Min(TwoBeg.Y, TwoEnd.Y) OrElse Math.Min(OneBeg.Y, OneEnd.Y) > Math.Max(TwoBeg.Y, TwoEnd.Y) Then Continue For
+                Dim OneX As Double = OneEnd.X - OneBeg.X, OneY As Double = OneEnd.Y - OneBeg.Y
+                Dim TwoX As Double = TwoEnd.X - TwoBeg.X, TwoY As Double = TwoEnd.Y - TwoBeg.Y
+                Dim DenVal As Double = OneX * TwoY - OneY * TwoX
+                Dim CrsFac As Double() = {-1, -1, -1, -1}
+                If Math.Abs(DenVal) > 0.000000001 * Math.Sqrt((OneX * OneX + OneY * OneY) * (TwoX * TwoX + TwoY * TwoY)) Then
+                    ' * Lines that cross: the factor along each
+                    Dim DifX As Double = TwoBeg.X - OneBeg.X, DifY As Double = TwoBeg.Y - OneBeg.Y
+                    CrsFac(0) = (DifX * TwoY - DifY * TwoX) / DenVal
+                    CrsFac(2) = (DifX * OneY - DifY * OneX) / DenVal
+                    If CrsFac(0) < -0.000000001 OrElse CrsFac(0) > 1.000000001 OrElse CrsFac(2) < -0.000000001 OrElse CrsFac(2) > 1.000000001 Then Continue For
+                Else
+                    ' * Lines on one line: each cut where an end of the other lies on it
+                    CrsFac = {FacOf(OneSeg(OneIdx), TwoBeg), FacOf(OneSeg(OneIdx), TwoEnd), FacOf(TwoSeg(TwoIdx), OneBeg), FacOf(TwoSeg(TwoIdx), OneEnd)}
+                End If
+                For FacIdx As Integer = 0 To 3
+                    Dim CutLst As List(Of Double) = If(FacIdx < 2, OneFac(OneIdx), TwoFac(TwoIdx))
+                    If CrsFac(FacIdx) > 0 AndAlso CrsFac(FacIdx) < 1 Then CutLst.Add(CrsFac(FacIdx))
+                Next
+            Next
+        Next
+        Dim CutSeg = Function(CurSeg As Point3d(), CutLst As List(Of Double)) CutLst.Distinct.OrderBy(Function(FacVal) FacVal).Select(Function(FacVal) CurSeg(0) + (CurSeg(1) - CurSeg(0)) * FacVal).ToList
+        Return OneSeg.Select(Function(CurSeg, SegIdx) CutSeg(CurSeg, OneFac(SegIdx))).Concat(TwoSeg.Select(Function(CurSeg, SegIdx) CutSeg(CurSeg, TwoFac(SegIdx)))).ToList
+    End Function
+
+    ''' <summary>
     ''' Return the Delaunay triangles of points in plan, corners counter-clockwise. ShwPrm echoes
     ''' the point and triangle counts.
     ''' </summary>

@@ -211,10 +211,13 @@ Public Class SurfaceDialogTests
     <Fact>
     Public Sub SurMulPrcTakesTheHigherOfTwoSurfaces()
         Dim CmdOut As String = SpineRun.OpenRun(Lf(PyrSur, PlnSur), Lf("SurMulPrc", "@OneNam=PLN", "@TwoNam=PYR", "@PrcMth=Maximum", "@NewNam=TOP", "@Accept"))
-        Assert.Contains("DS> [PLN] and [PYR] Maximum: (18) Points", CmdOut)
+        Assert.Contains("DS> [PLN] and [PYR] Maximum: (7) Points", CmdOut)
         Assert.Equal(20.0, ElevAt("TOP", 10, 10), 6)
         Assert.Equal(20.0, ElevAt("TOP", 20, 0), 6)
         Assert.Equal(10.0, ElevAt("TOP", 0, 0), 6)
+        ' * Inside the faces, on either side of where the plane rises above the pyramid's face
+        Assert.Equal(17.5, ElevAt("TOP", 15, 5), 6)
+        Assert.Equal(13.0, ElevAt("TOP", 5, 3), 6)
     End Sub
 
     <Fact>
