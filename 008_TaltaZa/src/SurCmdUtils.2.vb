@@ -225,7 +225,7 @@ Partial Public Module SurCmdUtils
 
     ''' <summary>
     ''' SurOfsAvg: a new surface, either a surface moved up (or down) by an offset, or the average
-    ''' of two surfaces: the corners of both where both have an elevation, at the mean of the two.
+    ''' of two surfaces where both have an elevation: the triangle sides of both kept, at the mean of the two.
     ''' </summary>
     Public Sub OffsetAverage()
 
@@ -249,17 +249,11 @@ Partial Public Module SurCmdUtils
             Dim OneSur As New TinSurface, TwoSur As New TinSurface
             OneSur.SetTriangles(TriLst)
             TwoSur.SetTriangles(TwoTri)
-            Dim AvgLst As New List(Of Point3d)
-            For Each CrnPnt As Point3d In CornerPoints(TriLst).Concat(CornerPoints(TwoTri))
-                Dim OneElv As Double = OneSur.ElevationAt(CrnPnt), TwoElv As Double = TwoSur.ElevationAt(CrnPnt)
-                If OneElv = Surfaces.OffSur OrElse TwoElv = Surfaces.OffSur Then Continue For
-                AvgLst.Add(New Point3d(CrnPnt.X, CrnPnt.Y, (OneElv + TwoElv) / 2))
-            Next
-            If AvgLst.Count < 3 Then
+            NewTri = SurMultiProc.Process(OneSur, TwoSur, 3)
+            If NewTri.Count = 0 Then
                 SupExtEditor.EchoString(ActEdt, "DS> Surfaces Do Not Overlap!", True)
                 Exit Sub
             End If
-            NewTri = Triangulate(AvgLst, Nothing)
         Else
             Dim OfsOpt As New PromptDoubleOptions(vbLf & "DS> Vertical Offset: ")
             Dim OfsRes As PromptDoubleResult = ActEdt.GetDouble(OfsOpt)

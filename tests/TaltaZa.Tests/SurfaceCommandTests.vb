@@ -152,9 +152,12 @@ Public Class SurfaceCommandTests
 
     <Fact>
     Public Sub SurOfsAvgAveragesTwoSurfacesWhereBothHaveElevations()
-        Dim DwgTxt As String = PlnSur & SurfaceBlock("60", "Q", "0,0,4 20,0,24 20,10,44", "0,0,4 20,10,44 0,10,24")
-        Assert.Contains("DS> Surface A: 2 Triangles", OpenRun(DwgTxt, "SurOfsAvg" & vbLf & "Average" & vbLf & "P" & vbLf & "Q" & vbLf & "A"))
-        Assert.Equal(5 + 4 + 2, SurElv("A", 5, 2), 6)
+        ' * Folds whose creases cross at (5,5): z = min(x, y) over 10 x 10, z = max(0, x + y - 10) over 20 x 10
+        Dim DwgTxt As String = SurfaceBlock("50", "P", "0,0,0 10,0,0 10,10,10", "0,0,0 10,10,10 0,10,0") &
+            SurfaceBlock("60", "Q", "0,0,0 10,0,0 0,10,0", "10,0,0 10,10,10 0,10,0", "10,0,0 20,0,10 20,10,20", "10,0,0 20,10,20 10,10,10")
+        Assert.Contains("DS> Surface A: 4 Triangles", OpenRun(DwgTxt, "SurOfsAvg" & vbLf & "Average" & vbLf & "P" & vbLf & "Q" & vbLf & "A"))
+        Assert.Equal(2.5, SurElv("A", 5, 5), 6)
+        Assert.Equal((5 + 2.5) / 2, SurElv("A", 7.5, 5), 6)
     End Sub
 
     <Fact>
