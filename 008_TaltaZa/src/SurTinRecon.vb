@@ -3,8 +3,8 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 
 ''' <summary>
-''' A surface of the drawing triangulated again from its own points together with the points
-''' and break lines the user selects; the surface keeps its name, its faces are replaced.
+''' A surface of the drawing triangulated again from its own points and triangle sides together
+''' with the points and break lines the user selects; the surface keeps its name, its faces are replaced.
 ''' </summary>
 Partial Public Class SurTinRecon
 
@@ -22,9 +22,10 @@ Partial Public Class SurTinRecon
 #Region " AutoCAD Procedures "
 
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
-        Dim SurPts As List(Of Point3d)
+        Dim SurPts As List(Of Point3d), SurTin As TinSurface
         Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
             SurPts = SurFormUtils.SurfacePoints(SurNam.Text)
+            SurTin = SurFormUtils.SurfaceTin(SurNam.Text)
         End Using
         EchoString(ActEdt, "DS> Surface [" & SurNam.Text & "] (" & SurPts.Count & ") Points, Adding (" & PntLst.Count & ") Points, (" & BrkLst.Count & ") Break Lines", True)
         ' * Points selected again replace the surface's own at the same place
@@ -32,7 +33,9 @@ Partial Public Class SurTinRecon
         Dim TinSur As New TinSurface
         TinSur.Name = SurNam.Text
         TinSur.SetPoints(SurPts)
-        TinSur.BreakLines = BrkLst
+        ' * The surface's own triangle sides stay as break lines (as SurMulPrc's merge keeps its second
+        ' * surface), cut where a new break line crosses them
+        TinSur.BreakLines = Triangulation.CutLines(BrkLst, SurMultiProc.SideLines(SurTin))
         TinSur.Build(True)
         SurFormUtils.DrawSettings(TinSur.Name)
         Me.Close()

@@ -76,9 +76,11 @@ Public Class SurfaceDialogTests
 
     <Fact>
     Public Sub SurTinRecAddsAPointToASurface()
-        SpineRun.OpenRun(Lf(PyrSur, "POINT handle=A1 position=10,5,30"), Lf("SurTinRec", "@SurNam=PYR", "@SelObj", "#A1", "", "@Accept"))
+        ' * The point beyond lies in the circle of the triangle on (0,0)-(20,0), whose side stays
+        SpineRun.OpenRun(Lf(PyrSur, "POINT handle=A1 position=10,5,30", "POINT handle=A2 position=10,-5,10"), Lf("SurTinRec", "@SurNam=PYR", "@SelObj", "#A1 #A2", "", "@Accept"))
         Assert.Equal(30.0, ElevAt("PYR", 10, 5), 6)
         Assert.Equal(20.0, ElevAt("PYR", 10, 10), 6)
+        Assert.Equal(10.0, ElevAt("PYR", 10, 0), 6)
     End Sub
 
     <Fact>
