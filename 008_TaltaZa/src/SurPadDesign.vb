@@ -4,8 +4,8 @@ Imports Teigha.Geometry
 Imports Bricscad.EditorInput
 
 ''' <summary>
-''' A level pad on a closed outline with side slopes run out from its corners (away from its
-''' centre) until they meet the ground surface: up at the cut slope where the ground lies above
+''' A level pad on a closed outline with side slopes run out from it (each square to its side)
+''' until they meet the ground surface: up at the cut slope where the ground lies above
 ''' the pad, down at the fill slope where it lies below. The pad and its daylight line make a
 ''' new surface; the daylight line is drawn, and cut and fill against the ground are reported.
 ''' </summary>
@@ -123,20 +123,25 @@ Partial Public Class SurPadDesign
 #Region " Design Procedures "
 
     ''' <summary>
-    ''' The daylight points of a pad: from each pad corner along the direction away from the pad's
-    ''' centre, where the slope line (rising 1 in CutVal over cut, falling 1 in FilVal over fill)
-    ''' meets the ground; corners whose line leaves the surface first give none.
+    ''' The daylight points of a pad: from each pad corner out along the line where the side slopes
+    ''' of its two sides meet (rising 1 in CutVal over cut, falling 1 in FilVal over fill, square to
+    ''' each side), where that line meets the ground; corners whose line leaves the surface first give none.
     ''' </summary>
     Friend Shared Function Daylight(GrdTin As TinSurface, PadPts As List(Of Point3d), CutVal As Double, FilVal As Double) As List(Of Point3d)
         Daylight = New List(Of Point3d)
-        Dim CtrPnt As Point3d = SupExtPoint3d.Average(PadPts)
+        ' * The outward side of the outline: right of its sides when it runs counter-clockwise
+        Dim SidSgn As Integer = Math.Sign(PadPts.Select(Function(CurPnt, PntIdx) CurPnt.X * PadPts((PntIdx + 1) Mod PadPts.Count).Y - PadPts((PntIdx + 1) Mod PadPts.Count).X * CurPnt.Y).Sum)
         Dim SurExt As Extents3d = TriangleList.Extents(GrdTin.Triangles(0.0))
         Dim MaxDst As Double = SurExt.MinPoint.DistanceTo(SurExt.MaxPoint)
-        For Each PadPnt As Point3d In PadPts
+        For PadIdx As Integer = 0 To PadPts.Count - 1
+            Dim PadPnt As Point3d = PadPts(PadIdx)
             Dim GrdElv As Double = GrdTin.ElevationAt(PadPnt)
             If GrdElv = Surfaces.OffSur Then Continue For
-            Dim OutVec As Vector3d = New Vector3d(PadPnt.X - CtrPnt.X, PadPnt.Y - CtrPnt.Y, 0).GetNormal
-            Dim SlpVal As Double = If(GrdElv > PadPnt.Z, 1 / CutVal, -1 / FilVal)
+            ' * The side slopes meet midway between the sides' outward squares, rising there slower by its cosine to each
+            Dim PrvVec As Vector3d = PadPnt - PadPts((PadIdx + PadPts.Count - 1) Mod PadPts.Count), NxtVec As Vector3d = PadPts((PadIdx + 1) Mod PadPts.Count) - PadPnt
+            Dim PrvNrm As Vector3d = New Vector3d(PrvVec.Y, -PrvVec.X, 0).GetNormal * SidSgn, NxtNrm As Vector3d = New Vector3d(NxtVec.Y, -NxtVec.X, 0).GetNormal * SidSgn
+            Dim OutVec As Vector3d = (PrvNrm + NxtNrm).GetNormal
+            Dim SlpVal As Double = If(GrdElv > PadPnt.Z, 1 / CutVal, -1 / FilVal) * OutVec.DotProduct(NxtNrm)
             ' * The gap (slope line less ground) changes sign at the daylight point: step out, then halve
             Dim GapAt = Function(DstVal As Double) As Double
                             Dim GrdZ As Double = GrdTin.ElevationAt(PadPnt + OutVec * DstVal)

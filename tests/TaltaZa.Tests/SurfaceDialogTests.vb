@@ -245,7 +245,7 @@ Public Class SurfaceDialogTests
         Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             Dim CutVol As Double, FilVol As Double, AreVal As Double
             SurVolumes.Calculate(Surfaces.Triangles("EG"), Surfaces.Triangles("MRG"), 0, Nothing, CutVol, FilVol, AreVal)
-            Assert.Equal(1047.608, FilVol, 3)
+            Assert.Equal(1162.667, FilVol, 3)
         End Using
     End Sub
 
@@ -254,11 +254,11 @@ Public Class SurfaceDialogTests
         Dim DwgTxt As String = Lf("BLOCK handle=70 name=EG comments=""TaltaZa Surface Geometry Block""",
                                   "3DFACE owner=70 v=0,0,10 v=100,0,10 v=100,100,10 v=100,100,10",
                                   "3DFACE owner=70 v=0,0,10 v=100,100,10 v=0,100,10 v=0,100,10",
-                                  "LWPOLYLINE handle=B1 v=40,40 v=60,40 v=60,60 v=40,60 closed=1")
+                                  "LWPOLYLINE handle=B1 v=30,45 v=70,45 v=70,55 v=30,55 closed=1")
         Dim CmdOut As String = SpineRun.OpenRun(DwgTxt, Lf("SurPadDes", "@SurNam=EG", "@Accept", "@SelPad", "#B1", "@PadElv=12", "@FilSlp=2", "@NewNam=PAD", "@Accept"))
         Assert.Contains("DS> No Pad Outline Selected!", CmdOut)
-        ' * A frustum 2 high from the 20 x 20 pad to the daylight square 4 further out along each diagonal
-        Assert.Contains("DS> Pad [PAD] at 12.000: Cut: 0.000, Fill: 1047.608, Area: 658.274", CmdOut)
+        ' * 2 high on the 40 x 10 pad, the sides out 4 square to them: 2 x 400 + 2 x 4 / 2 x 100 + 4 x 4 x 4 x 2 / 3
+        Assert.Contains("DS> Pad [PAD] at 12.000: Cut: 0.000, Fill: 1242.667, Area: 864.000", CmdOut)
         Assert.Equal(12.0, ElevAt("PAD", 50, 50), 6)
         Assert.Equal(4, OnLayer(Of Polyline3d)("PAD-DAY").Single.EndParam, 6)
     End Sub
