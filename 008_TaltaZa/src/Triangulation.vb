@@ -258,7 +258,9 @@ Public Module Triangulation
     ''' </summary>
     Friend Function CutLines(OneLst As List(Of List(Of Point3d)), TwoLst As List(Of List(Of Point3d))) As List(Of List(Of Point3d))
         Dim OneSeg As List(Of Point3d()) = OneLst.SelectMany(Function(CurLin) CurLin.Take(CurLin.Count - 1).Select(Function(CurPnt, PntIdx) {CurPnt, CurLin(PntIdx + 1)})).ToList
-        Dim TwoSeg As List(Of Point3d()) = TwoLst.SelectMany(Function(CurLin) CurLin.Take(CurLin.Count - 1).Select(Function(CurPnt, PntIdx) {CurPnt, CurLin(PntIdx + 1)})).ToList
+        ' * The second set ordered by its segments' left ends, so each search stops right of a segment
+        Dim TwoSeg As List(Of Point3d()) = TwoLst.SelectMany(Function(CurLin) CurLin.Take(CurLin.Count - 1).Select(Function(CurPnt, PntIdx) {CurPnt, CurLin(PntIdx + 1)})).
+            OrderBy(Function(CurSeg) Math.Min(CurSeg(0).X, CurSeg(1).X)).ToList
         Dim OneFac As List(Of List(Of Double)) = OneSeg.Select(Function(CurSeg) New List(Of Double) From {0.0, 1.0}).ToList
         Dim TwoFac As List(Of List(Of Double)) = TwoSeg.Select(Function(CurSeg) New List(Of Double) From {0.0, 1.0}).ToList
         ' * The factor along a segment of a point on its line in plan, -1 when the point lies beside the segment
@@ -274,7 +276,8 @@ Public Module Triangulation
             Dim OneBeg As Point3d = OneSeg(OneIdx)(0), OneEnd As Point3d = OneSeg(OneIdx)(1)
             For TwoIdx As Integer = 0 To TwoSeg.Count - 1
                 Dim TwoBeg As Point3d = TwoSeg(TwoIdx)(0), TwoEnd As Point3d = TwoSeg(TwoIdx)(1)
-                If Math.Max(OneBeg.X, OneEnd.X) < Math.Min(TwoBeg.X, TwoEnd.X) OrElse Math.Min(OneBeg.X, OneEnd.X) > Math.Max(TwoBeg.X, TwoEnd.X) OrElse
+                If Math.Max(OneBeg.X, OneEnd.X) < Math.Min(TwoBeg.X, TwoEnd.X) Then Exit For
+                If Math.Min(OneBeg.X, OneEnd.X) > Math.Max(TwoBeg.X, TwoEnd.X) OrElse
                    Math.Max(OneBeg.Y, OneEnd.Y) < Math.Min(TwoBeg.Y, TwoEnd.Y) OrElse Math.Min(OneBeg.Y, OneEnd.Y) > Math.Max(TwoBeg.Y, TwoEnd.Y) Then Continue For
                 Dim OneX As Double = OneEnd.X - OneBeg.X, OneY As Double = OneEnd.Y - OneBeg.Y
                 Dim TwoX As Double = TwoEnd.X - TwoBeg.X, TwoY As Double = TwoEnd.Y - TwoBeg.Y
