@@ -301,9 +301,6 @@ Partial Module FigCmdUtils
 
         ElseIf SelOpt = "Surface" Then
 
-            ' This list is created once, outside the figure loop. Points found for earlier figures
-            ' stay in it and are passed to the Break calls for later figures.
-            Dim SurPts As New List(Of Point3d)
             Using OpnTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                 Dim SurInf As Surfaces.SurfaceInfo = Surfaces.EditorSelect
                 If SurInf.ValRes Then
@@ -312,6 +309,7 @@ Partial Module FigCmdUtils
                         Dim CurEnt As Entity = CType(CurObj.GetObject(OpenMode.ForRead), Entity)
                         Dim CurVrt As List(Of Vertex3d) = GenFigures.GetData(CurEnt)
                         Dim CurPts As List(Of Point3d) = Vertex3dList.Points(CurVrt)
+                        Dim SurPts As New List(Of Point3d)
                         For IndPts As Integer = 0 To CurPts.Count - 2
                             Dim FstPnt As Point3d = CurPts(IndPts + 0)
                             Dim SndPnt As Point3d = CurPts(IndPts + 1)

@@ -353,6 +353,13 @@ Public Module SupExtEditor
                     Case "CEN"
                         If TypeOf CurCrv Is Arc Then SnpLst.Add(CType(CurCrv, Arc).Center)
                         If TypeOf CurCrv Is Circle Then SnpLst.Add(CType(CurCrv, Circle).Center)
+                        If TypeOf CurCrv Is Polyline Then
+                            ' * The centre of the polyline arc segment under the pick; a straight segment has none
+                            Dim CurPln As Polyline = CurCrv
+                            Dim SegIdx As Integer = CInt(Math.Floor(CurPln.GetParameterAtPoint(CrvPnt)))
+                            If SegIdx >= CurPln.EndParam Then SegIdx -= 1
+                            If CurPln.GetBulgeAt(SegIdx) <> 0 Then SnpLst.Add(CurPln.GetArcSegmentAt(SegIdx).Center)
+                        End If
                 End Select
                 For Each SnpPnt As Point3d In SnpLst
                     Dim SnpDis As Double = SnpPnt.DistanceTo(PicPnt)

@@ -1114,6 +1114,15 @@ Namespace Teigha.DatabaseServices
             VtxLst(index) = VtxVal
         End Sub
 
+        ''' <summary>The arc of the bulged segment from a vertex to the next; a straight segment has none.</summary>
+        Public Function GetArcSegmentAt(index As Integer) As CircularArc3d
+            CheckIndex(index)
+            Dim SegLst As List(Of CrvSeg) = Segments()
+            Dim ArcVal As ArcSeg = If(index < SegLst.Count, TryCast(SegLst(index), ArcSeg), Nothing)
+            If ArcVal Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
+            Return New CircularArc3d(ArcVal.PointAt(0), ArcVal.PointAt(0.5), ArcVal.PointAt(1))
+        End Function
+
         Private Sub CheckIndex(Idx As Integer)
             If Idx < 0 OrElse Idx >= VtxLst.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
         End Sub

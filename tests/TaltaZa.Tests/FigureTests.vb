@@ -65,10 +65,10 @@ Public Class FigureTests
         Assert.Equal(2, FigLst.Count)
         Dim BrkPnt As Point3d = FigLst.First(Function(F) F(0).X = 0).Last
         Assert.True(BrkPnt.IsEqualTo(New Point3d(25, 0, 105)), BrkPnt.ToString)
-        ' * Flat ground at 10: an edge falling toward it but staying above stays whole, one dipping under it breaks in three
+        ' * Flat ground at 10: an edge dipping under it breaks in three, a later one falling toward it but staying above stays whole
         OpenRun("BLOCK handle=50 name=G comments=""" & AppSupport.AppSurBlk & """" & vbLf &
                 "3DFACE owner=50 v=0,0,10 v=100,0,10 v=100,100,10 v=100,100,10" & vbLf & "3DFACE owner=50 v=0,0,10 v=100,100,10 v=0,100,10 v=0,100,10" & vbLf &
-                "POLYLINE3D handle=2A v=10,50,14 v=40,50,11.5 v=70,60,11.5" & vbLf & "POLYLINE3D handle=2B v=10,80,12 v=40,80,8 v=70,80,12",
+                "POLYLINE3D handle=2A v=10,80,12 v=40,80,8 v=70,80,12" & vbLf & "POLYLINE3D handle=2B v=10,50,14 v=40,50,11.5 v=70,60,11.5",
                 "FigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Surface" & vbLf & "G")
         Assert.Equal({3, 2, 3, 2}, Figures().Select(Function(F) F.Count).ToArray)
     End Sub

@@ -83,19 +83,22 @@ Public Class LabelCommandTests
     <Fact>
     Public Sub LabCrvOneMarksThePickedArcsAtTheirMidpoints()
         Dim RunOut As String = RunLab("ARC handle=2A center=0,0,0 radius=10 startangle=0 endangle=1.5707963267948966" & vbLf &
-                                      "ARC handle=2B center=50,0,0 radius=20 startangle=0 endangle=3.141592653589793",
-                                      "LabCrvOne|7.0710678,7.0710678|50,20|200,200|")
+                                      "ARC handle=2B center=50,0,0 radius=20 startangle=0 endangle=3.141592653589793" & vbLf &
+                                      "LWPOLYLINE handle=2C v=200,0 v=210,0,0.41421356 v=220,10",
+                                      "LabCrvOne|7.0710678,7.0710678|50,20|200,200|217.0710678,2.9289322|")
         ' * A miss is said and the loop goes on
         Assert.Contains("Nothing selected.", RunOut)
         Dim LabLst As List(Of BlockReference) = Ents(Of BlockReference)()
         Using ActTrn As Transaction = LabLst(0).Database.TransactionManager.StartTransaction
-            Assert.Equal({"LabCrvBlk", "LabCrvBlk"}, LabLst.Select(Function(BlkRef) CType(BlkRef.DynamicBlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Name).ToArray)
+            Assert.Equal({"LabCrvBlk", "LabCrvBlk", "LabCrvBlk"}, LabLst.Select(Function(BlkRef) CType(BlkRef.DynamicBlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Name).ToArray)
             ' * A dynamic label's label point (its offset from the insert) is the pick
-            Dim PikPnt As Point3d() = {New Point3d(7.0710678, 7.0710678, 0), New Point3d(50, 20, 0)}
-            For LabIdx As Integer = 0 To 1
+            Dim PikPnt As Point3d() = {New Point3d(7.0710678, 7.0710678, 0), New Point3d(50, 20, 0), New Point3d(217.0710678, 2.9289322, 0)}
+            For LabIdx As Integer = 0 To 2
                 Dim PrpDic As Dictionary(Of String, String) = SupExtBlockRef.GetProperties(LabLst(LabIdx))
                 AssertAt(PikPnt(LabIdx).X, PikPnt(LabIdx).Y, LabLst(LabIdx).Position + New Vector3d(GenStrings.ToDouble(PrpDic("LabPnt X")), GenStrings.ToDouble(PrpDic("LabPnt Y")), 0))
             Next
+            ' * A polyline's arc segment takes its own centre: the texts of an arc of the same shape
+            Assert.Equal("R=10.00 L=15.71D=90°00'00"" CH=14.14", String.Concat(CType(LabLst(2).BlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Select(Function(TxtOid) CType(TxtOid.GetObject(OpenMode.ForRead), DBText).TextString)))
         End Using
     End Sub
 
