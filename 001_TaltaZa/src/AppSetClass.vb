@@ -812,11 +812,9 @@ Public Class PntSymCls : Inherits StringConverter
     ''' </summary>
     Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
         ' Only the top folder is searched, not subfolders. If MapDefault.GenPntFol is Nothing,
-        ' GetFiles throws ArgumentNullException. If it is empty, GetFiles throws
-        ' ArgumentException. If it names a missing folder, GetFiles throws
-        ' DirectoryNotFoundException. A folder with no drawings gives an empty list. The order
-        ' of the returned files is not guaranteed to be sorted.
-        Dim syms As String() = IO.Directory.GetFiles(MapDefault.GenPntFol, "*.dwg")
+        ' empty, or names a missing folder, the list is empty. A folder with no drawings gives
+        ' an empty list. The order of the returned files is not guaranteed to be sorted.
+        Dim syms As String() = If(IO.Directory.Exists(MapDefault.GenPntFol), IO.Directory.GetFiles(MapDefault.GenPntFol, "*.dwg"), New String() {})
         For i = 0 To syms.Length - 1
             ' Strip the folder and the extension so list entries match the bare name stored in
             ' PntSymNam, e.g. C:\Blocks\Pt1.dwg becomes Pt1.
