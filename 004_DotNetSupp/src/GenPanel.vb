@@ -87,8 +87,8 @@ Public Module GenPanel
 
     Public Sub RedrawAll(PicPan As Panel)
         If (CanDrw = True) Then
-            PicPan.CreateGraphics.Clear(PicPan.BackColor)
             Using CurGrp As Graphics = PicPan.CreateGraphics
+                CurGrp.Clear(PicPan.BackColor)
                 If PlnCol.Count > 0 Then
                     ' A width of zero draws one-pixel lines. DrawLines needs at least two points
                     ' in each path.
@@ -118,8 +118,9 @@ Public Module GenPanel
                             ' The text size is in points and does not scale with the map.
                             Dim TxtSiz As Single = GenStrings.ToSingle(OpsLst(3))
                             Dim TxtStr As String = OpsLst(4)
-                            Dim TxtFnt As New Font("Consolas", TxtSiz, FontStyle.Regular)
-                            CurGrp.DrawString(TxtStr, TxtFnt, CurBrush, New PointF(ScnX, ScnY))
+                            Using TxtFnt As New Font("Consolas", TxtSiz, FontStyle.Regular)
+                                CurGrp.DrawString(TxtStr, TxtFnt, CurBrush, New PointF(ScnX, ScnY))
+                            End Using
                         Case "C" ' Draw a circle
                             ' The radius is in pixels, not map units.
                             Dim CRad As Single = GenStrings.ToSingle(OpsLst(3))
@@ -153,15 +154,17 @@ Public Module GenPanel
                             Dim Rect As New Rectangle(PtnLoc, PtnSiz)
                             Dim TmpLst As New List(Of String)(OpsLst(5).Split(","))
                             ' Color.FromArgb takes alpha first, so each colour field is "A,R,G,B".
-                            Dim Pen As New Pen(Color.FromArgb(TmpLst(0), TmpLst(1), TmpLst(2), TmpLst(3)))
-                            ' The fill is optional seventh field. It is drawn before the outline
-                            ' so the outline stays visible.
-                            If OpsLst.Count = 7 Then
-                                Dim LstTmp As New List(Of String)(OpsLst(6).Split(","))
-                                Dim MyBrush As New SolidBrush(Color.FromArgb(LstTmp(0), LstTmp(1), LstTmp(2), LstTmp(3)))
-                                CurGrp.FillRectangle(MyBrush, Rect)
-                            End If
-                            CurGrp.DrawRectangle(Pen, Rect)
+                            Using Pen As New Pen(Color.FromArgb(TmpLst(0), TmpLst(1), TmpLst(2), TmpLst(3)))
+                                ' The fill is optional seventh field. It is drawn before the outline
+                                ' so the outline stays visible.
+                                If OpsLst.Count = 7 Then
+                                    Dim LstTmp As New List(Of String)(OpsLst(6).Split(","))
+                                    Using MyBrush As New SolidBrush(Color.FromArgb(LstTmp(0), LstTmp(1), LstTmp(2), LstTmp(3)))
+                                        CurGrp.FillRectangle(MyBrush, Rect)
+                                    End Using
+                                End If
+                                CurGrp.DrawRectangle(Pen, Rect)
+                            End Using
                         Case "S" ' Set pen colour & size
                             Dim CurR As Byte = OpsLst(1)
                             Dim CurG As Byte = OpsLst(2)
@@ -171,6 +174,8 @@ Public Module GenPanel
                             ' PenCol is module-level, so the colour of the last "S" entry carries
                             ' into the start of the next redraw.
                             PenCol = Color.FromArgb(CurR, CurG, CurB, CurA)
+                            CurPen.Dispose()
+                            CurBrush.Dispose()
                             CurPen = New Pen(PenCol, CurS)
                             CurBrush = New SolidBrush(PenCol)
                         Case "T"
@@ -182,12 +187,15 @@ Public Module GenPanel
                             CurGrp.DrawLine(CurPen, CXLoc, CYLoc - CRad, CXLoc, CYLoc + CRad)
                     End Select
                 Next
+                CurPen.Dispose()
+                CurBrush.Dispose()
             End Using
         End If
     End Sub
 
     Public Sub ResizeAll(PicPan As Panel)
         ' The window is refitted to the new panel size around its current centre.
+        If PicPan.Width <= 0 OrElse PicPan.Height <= 0 Then Return
         PixWid = PicPan.Width
         PixHgt = PicPan.Height
         AdjustRatio(PicPan)
