@@ -51,6 +51,7 @@ Public Class AppStartup
                 ' marks it as a .NET assembly.
                 AppReg.SetValue("LOADCTRLS", 2, RegistryValueKind.DWord)
                 AppReg.SetValue("MANAGED", 1, RegistryValueKind.DWord)
+                AppReg.Close()
                 Dim Msg = vbCr & "*** TaltaZa Registered for Autoloading ***" & vbCrLf
                 Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(Msg)
             Else ' Update the assembly load path in the registration key if it has changed...
@@ -62,6 +63,7 @@ Public Class AppStartup
                     Dim Msg = vbCr & "*** TaltaZa Autoloading Registration Updated ***" & vbCrLf
                     Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(Msg)
                 End If
+                AppReg.Close()
             End If
 
             ' Determine if the TaltaZa PartialCUIx is already loaded...
@@ -123,6 +125,7 @@ Public Class AppStartup
                 File.Delete(AppPth & "Update.msg")
             End If
             If File.Exists(AppPth & "Update.exe.new") Then
+                If File.Exists(AppPth & "Update.exe") Then File.Delete(AppPth & "Update.exe")
                 File.Move(AppPth & "Update.exe.new", AppPth & "Update.exe")
             End If
         Else  ' assume the DLL auto-load bundle Demo/Trial option is being used...
@@ -235,6 +238,7 @@ Public Class AppStartup
         RemoveHandler e.Document.CommandEnded, AddressOf CmdEnded
         RemoveHandler e.Document.Database.ObjectOpenedForModify, AddressOf ObjOpenForMod
         RemoveHandler e.Document.ViewChanged, AddressOf ViewChange
+        RemoveHandler e.Document.Editor.PointMonitor, AddressOf HovCallBack
         VueChg = False
     End Sub
     Private Sub HovCallBack(sender As Editor, e As PointMonitorEventArgs)
@@ -428,7 +432,7 @@ Public Class AppStartup
     End Sub
     Private Sub AppIsIdle(sender As Object, e As EventArgs)
         If VueChg And ActDoc IsNot Nothing Then
-            If Now.Subtract(VueTim).Seconds > 2.5 Then
+            If Now.Subtract(VueTim).TotalSeconds > 2.5 Then
                 If Application.GetSystemVariable("TILEMODE") = 0 AndAlso Application.GetSystemVariable("CVPORT") = 2 Then
                     EchoString(ActEdt, "Paper Space Viewport Changed !!!", True)
                     Using DocLoc = ActDoc.LockDocument

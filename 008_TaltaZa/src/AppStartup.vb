@@ -220,6 +220,7 @@ Public Class AppStartup
         RemoveHandler e.Document.CommandEnded, AddressOf CmdEnded
         RemoveHandler e.Document.Database.ObjectOpenedForModify, AddressOf ObjOpenForMod
         RemoveHandler e.Document.ViewChanged, AddressOf ViewChange
+        RemoveHandler e.Document.Editor.PointMonitor, AddressOf HovCallBack
         VueChg = False
     End Sub
 
