@@ -30,7 +30,7 @@ Public Module GenFileUtils
         Dim prSelect As PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(sfFilter)
         If prSelect.Status = PromptStatus.OK Then
 
-            Dim sfdBmp As New SaveFileDialog
+            Using sfdBmp As New SaveFileDialog
             sfdBmp.Filter = "Hypertext Markup Files (*.htm)|*.htm"
             sfdBmp.Title = "Specify Output File"
             If sfdBmp.ShowDialog() = DialogResult.OK Then
@@ -132,6 +132,7 @@ Public Module GenFileUtils
 
                 sfdBmp.Dispose()
             End If
+            End Using
 
         End If
 
@@ -146,7 +147,7 @@ Public Module GenFileUtils
     Public Sub FileExtents()
         SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
 
-        Dim ofDialog As New OpenFileDialog
+        Using ofDialog As New OpenFileDialog
 
         Dim saFilter As New List(Of String)
         saFilter.AddRange(MapSupport.MapImportFilters.ToArray)
@@ -269,6 +270,7 @@ Public Module GenFileUtils
             End If
             SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
         End If
+        End Using
 
 
     End Sub
@@ -475,7 +477,7 @@ Public Module GenFileUtils
                                             ' IFC indices count from 1, hence the minus one.
                                             ioItem.PntLst.Add(ltPoints(GenStrings.ToInteger(sIncI) - 1))
                                         Next
-                                        hdObject.Add(hdObject.Count, ioItem)
+                                        hdObject.Add(-(hdObject.Count + 1), ioItem)
                                     Next
                                 End If
                             End If
