@@ -108,7 +108,7 @@ Module ObjectExtract
             For I = 0 To PllObj.NumberOfVertices - 1
                 PllLst.Add(PllObj.GetPoint3dAt(I))
                 Dim BulVal As Double = PllObj.GetBulgeAt(I)
-                If BulVal.Equals(0) = False Then
+                If BulVal.Equals(0) = False AndAlso (I < PllObj.NumberOfVertices - 1 OrElse PllObj.Closed) Then
                     ' The last vertex's bulge describes the closing segment back to vertex 0.
                     Dim NxtIdx As Integer = IIf(I < PllObj.NumberOfVertices - 1, I + 1, 0)
                     Dim PntS As Point3d = PllObj.GetPoint3dAt(I)
@@ -192,11 +192,12 @@ Module ObjectExtract
             Dim LayRcd As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
             TruCol = LayRcd.Color.ColorValue
 
-            ' Alpha is applied only when the entity's transparency is by alpha. If building the
-            ' colour fails, the result is fully opaque.
-            If ChkEnt.Transparency.IsByAlpha Then
+            ' Alpha comes from the entity when its transparency is by alpha, or from the layer when
+            ' it is ByLayer. If building the colour fails, the result is fully opaque.
+            If ChkEnt.Transparency.IsByAlpha OrElse (ChkEnt.Transparency.IsByLayer AndAlso LayRcd.Transparency.IsByAlpha) Then
                 Try
-                    TruCol = Drawing.Color.FromArgb(LayRcd.Transparency.Alpha, TruCol.R, TruCol.G, TruCol.B)
+                    Dim AlpVal As Byte = If(ChkEnt.Transparency.IsByAlpha, ChkEnt.Transparency.Alpha, LayRcd.Transparency.Alpha)
+                    TruCol = Drawing.Color.FromArgb(AlpVal, TruCol.R, TruCol.G, TruCol.B)
                 Catch ex As Exception
                     TruCol = Drawing.Color.FromArgb(255, TruCol.R, TruCol.G, TruCol.B)
                 End Try

@@ -71,7 +71,7 @@ Friend Module ObjectExtract
             ' Fifty equal steps along the length. For example, a length of 100 gives a point every
             ' 2 units.
             Dim DisStp As Double = Dis / 50
-            For CurDis As Double = 0 To Dis Step DisStp : Pnts.Add(Fig.GetPointAtDist(CurDis)) : Next
+            For StpIdx As Integer = 0 To 50 : Pnts.Add(Fig.GetPointAtDist(Math.Min(DisStp * StpIdx, Dis))) : Next
             Dim CurClr As Drawing.Color = SupExtEntity.TrueColor(Fig) : ToVectors.Add(New KeyValuePair(Of Drawing.Color, List(Of Point3d))(CurClr, Pnts))
 
         ElseIf TypeOf PrcObj Is Line Then
@@ -88,7 +88,7 @@ Friend Module ObjectExtract
             For Idx As Integer = 0 To Fig.NumberOfVertices - 1
                 Pnts.Add(Fig.GetPoint3dAt(Idx))
                 Dim Blg As Double = Fig.GetBulgeAt(Idx)
-                If Not Blg.Equals(0.0) Then
+                If Not Blg.Equals(0.0) AndAlso (Idx < Fig.NumberOfVertices - 1 OrElse Fig.Closed) Then
                     ' The segment after the last vertex wraps round to vertex 0.
                     Dim IdxNxt As Integer = CInt(IIf(Idx < Fig.NumberOfVertices - 1, Idx + 1, 0))
                     Dim Pnt1 As Point3d = Fig.GetPoint3dAt(Idx)
@@ -112,10 +112,10 @@ Friend Module ObjectExtract
 
             Dim Fig As Polyline2d = PrcObj
             Dim Pnts As New List(Of Point3d)
-            ' Opening vertices through ObjectId.GetObject needs an active transaction on the
-            ' database.
-            For Each ObjIdf As ObjectId In Fig
-                Dim CurVtx As Vertex2d = ObjIdf.GetObject(OpenMode.ForRead)
+            ' A database-resident polyline yields vertex ids, opened through the active
+            ' transaction; an in-memory one, such as an exploded piece, yields the vertices.
+            For Each VtxItm As Object In Fig
+                Dim CurVtx As Vertex2d = If(TypeOf VtxItm Is ObjectId, CType(VtxItm, ObjectId).GetObject(OpenMode.ForRead), VtxItm)
                 Pnts.Add(CurVtx.Position)
             Next
             If Fig.Closed Then Pnts.Add(Fig.StartPoint)
@@ -125,8 +125,8 @@ Friend Module ObjectExtract
 
             Dim Fig As Polyline3d = PrcObj
             Dim Pnts As New List(Of Point3d)
-            For Each ObjIdf As ObjectId In Fig
-                Dim CurVtx As PolylineVertex3d = ObjIdf.GetObject(OpenMode.ForRead)
+            For Each VtxItm As Object In Fig
+                Dim CurVtx As PolylineVertex3d = If(TypeOf VtxItm Is ObjectId, CType(VtxItm, ObjectId).GetObject(OpenMode.ForRead), VtxItm)
                 Pnts.Add(CurVtx.Position)
             Next
             If Fig.Closed Then Pnts.Add(Fig.StartPoint)

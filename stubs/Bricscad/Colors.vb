@@ -200,6 +200,12 @@ Namespace Teigha.Colors
             End Get
         End Property
 
+        Public ReadOnly Property IsByLayer As Boolean
+            Get
+                Return TrnMtd = TransparencyMethod.ByLayer
+            End Get
+        End Property
+
         ''' <summary>The alpha value; only an alpha transparency has one.</summary>
         Public ReadOnly Property Alpha As Byte
             Get
