@@ -36,6 +36,8 @@ Public Class EntDataLabel
                         Using ActTrn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                             Dim ModSpc As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
                             Dim BlkRcd As BlockTableRecord = SupExtDatabase.BlockRecByName(SupExtDatabase.ActDbs, LabBlk.Text, OpenMode.ForRead)
+                            SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs(), AppNam)
+                            SupExtDatabase.RegAppAdd(SupExtDatabase.ActDbs(), "DSMW_UPDATE")
                             For Each RefOid As ObjectId In SelIds
                                 Dim PtsLst As List(Of Point3d) = SupExtEntity.Points(RefOid.GetObject(OpenMode.ForRead), New PointParms)
                                 ' Only objects that give exactly one point get an insert; all
@@ -49,6 +51,8 @@ Public Class EntDataLabel
                             ActTrn.Commit()
                         End Using
                         Me.Close()
+                    Else
+                        SupExtEditor.FormShow(SupExtEditor.ActEdt, Me, False)
                     End If
                 Else
                     MsgBox("No Block Definition Selected !!!")
@@ -209,7 +213,7 @@ Public Class EntDataLabel
         LabMth.Text = GenRegistry.RegGetValue("TaltaZa", ObjKey, "LabMth", "Centroids")
         LstFld.Checked = GenRegistry.RegGetValue("TaltaZa", ObjKey, "LstFld", True)
         LstSrt.Checked = GenRegistry.RegGetValue("TaltaZa", ObjKey, "LstSrt", True)
-        DatTpl.Text = ""
+        DatTpl.Text = GenRegistry.RegGetValue("TaltaZa", ObjKey, "DatTpl", "")
         DatTpl.Text = GenStrings.StripEndingChars(DatTpl.Text, vbCrLf)
         LabBlk.Visible = IIf(LabMth.Text = "BlockInserts", True, False)
         ' KeyPreview lets Escape reach the form even when a child control has focus.
