@@ -52,6 +52,7 @@ Public Class FigDetReport
                 FigCrv = crvEn
                 ' Stations are measured along this flattened copy, matching the vertices that are
                 ' dropped to elevation 0 below.
+                If (FltCrv IsNot Nothing) Then FltCrv.Dispose()
                 FltCrv = SupExtCurve.Flattened(FigCrv)
                 FigDat = GenFigures.GetData(crvEn)
                 If SupExtEntity.IsClosed(crvEn) Then
@@ -176,6 +177,7 @@ Public Class FigDetReport
                     If ShoSta.Checked Then
                         Dim VerPnt As Teigha.Geometry.Point3d = SupExtPoint3d.Flattened(FigDat(iPnt).Point, 0.0)
                         Dim VerPrm As Double = FltCrv.GetParameterAtPoint(VerPnt)
+                        If iPnt = FigDat.Count - 1 AndAlso Vertex3dList.IsClosed(FigDat) Then VerPrm = FltCrv.EndParam
                         Dim VerDis As Double = FltCrv.GetDistanceAtParameter(VerPrm)
                         sbHtml.Append(TD_Str & VerDis.ToString(numFormat0) & TD_End)
                     End If
