@@ -12,12 +12,13 @@ Public Class ImgLinkInspect
     Private ExtLst As New List(Of String) From {"BMP", "EMF", "GIF", "JPG", "PNG", "TIF", "TIFF", "WMF"}
 
     ''' <summary>
-    ''' HOOKS THE HOVER CHECK TO THE ACTIVE DOCUMENT'S EDITOR. THE LOAD HANDLER ALSO CALLS IT WITH
-    ''' NOTHING ARGUMENTS, SO IT MUST NOT READ SENDER OR E.
+    ''' HOOKS THE HOVER CHECK TO THE CREATED DOCUMENT'S EDITOR. THE LOAD HANDLER ALSO CALLS IT WITH
+    ''' NOTHING ARGUMENTS, SO THE ACTIVE DOCUMENT IS USED WHEN E IS NOTHING.
     ''' </summary>
     Private Sub DocCreated(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
         'INSTANCIATE IMAGE HOVER CHECK
-        AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf HoverCallBack
+        Dim NewDoc As Autodesk.AutoCAD.ApplicationServices.Document = If(e Is Nothing, Application.DocumentManager.MdiActiveDocument, e.Document)
+        AddHandler NewDoc.Editor.PointMonitor, AddressOf HoverCallBack
     End Sub
 
     Private Sub ImgClr_Click(sender As Object, e As EventArgs) Handles ImgClr.Click
@@ -57,10 +58,11 @@ Public Class ImgLinkInspect
                             Dim HypLnk As HyperLink
                             For Each HypLnk In HypLst
                                 If HypLnk.Name.Length > 3 Then
-                                    ' ONLY THE LAST THREE CHARACTERS ARE COMPARED, SO "photo.jpg"
+                                    ' THE CHARACTERS AFTER THE LAST DOT ARE COMPARED, SO "photo.jpg"
                                     ' GIVES "JPG". NAMES OF THREE CHARACTERS OR FEWER ARE SKIPPED
                                     ' BY THE CHECK ABOVE.
-                                    Dim HypExt As String = HypLnk.Name.ToUpper.Substring(HypLnk.Name.Length - 3, 3)
+                                    Dim DotPos As Integer = HypLnk.Name.LastIndexOf("."c)
+                                    Dim HypExt As String = If(DotPos >= 0, HypLnk.Name.Substring(DotPos + 1).ToUpper, "")
                                     If ExtLst.Contains(HypExt) Then
                                         ImgLnk = HypLnk.Name
                                         ' THE FIRST LINK WITH A LISTED EXTENSION WINS. LATER IMAGE
@@ -89,19 +91,26 @@ Public Class ImgLinkInspect
                             If Path.GetExtension(ImgLnk).ToUpper = ".GIF" Then
                                 'GIF
                                 PicBox.Image = New Bitmap(ImgLnk)
+                                CrdLbl.Text = ""
+                                DirLbl.Text = ""
+                                PixLbl.Text = ""
                             Else
                                 'NON GIF
-                                Dim FleStr As New FileStream(ImgLnk, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                                ' FILESHARE.READWRITE LETS THE FILE OPEN EVEN WHILE ANOTHER
-                                ' PROCESS HAS IT OPEN FOR WRITING.
-                                PicBox.Image = Image.FromStream(FleStr)
-                                'GET ADDITIONAL INFO FROM FILE
-                                Dim AddInfo As GenImage.ImageInfo = GenImage.GetGeoInfo(ImgLnk)
-                                ' ONLY ORIENTATION VALUE 6 IS HANDLED, BY TURNING THE IMAGE A
-                                ' QUARTER TURN CLOCKWISE.
-                                If AddInfo.CamOri = 6 Then PicBox.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                                Dim AddInfo As GenImage.ImageInfo
+                                Using FleStr As New FileStream(ImgLnk, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                                    ' FILESHARE.READWRITE LETS THE FILE OPEN EVEN WHILE ANOTHER
+                                    ' PROCESS HAS IT OPEN FOR WRITING.
+                                    Using FleImg As Image = Image.FromStream(FleStr)
+                                        PicBox.Image = New Bitmap(FleImg)
+                                    End Using
+                                    'GET ADDITIONAL INFO FROM FILE
+                                    AddInfo = GenImage.GetGeoInfo(ImgLnk)
+                                    ' ONLY ORIENTATION VALUE 6 IS HANDLED, BY TURNING THE IMAGE A
+                                    ' QUARTER TURN CLOCKWISE.
+                                    If AddInfo.CamOri = 6 Then PicBox.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
 
-                                FleStr.Close()
+                                    FleStr.Close()
+                                End Using
 
                                 ' LATITUDE AND LONGITUDE GET SIX DECIMALS AND ALTITUDE TWO, FOR
                                 ' EXAMPLE "51.123456,4.654321,12.30".

@@ -92,8 +92,9 @@ Public Class ImgLinkInspect
 
                             If Path.GetExtension(ImgPat).ToUpper = ".GIF" Then
                                 ' GIF files skip the geo lookup, so the coordinate, direction and
-                                ' size labels keep their previous text.
+                                ' size labels are cleared.
                                 PicBox.Image = New Bitmap(ImgPat)
+                                CrdLbl.Text = "" : DirLbl.Text = "" : PixLbl.Text = ""
                             Else
                                 Dim FlsStr As System.IO.FileStream = New FileStream(ImgPat, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                                 PicBox.Image = Image.FromStream(FlsStr)
