@@ -37,7 +37,7 @@ Public Class ImgTmsTiles
     Private Sub CacDel_Click(sender As Object, e As EventArgs) Handles CacDel.Click
         If MsgBox("Purge ALL Cached Images?", MsgBoxStyle.OkCancel, "TMS Purge") = MsgBoxResult.Ok Then
             Dim Edt As Editor = ActEdt()
-            Dim CacFls() As String = Directory.GetFiles(GenWebFol, "*.jpg")
+            Dim CacFls() As String = Directory.GetFiles(GenWebFol, "*-*-*-*.*")
             ProgressInit(Edt, "Purging:", CacFls.Length)
             For Each Fil As String In CacFls
                 File.Delete(Fil)
@@ -118,7 +118,7 @@ Public Class ImgTmsTiles
         End If
         If Not CacSto.Checked Then
             For Each Itm As String In CacLst
-                File.Delete(TmpFil)
+                File.Delete(Itm)
             Next
         End If
         If File.Exists(TmpFil) Then File.Delete(TmpFil)
@@ -415,12 +415,12 @@ Public Class ImgTmsTiles
     End Sub
 
     Private Sub GenImg_Click(sender As Object, e As EventArgs) Handles GenImg.Click
-        TileGenerate()
         ImgIns.Enabled = True
+        TileGenerate()
     End Sub
 
     Private Sub ZomLev_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ZomLev.SelectedIndexChanged
-        If Not IsInit AndAlso Not SelChg AndAlso IsValid(WldExt) Then
+        If Not IsInit AndAlso Not SelChg AndAlso IsValid(WldExt) AndAlso IsValid(ZomLev.Text) Then
             TilWin = TileWindow(GeoExt, CInt(ZomLev.Text))
             WindowViewReset()
             TileDrawGrid()
@@ -476,6 +476,7 @@ Public Class ImgTmsTiles
                             Dim Siz As Size = New Size(256, 256)
                             Dim Trg As Rectangle = New Rectangle(Plc, Siz)
                             Grp.DrawImage(GenBmp, Trg)
+                            GenBmp.Dispose()
                             ProgressBump(ActEdt)
                             ColPos += 256
                         Next
@@ -487,11 +488,14 @@ Public Class ImgTmsTiles
                 TmpFil = Path.GetTempPath() & "tempfile." & FilExt.Text.ToLower
                 OutImg.Save(TmpFil, FormatByExt(TmpFil))
                 Using Fs As New FileStream(TmpFil, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    VuePic.Image = Image.FromStream(Fs)
+                    Using FsImg As Image = Image.FromStream(Fs)
+                        VuePic.Image = New Bitmap(FsImg)
+                    End Using
                     Fs.Close()
                 End Using
                 TileDrawGrid()
             Catch ex As Exception
+                ImgIns.Enabled = False
                 MsgBox(ex.ToString)
             End Try
         End If

@@ -433,7 +433,7 @@ Public Class ImgTmsTiles
     Private Sub ZomLev_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ZomLev.SelectedIndexChanged
         ' Skipped while the zoom list is being rebuilt, and until a window with valid extents
         ' exists.
-        If (Not IsInit) AndAlso (Not SelChg) AndAlso WldExt.IsValid Then
+        If (Not IsInit) AndAlso (Not SelChg) AndAlso WldExt.IsValid AndAlso GenStrings.IsValid(ZomLev.Text) Then
             TilWin = Project.TileWindow(GeoExt, ZomLev.Text)
             WindowViewReset()
             TileDrawGrid()
@@ -531,6 +531,7 @@ Public Class ImgTmsTiles
                 'save to temp file for viewing
                 TmpFil = IO.Path.GetTempPath & "tempfile." & FilExt.Text.ToLower
                 BmpOut.Save(TmpFil, GenImage.FormatByExt(TmpFil))
+                BmpOut.Dispose()
                 ' The image is read through a stream instead of Image.FromFile so that TmpFil is
                 ' not locked. It is later copied and deleted.
                 Using TmpStm As New IO.FileStream(TmpFil, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
