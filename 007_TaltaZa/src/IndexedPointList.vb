@@ -93,6 +93,9 @@ Public Class IndexedPointList : Implements IDisposable
         ' Example: height 1000 over 500 divisions gives rows 2 units high.
         _RowHgt = SupExtExtents3d.Height(_DatExt) / _NumDiv
         _ColWid = SupExtExtents3d.Width(_DatExt) / _NumDiv
+        ' With no spread in one direction every point lies at offset 0, so any positive size gives index 0.
+        If _RowHgt = 0.0 Then _RowHgt = 1.0
+        If _ColWid = 0.0 Then _ColWid = 1.0
         For I = 0 To Count - 1
             TemVal = _DatLst.Item(I)
             ' CInt rounds to nearest, so indices run from 0 to Divisions; with rows 2 high, Y =
@@ -141,7 +144,7 @@ Public Class IndexedPointList : Implements IDisposable
                     ' Squared planar distance is compared with D squared to avoid a square root.
                     DisLst.Add(TemPt3x.D, TemPt3x.D * TemPt3x.D)
                 Else
-                    DisLst.Add(TemPt3x.D, TemPt3x.D * TemPt3x.D * TemPt3x.D)
+                    DisLst.Add(TemPt3x.D, TemPt3x.D * TemPt3x.D)
                 End If
             End If
             Dim RowLoc As Integer = TemPt3x.R - 1
@@ -248,6 +251,7 @@ NxtRec:                 If Not IsVis Then Exit For
                 Next
                 WBnRdr.Close()
             End Using
+            _DatMod = True
         End If
     End Sub
     ''' <summary>
