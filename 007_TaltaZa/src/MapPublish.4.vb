@@ -22,6 +22,7 @@ Partial Public Class MapPublish
             Dim fle As String = FilNam.Text
             ' The tabs are locked during the export, and DoEvents lets the form repaint.
             TabCon.Enabled = False : GenSystem.DoEvents
+            Try
             ' A GeoOvr value of "0" means no override colour, so OvrCol is cleared to Color.Empty.
             If GeoOvr.Text = "0" Then
                 OvrCol = Color.Empty
@@ -102,12 +103,15 @@ Partial Public Class MapPublish
                             If CType(lId.GetObject(OpenMode.ForRead),BlockTableRecord).Comments = "TaltaZa Surface Geometry Block" Then
                                 blk.UpgradeOpen()
                                 blk.Explode(blkO)
+                                For Each o As DBObject In blkO
+                                    o.Dispose()
+                                Next
                                 blk.Explode(blkB)
                             End If
                         End If
                         ' Exploded polylines and visible attributes, as MText, take the block's
                         ' shown colour. Invisible attributes are left out.
-                        If oId.ObjectClass.Name = "AcDbBlockReference" Then
+                        If oId.ObjectClass.Name = "AcDbBlockReference" AndAlso blkB.Count = 0 Then
                             Dim blk As BlockReference = ent
                             Dim blkP As New DBObjectCollection
                             blk.UpgradeOpen() : blk.Explode(blkP)
@@ -166,6 +170,7 @@ Partial Public Class MapPublish
                         ' exported as well as its pieces. This relies on every key in blkAdded
                         ' already being a key of loLay.
                         For Each kvp As KeyValuePair(Of String,List(Of ObjectId)) In blkAdded
+                            If Not loLay.ContainsKey(kvp.Key) Then Continue For
                             Dim lst As List(Of ObjectId) = loLay.Item(kvp.Key)
                             For Each objId As ObjectId In kvp.Value
                                 If lst.Contains(objId) Then lst.Remove(objId)
@@ -177,6 +182,7 @@ Partial Public Class MapPublish
                     If blkUsed.Count > 0 Then
                         ' Pieces already in the layer list are not added a second time.
                         For Each kvp As KeyValuePair(Of String,List(Of ObjectId)) In blkUsed
+                            If Not loLay.ContainsKey(kvp.Key) Then Continue For
                             Dim lst As List(Of ObjectId) = loLay.Item(kvp.Key)
                             For Each objId As ObjectId In kvp.Value
                                 If Not lst.Contains(objId) Then lst.Add(objId)
@@ -255,7 +261,6 @@ Partial Public Class MapPublish
                                     Else
                                         sData.Item(kvp.Key) = GenStrings.MarkupScan(kvp.Value)
                                     End If
-                                    sb.Append("<tr><td align='right'>" & GenStrings.MarkupScan(kvp.Key) & ":</td><td><b>" & GenStrings.MarkupScan(kvp.Value) & "</b></td></tr>")
                                 Next
                             End If
 
@@ -293,8 +298,8 @@ Partial Public Class MapPublish
                                             sb.AppendLine(StrDup(7,ControlChars.Tab) & "<coordinates>")
                                             For Idx As Integer = 0 To p3dS.Count - 1
                                                 ' Z is written to 16 significant digits. X and Y use
-                                                ' the default Double text form.
-                                                sb.AppendLine(StrDup(8,ControlChars.Tab) & p3dS(Idx).X.ToString & "," & p3dS(Idx).Y.ToString & "," & GenFormat.FormatSig(p3dS(Idx).Z,16))
+                                                ' the invariant Double text form.
+                                                sb.AppendLine(StrDup(8,ControlChars.Tab) & p3dS(Idx).X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & p3dS(Idx).Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & GenFormat.FormatSig(p3dS(Idx).Z,16))
                                             Next
                                             sb.AppendLine(StrDup(7,ControlChars.Tab) & "</coordinates>")
                                             sb.AppendLine(StrDup(6,ControlChars.Tab) & "</LinearRing>")
@@ -338,7 +343,7 @@ Partial Public Class MapPublish
                                     sb.AppendLine(StrDup(6,ControlChars.Tab) & "<LinearRing>")
                                     sb.AppendLine(StrDup(7,ControlChars.Tab) & "<coordinates>")
                                     For Idx As Integer = 0 To rCrn.Count - 1
-                                        sb.AppendLine(StrDup(8,ControlChars.Tab) & rCrn(Idx).X.ToString & "," & rCrn(Idx).Y.ToString & "," & rCrn(Idx).Z.ToString)
+                                        sb.AppendLine(StrDup(8,ControlChars.Tab) & rCrn(Idx).X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & rCrn(Idx).Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & rCrn(Idx).Z.ToString(System.Globalization.CultureInfo.InvariantCulture))
                                     Next
                                     sb.AppendLine(StrDup(7,ControlChars.Tab) & "</coordinates>")
                                     sb.AppendLine(StrDup(6,ControlChars.Tab) & "</LinearRing>")
@@ -466,11 +471,11 @@ Partial Public Class MapPublish
                                     sb.AppendLine(StrDup(5,ControlChars.Tab) & "<href>" & pth & "</href>")
                                     sb.AppendLine(StrDup(4,ControlChars.Tab) & "</Icon>")
                                     sb.AppendLine(StrDup(4,ControlChars.Tab) & "<LatLonBox>")
-                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<north>" & ext.MaxPoint.Y.ToString & "</north>")
-                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<south>" & ext.MinPoint.Y.ToString & "</south>")
-                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<east>" & ext.MaxPoint.X.ToString & "</east>")
-                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<west>" & ext.MinPoint.X.ToString & "</west>")
-                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<rotation>" & ang.ToString & "</rotation>")
+                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<north>" & ext.MaxPoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</north>")
+                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<south>" & ext.MinPoint.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</south>")
+                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<east>" & ext.MaxPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</east>")
+                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<west>" & ext.MinPoint.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</west>")
+                                    sb.AppendLine(StrDup(5,ControlChars.Tab) & "<rotation>" & ang.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</rotation>")
                                     sb.AppendLine(StrDup(4,ControlChars.Tab) & "</LatLonBox>")
                                     sb.AppendLine(StrDup(3,ControlChars.Tab) & "</GroundOverlay>")
                                 Case "AcDbSolid"
@@ -520,6 +525,7 @@ Partial Public Class MapPublish
                         Dim tmpPth As String = System.IO.Path.GetTempPath
                         Dim rndPth As String = System.IO.Path.Combine(tmpPth,Guid.NewGuid.ToString)
                         System.IO.Directory.CreateDirectory(rndPth)
+                        Try
                         Dim rndFle As String = rndPth & "\doc.kml"
                         Using sw As New System.IO.StreamWriter(rndFle,False,System.Text.Encoding.Default)
                             sw.Write(sb.ToString)
@@ -534,7 +540,9 @@ Partial Public Class MapPublish
                             End If
                         Next
                         GenCompression.CompressZip(rndPth,fle)
+                        Finally
                         System.IO.Directory.Delete(rndPth,True)
+                        End Try
                     Else
                         Using sw As New System.IO.StreamWriter(fle,False,System.Text.Encoding.Default)
                             sw.Write(sb.ToString)
@@ -547,7 +555,9 @@ Partial Public Class MapPublish
                     End If
                 End Using
             End Using
-            TabCon.Enabled = True : GenSystem.DoEvents
+            Finally
+                TabCon.Enabled = True : GenSystem.DoEvents
+            End Try
         Else
             MsgBox("Output file is blank!",MsgBoxStyle.Exclamation,Text)
         End If
