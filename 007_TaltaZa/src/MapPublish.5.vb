@@ -36,14 +36,14 @@ Partial Public Class MapPublish
     Private Sub EarthAddPoint(ByRef StrBld As System.Text.StringBuilder, ByVal SvyPnt As SurveyPoint,
             ByVal GeoPnt As Point3d, ByVal PrpDic As Dictionary(Of String, String))
         StrBld.AppendLine(StrDup(3, vbTab) & "<Placemark>")
-        StrBld.AppendLine(StrDup(4, vbTab) & "<name>" & SvyPnt.Point & "</name>")
+        StrBld.AppendLine(StrDup(4, vbTab) & "<name>" & GenStrings.MarkupScan(SvyPnt.Point) & "</name>")
         ' The table sits in CDATA so its HTML tags are not read as KML elements.
         StrBld.Append(StrDup(4, vbTab) & "<description><![CDATA[<table>")
-        StrBld.Append("<tr><td align='right'>Point:</td><td><b>" & SvyPnt.Point & "</b></td></tr>")
+        StrBld.Append("<tr><td align='right'>Point:</td><td><b>" & GenStrings.MarkupScan(SvyPnt.Point) & "</b></td></tr>")
         StrBld.Append("<tr><td align='right'>Northing:</td><td><b>" & SvyPnt.Location.Y.ToString & "</b></td></tr>")
         StrBld.Append("<tr><td align='right'>Easting:</td><td><b>" & SvyPnt.Location.X.ToString & "</b></td></tr>")
         StrBld.Append("<tr><td align='right'>Elevation:</td><td><b>" & SvyPnt.Location.Z.ToString & "</b></td></tr>")
-        StrBld.Append("<tr><td align='right'>Description:</td><td><b>" & SvyPnt.RawDescription & "</b></td></tr>")
+        StrBld.Append("<tr><td align='right'>Description:</td><td><b>" & System.Net.WebUtility.HtmlEncode(SvyPnt.RawDescription) & "</b></td></tr>")
         StrBld.Append("<tr><td><hr></td><td><hr></td></tr>")
         StrBld.Append("<tr><td align='right'>System:</td><td><b>" & DwgCod & "</b></td></tr>")
         ' The degree sign goes out as an HTML entity. A latitude of exactly zero is labelled S.
@@ -80,7 +80,7 @@ Partial Public Class MapPublish
             StrBld.AppendLine(StrDup(4, vbTab) & "<name>" & PrpDic("Name") & "</name>")
             StrBld.Append(StrDup(4, vbTab) & "<description><![CDATA[<table>")
             For Each Prp As KeyValuePair(Of String, String) In PrpDic
-                StrBld.Append("<tr><td align='right' valign='top'>" & Prp.Key & ":</td>" &
+                StrBld.Append("<tr><td align='right' valign='top'>" & GenStrings.MarkupScan(Prp.Key) & ":</td>" &
                     "<td><b>" & Prp.Value.Replace("&", "+") & "</b></td></tr>")
             Next
             StrBld.AppendLine("</table>]]></description>")
@@ -104,7 +104,7 @@ Partial Public Class MapPublish
         ' order.
         StrBld.AppendLine(StrDup(6, vbTab) & "<color>" &
             GenColor.ToEarthABGR(GenColor.Adjust(ColDat.Item1, CSng(ColAdj.Value))) & "</color>")
-        StrBld.AppendLine(StrDup(6, vbTab) & "<width>" & LinWid.Value.ToString & "</width>")
+        StrBld.AppendLine(StrDup(6, vbTab) & "<width>" & LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</width>")
         StrBld.AppendLine(StrDup(5, vbTab) & "</LineStyle>")
         StrBld.AppendLine(StrDup(5, vbTab) & "<PolyStyle>")
         StrBld.AppendLine(StrDup(6, vbTab) & "<color>" &
@@ -141,7 +141,7 @@ Partial Public Class MapPublish
         StrBld.AppendLine(StrDup(5, vbTab) & "<LineStyle>")
         StrBld.AppendLine(StrDup(6, vbTab) & "<color>" &
             GenColor.ToEarthABGR(GenColor.Adjust(DrwCol, CSng(ColAdj.Value))) & "</color>")
-        StrBld.AppendLine(StrDup(6, vbTab) & "<width>" & LinWid.Value.ToString & "</width>")
+        StrBld.AppendLine(StrDup(6, vbTab) & "<width>" & LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</width>")
         StrBld.AppendLine(StrDup(5, vbTab) & "</LineStyle>")
         StrBld.AppendLine(StrDup(4, vbTab) & "</Style>")
         StrBld.AppendLine(StrDup(3, vbTab) & "</Placemark>")
