@@ -25,6 +25,7 @@ Partial Public Class MapPublish
             ' run, and keeps the settings from being changed part way through.
             TabCon.Enabled = False
             GenSystem.DoEvents()
+            Try
             Dim rTblSft As Single = GeoFpv.Value / 100.0
             Using prjObj As New ProjectX(DwgCod, "LL84")
                 Dim docCur As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -214,7 +215,7 @@ Partial Public Class MapPublish
                                                     Dim sTagAtt As String = ""
                                                     Dim link As String = kvpHlt.Key
                                                     Dim name As String = kvpHlt.Value
-                                                    strBld.Append("<tr><td " & sTagAtt & ">" & link & ":</td><td><b>" & name & "</b></td></tr>")
+                                                    strBld.Append("<tr><td " & sTagAtt & ">" & GenStrings.MarkupScan(link) & ":</td><td><b>" & GenStrings.MarkupScan(name) & "</b></td></tr>")
                                                 Next
                                                 strBld.Append("</table>]]></description>" & vbNewLine)
                                             End If
@@ -229,8 +230,8 @@ Partial Public Class MapPublish
                                             ' runs clockwise. For example, a rotation of π/2 (90°)
                                             ' gives a heading of 270.
                                             Dim dRotDeg As Double = 360 - GenMath.Rad2Deg(BlkRef.Rotation)
-                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<scale>" & sImgScl.ToString & "</scale>")
-                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<heading>" & dRotDeg.ToString & "</heading>")
+                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<scale>" & sImgScl.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</scale>")
+                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<heading>" & dRotDeg.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</heading>")
                                             strBld.AppendLine(Strings.StrDup(7, vbTab) & "<Icon>")
                                             strBld.AppendLine(Strings.StrDup(8, vbTab) & "<href>" & sImgFil & "</href>")
                                             strBld.AppendLine(Strings.StrDup(7, vbTab) & "</Icon>")
@@ -310,7 +311,7 @@ Partial Public Class MapPublish
                                                 Next
                                                 strBld.AppendLine(Strings.StrDup(4, vbTab) & "],{")
                                                 strBld.AppendLine(Strings.StrDup(5, vbTab) & "color: '" & GenColor.ToJavaRGB(GenColor.Adjust(SupExtEntity.TrueColor(enuEnt), ColAdj.Value)) & "',")
-                                                strBld.AppendLine(Strings.StrDup(5, vbTab) & "weight: " & LinWid.Value.ToString & ",")
+                                                strBld.AppendLine(Strings.StrDup(5, vbTab) & "weight: " & LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",")
                                                 strBld.AppendLine(Strings.StrDup(5, vbTab) & "opacity: 1.0")
                                                 strBld.AppendLine(Strings.StrDup(3, vbTab) & "}).addTo(map);")
                                             ElseIf OutGmp.Checked Then
@@ -322,7 +323,7 @@ Partial Public Class MapPublish
                                                 strBld.AppendLine(Strings.StrDup(5, vbTab) & "],")
                                                 strBld.AppendLine(Strings.StrDup(5, vbTab) & "strokeColor: '" & GenColor.ToHtmlRGB(GenColor.Adjust(SupExtEntity.TrueColor(enuEnt), ColAdj.Value)) & "',")
                                                 strBld.AppendLine(Strings.StrDup(5, vbTab) & "strokeOpacity: 1.0,")
-                                                strBld.AppendLine(Strings.StrDup(5, vbTab) & "strokeWeight: " & LinWid.Value.ToString)
+                                                strBld.AppendLine(Strings.StrDup(5, vbTab) & "strokeWeight: " & LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
                                                 strBld.AppendLine(Strings.StrDup(4, vbTab) & "});")
                                                 strBld.AppendLine(Strings.StrDup(4, vbTab) & "PthObj.setMap(map);")
                                             End If
@@ -373,8 +374,10 @@ Partial Public Class MapPublish
                     If ShoNow.Checked Then If File.Exists(sFilNam) Then GenSystem.FileLaunch(sFilNam)
                 End Using
             End Using
+            Finally
             TabCon.Enabled = True
             GenSystem.DoEvents()
+            End Try
         Else
             ' No page is built when the output path is empty.
             MsgBox("Output file is blank!", vbExclamation, Text)
