@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports System.Globalization
 
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -146,7 +147,7 @@ Partial Public Class MapPublish
             ' count.
             If LeaOvl.Item(0, CurRow).Value = True Then
                 OvlDat = GetTileLayer(LeaOvl.Item(1, CurRow).Value)
-                MinZom = Math.Min(MinZom, OvlDat.MinZom)
+                MinZom = Math.Max(MinZom, OvlDat.MinZom)
                 MaxZom = Math.Min(MaxZom, OvlDat.MaxZom)
             End If
         Next
@@ -186,7 +187,7 @@ Partial Public Class MapPublish
                     ' Adding EntNum blank rows up front lets each row be filled by index below. A
                     ' count of zero leaves the grid empty. A count that isn't a number makes CInt
                     ' throw.
-                    Me.KmlGrd.Rows.Clear() : Me.KmlGrd.Rows.Add(EntNum) 'Read in all the entries
+                    Me.KmlGrd.Rows.Clear() : If EntNum > 0 Then Me.KmlGrd.Rows.Add(EntNum) 'Read in all the entries
                     For HanIdx As Integer = 0 To EntNum - 1 'Read in all the items
                         Dim InpLin3 As String = TxtFil.ReadLine
                         ' Each entry line needs at least four fields, or the indexing below
@@ -231,7 +232,7 @@ Partial Public Class MapPublish
                 For FacPnt As Integer = 0 To PntLst.Count - 1
                     ' Z goes through FormatSig with 16 significant digits so that altitudes are
                     ' written at full double precision.
-                    UseStr.AppendLine(StrDup(9, vbTab) & PntLst(FacPnt).X.ToString & "," & PntLst(FacPnt).Y.ToString & "," & FormatSig(PntLst(FacPnt).Z, 16))
+                    UseStr.AppendLine(StrDup(9, vbTab) & PntLst(FacPnt).X.ToString(CultureInfo.InvariantCulture) & "," & PntLst(FacPnt).Y.ToString(CultureInfo.InvariantCulture) & "," & FormatSig(PntLst(FacPnt).Z, 16))
                 Next
                 UseStr.AppendLine(StrDup(8, vbTab) & "</coordinates>")
                 UseStr.AppendLine(StrDup(7, vbTab) & "</LinearRing>")
@@ -285,7 +286,7 @@ Partial Public Class MapPublish
             UseStr.AppendLine(StrDup(4, vbTab) & "<Style>")
             UseStr.AppendLine(StrDup(5, vbTab) & "<LineStyle>")
             UseStr.AppendLine(StrDup(6, vbTab) & "<color>" & ToEarthABGR(UseCol) & "</color>")
-            UseStr.AppendLine(StrDup(6, vbTab) & "<width>" & Me.LinWid.Value.ToString & "</width>")
+            UseStr.AppendLine(StrDup(6, vbTab) & "<width>" & Me.LinWid.Value.ToString(CultureInfo.InvariantCulture) & "</width>")
             UseStr.AppendLine(StrDup(5, vbTab) & "</LineStyle>")
             UseStr.AppendLine(StrDup(4, vbTab) & "</Style>")
             UseStr.AppendLine(StrDup(3, vbTab) & "</Placemark>")
@@ -303,7 +304,7 @@ Partial Public Class MapPublish
                 UseStr.AppendLine(StrDup(4, vbTab) & "],{")
                 ' Leaflet takes a CSS colour string here. KML's aabbggrr form would not work.
                 UseStr.AppendLine(StrDup(5, vbTab) & "color: '" & ToJavaRGB(UseCol) & "',")
-                UseStr.AppendLine(StrDup(5, vbTab) & "weight: " & Me.LinWid.Value.ToString & ",")
+                UseStr.AppendLine(StrDup(5, vbTab) & "weight: " & Me.LinWid.Value.ToString(CultureInfo.InvariantCulture) & ",")
                 UseStr.AppendLine(StrDup(5, vbTab) & "opacity: 1.0")
                 UseStr.AppendLine(StrDup(3, vbTab) & "}).addTo(map);")
             Next
@@ -323,7 +324,7 @@ Partial Public Class MapPublish
                 UseStr.AppendLine(StrDup(5, vbTab) & "],")
                 UseStr.AppendLine(StrDup(5, vbTab) & "strokeColor: '" & ToHtmlRGB(UseCol) & "',")
                 UseStr.AppendLine(StrDup(5, vbTab) & "strokeOpacity: 1.0,")
-                UseStr.AppendLine(StrDup(5, vbTab) & "strokeWeight: " & Me.LinWid.Value.ToString)
+                UseStr.AppendLine(StrDup(5, vbTab) & "strokeWeight: " & Me.LinWid.Value.ToString(CultureInfo.InvariantCulture))
                 UseStr.AppendLine(StrDup(4, vbTab) & "});")
                 UseStr.AppendLine(StrDup(4, vbTab) & "PthObj.setMap(map);")
             Next
