@@ -59,8 +59,8 @@ Module ObjectExtract
       ' along the curve.
       Dim ElpDist = AsElps.GetDistanceAtParameter(AsElps.EndParam)
       Dim IncVal = ElpDist / 50.0
-      For i As Double = 0.0 To ElpDist Step IncVal
-        AsPnts.Add(AsElps.GetPointAtDist(i))
+      For i As Integer = 0 To 50
+        AsPnts.Add(AsElps.GetPointAtDist(Math.Min(IncVal * i, ElpDist)))
       Next
       Dim TmpClr = AsElps.TrueColor
       RetVal.Add(New KeyValuePair(Of System.Drawing.Color, List(Of Point3d))(TmpClr, AsPnts))
@@ -101,10 +101,10 @@ Module ObjectExtract
       Dim AsPoly As Polyline2d = PrcObj
       Dim PolyPnts As New List(Of Point3d)
       Dim ThsOid As ObjectId
-      For Each ThsOid In AsPoly
-        ' Vertices are opened through their ids, so this needs an open transaction and a
-        ' database-resident polyline.
-        Dim ThsVtx As Vertex2d = ThsOid.GetObject(OpenMode.ForRead)
+      For Each ThsItm As Object In AsPoly
+        ' A database-resident polyline yields vertex ids, opened here through the open transaction;
+        ' an in-memory one, such as an exploded piece, yields the vertices themselves.
+        Dim ThsVtx As Vertex2d = If(TypeOf ThsItm Is ObjectId, DirectCast(ThsItm, ObjectId).GetObject(OpenMode.ForRead), ThsItm)
         PolyPnts.Add(ThsVtx.Position)
       Next
       If AsPoly.Closed Then
@@ -116,8 +116,8 @@ Module ObjectExtract
       Dim AsPoly As Polyline3d = PrcObj
       Dim PolyPnts As New List(Of Point3d)
       Dim ThsOid As ObjectId
-      For Each ThsOid In AsPoly
-        Dim ThsVtx As PolylineVertex3d = ThsOid.GetObject(OpenMode.ForRead)
+      For Each ThsItm As Object In AsPoly
+        Dim ThsVtx As PolylineVertex3d = If(TypeOf ThsItm Is ObjectId, DirectCast(ThsItm, ObjectId).GetObject(OpenMode.ForRead), ThsItm)
         PolyPnts.Add(ThsVtx.Position)
       Next
       If AsPoly.Closed Then
@@ -160,7 +160,7 @@ Module ObjectExtract
       Dim TmpLay = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
       Dim ChkLay As LayerTableRecord = TmpLay
       RetVal = ChkLay.Color.ColorValue
-      If ChkEnt.Transparency.IsByAlpha Then
+      If ChkLay.Transparency.IsByAlpha Then
         ' If the alpha can't be read, the colour is kept fully opaque.
         Try
           RetVal = System.Drawing. _
