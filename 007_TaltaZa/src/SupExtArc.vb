@@ -27,14 +27,18 @@ Public Module SupExtArc
 
         Dim OutObj = New Teigha.DatabaseServices.Polyline
         OutObj.SetPropertiesFrom(ArcObj)
+        '-- keep the arc's plane: vertices are given in its object coordinate system
+        OutObj.Normal = ArcObj.Normal
+        Dim Ocs = Teigha.Geometry.Matrix3d.WorldToPlane(ArcObj.Normal)
+        OutObj.Elevation = ArcObj.Center.TransformBy(Ocs).Z
 
         '-- extract bulge from arc
         Dim BulgeVal = Bulge(ArcObj)
         '-- new add both ends nodes into polyline
-        OutObj.AddVertexAt(0, ArcObj.StartPoint.To2D, BulgeVal, 0, 0)
+        OutObj.AddVertexAt(0, ArcObj.StartPoint.TransformBy(Ocs).To2D, BulgeVal, 0, 0)
         ' The bulge sits on the first vertex because it shapes the segment to the next vertex. The
         ' last vertex starts no segment, so its bulge is 0.
-        OutObj.AddVertexAt(1, ArcObj.EndPoint.To2D, 0, 0, 0)
+        OutObj.AddVertexAt(1, ArcObj.EndPoint.TransformBy(Ocs).To2D, 0, 0, 0)
 
         Return OutObj
     End Function

@@ -1053,11 +1053,8 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property Normal As Vector3d
-            Get
-                Return Vector3d.ZAxis
-            End Get
-        End Property
+        ''' <summary>Kept as given; the vertices are taken in plan.</summary>
+        Public Property Normal As Vector3d = Vector3d.ZAxis
 
         Public ReadOnly Property HasBulges As Boolean
             Get
