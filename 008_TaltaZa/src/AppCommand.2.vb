@@ -1108,7 +1108,7 @@ Partial Public Class AppCommand
           If Alignments.StationOffset(OidAli, PntCur.Y, PntCur.X, Station, Offset) = True Then
             Dim StaTxt As String, OffTxt As String
             StaTxt = Station.ToString(AliStaFmt)
-            OffTxt = Offset.ToString(FormatStr(SupExtDatabase.ActDbs.Lunits, False))
+            OffTxt = Offset.ToString(FormatStr(SupExtDatabase.ActDbs.Luprec, False))
             If TypeOf (Entity) Is BlockReference Then
               Dim BlkRef As BlockReference, AttDic As Dictionary(Of String, String)
               BlkRef = Entity

@@ -201,7 +201,7 @@ Public Class SpineTests
             AttDic = SupExtBlockRef.GetAttributes(Obj(Of BlockReference)("41"))
         End Using
         Assert.Equal(30.0.ToString(MapDefault.AliStaFmt), AttDic("STATION"))
-        Assert.Equal("4.00", AttDic("OFFSET"))
+        Assert.Equal("4.0000", AttDic("OFFSET"))
         Dim PlgArc As Arc = Obj(Of Arc)("45")
         Assert.Equal(10.0, PlgArc.Radius, 6)
         Assert.True(PlgArc.Center.IsEqualTo(Point3d.Origin, New Tolerance(0.000001, 0.000001)))
