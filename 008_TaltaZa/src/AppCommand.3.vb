@@ -543,7 +543,8 @@ Partial Public Class AppCommand
   Public Shared Sub EntDatFlt()
 
     ' Check the version.... stop if not current
-    If VersionValid() AndAlso FltEdt Is Nothing Then
+    If VersionValid() Then
+      If FltEdt Is Nothing Then
       ' This GUID identifies the palette set to the host, so it must stay the same from one build
       ' to the next.
       FltEdt = New PaletteSet("EntDatFlt", "EntDatFlt", New System.Guid("196CBE4C-D1AE-4042-924A-693AC7542B5C"))
@@ -557,6 +558,8 @@ Partial Public Class AppCommand
       FltCtl.Dock = System.Windows.Forms.DockStyle.Fill
       ' KeepFocus keeps keyboard focus in the palette instead of handing it back to the drawing.
       FltEdt.KeepFocus = True
+      End If
+      FltEdt.Visible = True
     End If
 
   End Sub
