@@ -46,9 +46,9 @@ Partial Public Class AppCommand
         ' command line takes for a 3D point. For example, X 1000.5, Y 2000.25 and Z 12 become
         ' "1000.5,2000.25,12" followed by Enter.
         Dim lCmd As String = ""
-        lCmd = lCmd & AppLstGps.X.ToString & "," ' East
-        lCmd = lCmd & AppLstGps.Y.ToString & "," ' North
-        lCmd = lCmd & AppLstGps.Z.ToString & Chr(13) ' End with a carriage return.
+        lCmd = lCmd & AppLstGps.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," ' East
+        lCmd = lCmd & AppLstGps.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," ' North
+        lCmd = lCmd & AppLstGps.Z.ToString(System.Globalization.CultureInfo.InvariantCulture) & Chr(13) ' End with a carriage return.
         SupExtEditor.SendCommand(SupExtEditor.ActEdt, lCmd, vbFalse, vbTrue, vbTrue)
     End Sub
 
