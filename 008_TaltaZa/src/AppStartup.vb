@@ -58,6 +58,7 @@ Public Class AppStartup
                 ' assembly.
                 AppRegKey.SetValue("LOADCTRLS", 2, RegistryValueKind.DWord)
                 AppRegKey.SetValue("MANAGED", 1, RegistryValueKind.DWord)
+                AppRegKey.Close()
                 Dim AppMsg As String = vbCr & "*** TaltaZa Registered for Autoloading ***" & vbCrLf
                 Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AppMsg)
             Else
@@ -70,6 +71,7 @@ Public Class AppStartup
                     Dim AppMsg As String = vbCr & "*** TaltaZa Autoloading Registration Updated ***" & vbCrLf
                     Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AppMsg)
                 End If
+                AppRegKey.Close()
             End If
 
             Dim CuiExs As Boolean = False
@@ -112,7 +114,10 @@ Public Class AppStartup
                 EchoString(ActEdt, IO.File.ReadAllText(AppPth & "Update.msg"), True)
                 IO.File.Delete(AppPth & "Update.msg")
             End If
-            If IO.File.Exists(AppPth & "Update.exe.new") Then IO.File.Move(AppPth & "Update.exe.new", AppPth & "Update.exe")
+            If IO.File.Exists(AppPth & "Update.exe.new") Then
+                IO.File.Copy(AppPth & "Update.exe.new", AppPth & "Update.exe", True)
+                IO.File.Delete(AppPth & "Update.exe.new")
+            End If
         Else
             Dim TimExp As Boolean = False
             Dim TmpDat As Date = #12/31/2099#
@@ -429,7 +434,7 @@ Public Class AppStartup
 
     Private Sub AppIsIdle(ByVal sender As Object, ByVal e As EventArgs)
         If VueChg And Not (ActDoc() Is Nothing) Then
-            If Now.Subtract(VueTim).Seconds > 2.5 Then
+            If Now.Subtract(VueTim).TotalSeconds > 2.5 Then
                 If (Application.GetSystemVariable("TILEMODE") = 0) AndAlso (Application.GetSystemVariable("CVPORT") = 2) Then
                     EchoString(ActEdt(), "Paper Space Viewport Changed !!!", True)
                     Using AcDocLck As DocumentLock = ActDoc.LockDocument
