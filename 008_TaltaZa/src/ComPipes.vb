@@ -24,10 +24,10 @@ Friend Module ComPipes
 
     Function NetworkAdd(ByVal NetNam As String) As ObjectId
         Dim Network As Group
-        If SupExtGroup.GroupList("").Contains(NetNam) = False Then
+        If SupExtGroup.GroupList("").Contains(NetPre & NetNam) = False Then
             Network = SupExtGroup.GroupAdd(NetPre & NetNam, "Added " & Now.ToString)
         Else
-            Network = SupExtGroup.GroupByName(NetNam)
+            Network = SupExtGroup.GroupByName(NetPre & NetNam)
         End If
         Return Network.ObjectId
     End Function
@@ -238,7 +238,7 @@ Friend Module ComPipes
 
         SupExtEntity.SetExtended(Mline, DicDat, "DSMW_XDATA")
 
-        Netwk = NetOid.GetObject(OpenMode.ForRead)
+        Netwk = NetOid.GetObject(OpenMode.ForWrite)
         Netwk.Append(Mline.ObjectId)
 
         Return Mline.ObjectId
@@ -454,7 +454,7 @@ Friend Module ComPipes
 
         SupExtEntity.SetExtended(StrBrf, DicVal, "DSMW_XDATA")
 
-        Netwk = NetOid.GetObject(OpenMode.ForRead)
+        Netwk = NetOid.GetObject(OpenMode.ForWrite)
         Netwk.Append(StrBrf.ObjectId)
 
         Return StrBrf.ObjectId
