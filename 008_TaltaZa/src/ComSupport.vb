@@ -474,7 +474,7 @@ Module ComSupport
         Else
             ' Without a world file the image's own tags are tried. If tag 33922 is absent the
             ' result is empty.
-            Using MemStr As New IO.FileStream(ImgFil, IO.FileMode.Open)
+            Using MemStr As New IO.FileStream(ImgFil, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
                 Using RtrBit As Bitmap = Image.FromStream(MemStr)
                     For Each ItmCol As Imaging.PropertyItem In RtrBit.PropertyItems
                         If ItmCol.Id = 33922 Then
