@@ -38,8 +38,8 @@ Public Module EntDataCmds
             Dim SelRe2 As PromptPointResult = ActEdt.GetPoint(SelOp2)
             Select SelRe2.Status
               Case PromptStatus.OK
-                ' Any failure in the split or the copy is swallowed, and the transaction below
-                ' still commits.
+                ' Any failure in the split or the copy is reported, and the transaction is abandoned
+                ' so nothing is committed.
                 Try
                   ' The table names are read before splitting, because the data is copied from the
                   ' original object.
@@ -72,6 +72,9 @@ Public Module EntDataCmds
                   EntCur.Erase()
                   EntCur.Dispose()
                 Catch ex As Exception
+                  EchoString(ActEdt, "DS> " & ex.Message, True)
+                  Trans.Abort()
+                  Exit Sub
                 End Try
               Case Else
             End Select
@@ -158,11 +161,14 @@ Public Module EntDataCmds
     Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
       Dim BlkTbl As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForRead)
       '
-      Dim DatTab As String = TableList(ObjectId.Null)(0)
+      Dim TabLst As List(Of String) = TableList(ObjectId.Null)
+      If TabLst.Count = 0 Then Exit Sub
+      Dim DatTab As String = TabLst(0)
       Dim DatLst As List(Of DataColumn) = FieldList(DatTab)
       Dim FldLst As List(Of String) = GenDataTable.Names(DatLst) : FldLst.Sort()
       '
       Dim ElvFld As String = GenSelectMod.SelectItem("Select Elevation Field", FldLst, False)
+      If String.IsNullOrEmpty(ElvFld) Then Exit Sub
       '
       For Each ObjId As ObjectId In PrSset.Value.GetObjectIds
         Dim Ent As Entity = ObjId.GetObject(OpenMode.ForWrite)
@@ -199,9 +205,9 @@ Public Module EntDataCmds
       For Each ObjId As ObjectId In PrSset.Value.GetObjectIds
         Dim ObjEnt As Entity = ObjId.GetObject(OpenMode.ForWrite)
         Dim ObjLst As List(Of String) = TableList(ObjId)
+        Dim ExpSet As New DBObjectCollection
         ' A failure on one object skips it, and the remaining objects still go through.
         Try
-          Dim ExpSet As New DBObjectCollection
           ObjEnt.Explode(ExpSet)
           ' Objects that give no pieces are left as they are and keep their data.
           If ExpSet.Count > 0 Then
@@ -218,6 +224,9 @@ Public Module EntDataCmds
             ObjEnt.Erase()
           End If
         Catch ex As Exception
+          For Each SubEnt As DBObject In ExpSet
+            If SubEnt.ObjectId.IsNull Then SubEnt.Dispose() Else SubEnt.Erase()
+          Next
         End Try
       Next
       Trans.Commit()
@@ -255,13 +264,12 @@ Public Module EntDataCmds
               Dim FldStr As String = KeyVal.Key, ValStr As String = KeyVal.Value
               '
               If FldStr Like FldRes.StringResult Then
-                ' Only the stored value is upper-cased; the typed text is compared as entered. An
+                ' Both the stored value and the typed text are upper-cased, so case is ignored. An
                 ' empty value matches every field that passes the name test, since Contains("") is
                 ' true.
-                If ValStr.ToUpper.Contains(ValRes.StringResult) Then
-                  ' An object is added once per matching field, so one object with two matching
-                  ' fields counts 2 in the total below.
-                  ObjIds.Add(ObjId)
+                If ValStr.ToUpper.Contains(ValRes.StringResult.ToUpper) Then
+                  ' An object is added only once, however many of its fields match.
+                  If Not ObjIds.Contains(ObjId) Then ObjIds.Add(ObjId)
                 End If
               End If
             Next

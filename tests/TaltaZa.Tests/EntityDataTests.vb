@@ -116,10 +116,10 @@ Public Class EntityDataTests
         OpenDrawing("LINE handle=2A start=0,0 end=10,0 x1001=DSMW_XDATA x1000=NAME¦Main" & vbLf &
                     "LINE handle=2B start=0,5 end=10,5 x1001=DSMW_XDATA x1000=NAME¦Side" & vbLf &
                     "LINE handle=2C start=0,9 end=10,9")
-        ' The stored value is upper-cased before the search
+        ' The search ignores case
         Assert.Contains("Total of (1) Figures Selected", Run("EntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "MAI"))
         Assert.Equal({Oid("2A")}, Application.DocumentManager.MdiActiveDocument.Editor.SelectImplied().Value.GetObjectIds())
-        Assert.Contains("No Qualifying Figures Found", Run("EntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "Main"))
+        Assert.Contains("Total of (1) Figures Selected", Run("EntDatFnd" & vbLf & "ALL" & vbLf & vbLf & "NAME" & vbLf & "Main"))
         Assert.Contains("DS> 2 Qualifying Objects Found.", Run("EntDatLit" & vbLf & "Present" & vbLf & "ALL" & vbLf & vbLf))
         Assert.Contains("DS> 1 Qualifying Objects Found.", Run("EntDatLit" & vbLf & "Absent" & vbLf & "ALL" & vbLf & vbLf))
     End Sub
