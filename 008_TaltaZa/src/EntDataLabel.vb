@@ -29,6 +29,8 @@ Public Class EntDataLabel
                         Using DbTrx As Transaction = ActDbs.TransactionManager.StartTransaction
                             Dim MspRec As BlockTableRecord = ModelSpace(ActDbs(), OpenMode.ForWrite)
                             Dim BldRec As BlockTableRecord = BlockRecByName(ActDbs, LabBlk.Text, OpenMode.ForRead)
+                            RegAppAdd(ActDbs, AppNam)
+                            RegAppAdd(ActDbs, "DSMW_UPDATE")
                             For Each OidObj As ObjectId In ObjSet
                                 Dim AppEnt As Entity = OidObj.GetObject(OpenMode.ForRead)
                                 Dim ObjPts As List(Of Point3d) = SupExtEntity.Points(AppEnt, New PointParms())
@@ -43,6 +45,8 @@ Public Class EntDataLabel
                             DbTrx.Commit()
                         End Using
                         Me.Close()
+                    Else
+                        FormShow(ActEdt, Me, False)
                     End If
                 Else
                     MsgBox("No Block Definition Selected !!!")
