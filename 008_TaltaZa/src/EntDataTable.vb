@@ -94,13 +94,13 @@ Public Class EntDataTable
                                     ' The dictionaries map name to id, so they are reversed to
                                     ' find the name from the stored handle.
                                     Dim KVs = SupExtDictionary.Reversed(GrpDic)
-                                    If KVs.ContainsKey(Gid) Then LnkNam.Text = KVs(Gid)
                                     LnkGrp.Checked = True
+                                    If KVs.ContainsKey(Gid) Then LnkNam.Text = KVs(Gid)
                                 Case 2 'Layer
                                     Dim Lid = SupExtObjectId.ObjMix2Oid(Idf)
                                     Dim KVs = SupExtDictionary.Reversed(LayDic)
-                                    If KVs.ContainsKey(Lid) Then LnkNam.Text = KVs(Lid)
                                     LnkLay.Checked = True
+                                    If KVs.ContainsKey(Lid) Then LnkNam.Text = KVs(Lid)
                             End Select
                         End If
                     End If
@@ -108,6 +108,7 @@ Public Class EntDataTable
                     ' row.
                     Dim Hdr As Integer = SupExtTable.HeaderRow(Tbl)
                     Dim Dat As Integer = Tbl.Rows.Count - 1
+                    WrkGrd.Rows.Clear()
                     For Ii = 0 To Tbl.Columns.Count - 1
                         Dim Nam As String = Tbl.Cells(Hdr, Ii).TextString
                         Dim DatTyp As String = "String"
@@ -314,6 +315,8 @@ Public Class EntDataTable
         If LnkNam.Items.Count > 0 Then
             LnkNam.SelectedIndex = 0
             LinkTypeObjects()
+        ElseIf LnkAll.Checked Then
+            LinkTypeObjects()
         End If
     End Sub
 
@@ -375,7 +378,7 @@ Public Class EntDataTable
         If WrkGrd.IsCurrentCellDirty Then
             ' Column 1 is Type. The edit is committed at once so the new value can be read here,
             ' before the cell is left.
-            If WrkGrd.CurrentCell.ColumnIndex = 1 And WrkGrd.CurrentCell.RowIndex > 0 Then
+            If WrkGrd.CurrentCell.ColumnIndex = 1 And WrkGrd.CurrentCell.RowIndex >= 0 Then
                 WrkGrd.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 Dim DatTyp = CStr(WrkGrd.Item(WrkGrd.CurrentCell.ColumnIndex, WrkGrd.CurrentCell.RowIndex).Value)
                 Dim DatLst = New List(Of String)(New String() {"String", "Integer"})
