@@ -332,6 +332,7 @@ Public Module EntityData
 					End If
 				Next
 				SupExtEntity.SetExtended(EntOne, XdaDic, "DSMW_XDATA")
+				IsOk = True
 		End Select
 		Return IsOk
 	End Function
@@ -478,7 +479,7 @@ Public Module EntityData
 								XdrObj.XData = ResBuf
 							Next
 						End If
-						Dim ObjCol As New ObjectIdCollection(New ObjectId() {ObjOid})
+						Dim ObjCol As New ObjectIdCollection(New ObjectId() {XdaRec(XdaNam)})
 						Dim XdaOne As RegAppTableRecord
 						XdaOne = XdaRec(XdaNam).GetObject(OpenMode.ForWrite)
 						SupExtDatabase.ActDbs.Purge(ObjCol)
