@@ -66,7 +66,8 @@ Partial Module FigCmdUtils
                     ' rows with an empty Name cell.
                     FigDtaGrd.Rows.Add(FigNamVal, "", "", "", "", "", "", "", "", "")
                     Dim FigCrv As Teigha.DatabaseServices.Curve
-                    FigCrv = CType(FigEnt, Teigha.DatabaseServices.Curve)
+                    FigCrv = TryCast(FigEnt, Teigha.DatabaseServices.Curve)
+                    If FigCrv Is Nothing Then Continue For
                     For Each SurPnt As SurveyPoint In SurPnts
                         ' This box test is the cheap check. Only points inside the figure's
                         ' extents, expanded by 1.1, go on to the closest-point search.
@@ -122,6 +123,7 @@ Partial Module FigCmdUtils
             If Srf.ValRes = True Then
                 Dim OptEnt As New PromptEntityOptions(vbLf + "DS> Base Object: ")
                 OptEnt.SetRejectMessage(vbLf + "DS> Selection Error !")
+                OptEnt.AddAllowedClass(GetType(Teigha.DatabaseServices.Curve), False)
                 Dim ResEnt As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(OptEnt)
                 If ResEnt.Status = PromptStatus.OK Then
                     Dim OptDbl As New PromptDoubleOptions(vbCrLf + "DS> Percent Slope:")
