@@ -67,7 +67,8 @@ Partial Module FigCmdUtils
                         If OptValid Then
                             Using Sttr As Transaction = ActDbs.TransactionManager.StartTransaction
                                 For Each FigId As ObjectId In SelSetRes.Value.GetObjectIds
-                                    Dim Crv As Curve = FigId.GetObject(OpenMode.ForRead)
+                                    Dim Crv As Curve = TryCast(FigId.GetObject(OpenMode.ForRead), Curve)
+                                    If Crv Is Nothing Then Continue For
                                     Dim CrvArea As Double = SupExtCurve.Area2D(Crv)
                                     ' Both bounds are inclusive; a minimum above the maximum
                                     ' selects nothing.
@@ -157,7 +158,8 @@ Partial Module FigCmdUtils
                         If OptValid Then
                             Using Sttr As Transaction = ActDbs.TransactionManager.StartTransaction
                                 For Each FigId As ObjectId In SelSetRes.Value.GetObjectIds
-                                    Dim Crv As Curve = FigId.GetObject(OpenMode.ForRead)
+                                    Dim Crv As Curve = TryCast(FigId.GetObject(OpenMode.ForRead), Curve)
+                                    If Crv Is Nothing Then Continue For
                                     Dim CrvLen As Double = SupExtCurve.Length2D(Crv)
                                     If (CrvLen >= RngValMin) AndAlso (CrvLen <= RngValMax) Then ColFigureId.Add(FigId)
                                 Next
