@@ -168,6 +168,10 @@ Partial Module FigCmdUtils
         fltTV.Add(New TypedValue(DxfCode.Start, "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE"))
         Dim PerFig As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(PeoFig)
         If PerFig.Status <> PromptStatus.OK Then Exit Sub
+        If Array.IndexOf(CStr(fltTV(0).Value).Split(","c), PerFig.ObjectId.ObjectClass.DxfName) < 0 Then
+            SupExtEditor.ActEdt.WriteMessage(vbLf & "DS> Unsupported figure type.")
+            Exit Sub
+        End If
         '
         '=====================================Straighten the polylines================================
         Dim SB As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -251,7 +255,7 @@ Partial Module FigCmdUtils
                             Dim PdrAng As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(PaoAng)
                             ' GetAngle returns a math angle, which is converted to the azimuth
                             ' convention used here.
-                            dblAzi = GenMath.Math2Azimuth(PdrAng.Value)
+                            If PdrAng.Status = PromptStatus.OK Then dblAzi = GenMath.Math2Azimuth(PdrAng.Value)
                         Case "CLOSE"
                             bolDon = True : intCls = 1
                         Case "EAST"
