@@ -97,9 +97,9 @@ Partial Module FigCmdUtils
                                         ' Start and end are added outside the loop, so the end
                                         ' points are exact and not left to floating-point
                                         ' stepping.
-                                        For D = dStep1 To dLength1 - dStep1 Step dStep1
-                                            oDists1.Add(D)
-                                        Next D
+                                        For iStn As Integer = 1 To iDivisions - 1
+                                            oDists1.Add(dStep1 * iStn)
+                                        Next iStn
                                         oDists1.Add(dLength1)
 
                                         o2dPnts1 = SupExtCurve.PointsAtDist(oCurve1, oDists1)
@@ -108,9 +108,9 @@ Partial Module FigCmdUtils
                                         Dim dStep2 As Double = dLength2 / GenInteger.ToDouble(iDivisions)
 
                                         Dim oDists2 As New List(Of Double) : oDists2.Add(0.0)
-                                        For D = dStep2 To dLength2 - dStep2 Step dStep2
-                                            oDists2.Add(D)
-                                        Next D
+                                        For iStn As Integer = 1 To iDivisions - 1
+                                            oDists2.Add(dStep2 * iStn)
+                                        Next iStn
                                         oDists2.Add(dLength2)
 
                                         o2dPnts2 = SupExtCurve.PointsAtDist(oCurve2, oDists2)
