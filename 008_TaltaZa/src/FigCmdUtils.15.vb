@@ -89,6 +89,7 @@ Partial Module FigCmdUtils
 
                     Case "Polyline2D"
 
+                        Dim oCmdEcho As Object = Application.GetSystemVariable("CMDECHO")
                         Application.SetSystemVariable("CMDECHO", 0)
 
                         Using oResBuf As New ResultBuffer()
@@ -104,7 +105,7 @@ Partial Module FigCmdUtils
 
                         End Using
 
-                        Application.SetSystemVariable("CMDECHO", 1)
+                        Application.SetSystemVariable("CMDECHO", oCmdEcho)
 
                         oChanged = True
 
@@ -192,18 +193,21 @@ Partial Module FigCmdUtils
 
                             For Each oLine As Line In oLines
 
-                                oVerts.Add(New Vertex3d(oLine.StartPoint))
-                                oVerts.Add(New Vertex3d(oLine.EndPoint))
+                                Dim oLn As Line = DirectCast(oLine.ObjectId.GetObject(OpenMode.ForRead), Line)
+                                oVerts.Add(New Vertex3d(oLn.StartPoint))
+                                oVerts.Add(New Vertex3d(oLn.EndPoint))
 
                                 For Each oArc As Arc In oArcs
+
+                                    Dim oAr As Arc = DirectCast(oArc.ObjectId.GetObject(OpenMode.ForRead), Arc)
 
                                     ' FILLET trims each line back to the arc. A line's trimmed end
                                     ' therefore meets one end of its arc. If that end is the arc's
                                     ' start, the arc points already run in figure order; if it is
                                     ' the arc's end, they are reversed.
-                                    If SupExtPoint3d.FuzzEquals(oArc.StartPoint, oLine.EndPoint, True) Then
+                                    If SupExtPoint3d.FuzzEquals(oAr.StartPoint, oLn.EndPoint, True) Then
 
-                                        Dim oCircArc As New CircularArc3d(oArc.StartPoint, SupExtArc.MidPoint(oArc), oArc.EndPoint)
+                                        Dim oCircArc As New CircularArc3d(oAr.StartPoint, SupExtArc.MidPoint(oAr), oAr.EndPoint)
 
                                         ' Arc points are spaced to the middle-ordinate value. A
                                         ' chord spanning angle θ on radius R sits R(1−cos(θ/2))
@@ -220,9 +224,9 @@ Partial Module FigCmdUtils
                                         ' every temporary line is erased whichever path is taken.
                                         GoTo SkipToNext
 
-                                    ElseIf SupExtPoint3d.FuzzEquals(oArc.EndPoint, oLine.EndPoint, True) Then
+                                    ElseIf SupExtPoint3d.FuzzEquals(oAr.EndPoint, oLn.EndPoint, True) Then
 
-                                        Dim oCircArc As New CircularArc3d(oArc.StartPoint, SupExtArc.MidPoint(oArc), oArc.EndPoint)
+                                        Dim oCircArc As New CircularArc3d(oAr.StartPoint, SupExtArc.MidPoint(oAr), oAr.EndPoint)
 
                                         For Each oPoint3d As Point3d In SupExtPoint3d.Reversed(ExtCircularArc.Points(oCircArc, oRes2.Value))
                                             oVerts.Add(New Vertex3d(oPoint3d))
@@ -330,8 +334,8 @@ SkipToNext:
                                     Dim oDist As Double = oFlatCurve.GetDistAtPoint(SupExtPoint3d.Flattened(oVert.Point, 0.0))
                                     ' Keying by distance along the flat curve keeps vertices in
                                     ' figure order, so rebuilding from the dictionary puts the new
-                                    ' vertex in place. Two vertices at the same distance, or an
-                                    ' entered distance equal to an existing one, make Add throw.
+                                    ' vertex in place. Two vertices at the same distance make Add
+                                    ' throw; an entered distance equal to an existing one is skipped.
                                     oVDistDic.Add(oDist, oVert)
                                     oMaxDist = Math.Max(oMaxDist, oDist)
                                 Next
@@ -344,6 +348,7 @@ SkipToNext:
                                     ' original curve, so the new vertex keeps the figure's 3D
                                     ' position. This relies on both curves sharing one
                                     ' parameterization.
+                                    If oDres.Value >= 0.0 AndAlso oDres.Value <= oFlatCurve.GetDistanceAtParameter(oFlatCurve.EndParam) AndAlso Not oVDistDic.ContainsKey(oDres.Value) Then
                                     Dim oPar As Double = oFlatCurve.GetParameterAtDistance(oDres.Value)
                                     Dim oVert As New Vertex3d(oCurve.GetPointAtParameter(oPar))
                                     oVDistDic.Add(oDres.Value, oVert)
@@ -353,6 +358,7 @@ SkipToNext:
                                         oData.Add(oItem.Value)
                                     Next
                                     GenFigures.SetData(oEnt, oData)
+                                    End If
                                 Else
                                     oDone = True
                                 End If
@@ -459,7 +465,7 @@ SkipToNext:
                                         ' curve.
                                         Dim oNewPoint3d As Point3d = oFlatCurve.GetPointAtDist(oNewDist)
                                         SupExtEditor.DrawDot(SupExtEditor.ActEdt, oNewPoint3d, 8)
-                                        oVDistDic.Add(oNewDist, New Vertex3d(oNewPoint3d))
+                                        If Not oVDistDic.ContainsKey(oNewDist) Then oVDistDic.Add(oNewDist, New Vertex3d(oNewPoint3d))
 
                                         oData.Clear()
                                         For Each oItem As KeyValuePair(Of Double, Vertex3d) In oVDistDic
