@@ -271,6 +271,7 @@ Partial Module FigCmdUtils
 
                 ' The loop ends on eXit. Enter (allowed by AllowNone) and cancel both reach the
                 ' Else branch, which also ends the loop.
+                Try
                 Dim blNocont As Boolean = False
                 While blNocont = False
                     Dim psEopt As New PromptEntityOptions(vbLf & "DS> Select Tag or :")
@@ -296,6 +297,7 @@ Partial Module FigCmdUtils
                             Dim iValT() As Short = Nothing
                             Dim vObjs() As Object = Nothing
                             txtObj.XdataGet(strAppNam, iValT, vObjs)
+                            If vObjs Is Nothing Then Exit Try
                             Dim oIdFig As ObjectId = ObjMix2Oid(vObjs(1))
                             Dim ctyFig As Entity = oIdFig.GetObject(OpenMode.ForRead)
                             ' The whole elevation list is read and written back, with only the
@@ -408,6 +410,7 @@ Partial Module FigCmdUtils
                         blNocont = True
                     End If
                 End While
+                Finally
 
                 Dim dbTran As Transaction = ActDbs.TransactionManager.StartTransaction
                 Try
@@ -425,6 +428,7 @@ Partial Module FigCmdUtils
                     tnTran.Commit()
                 Finally
                     If tnTran IsNot Nothing Then tnTran.Dispose()
+                End Try
                 End Try
             End If
         End Sub
