@@ -161,9 +161,9 @@ Public Class ProjectJig : Inherits EntityJig
             ' Remembering the sampled point skips the surface intersection until the cursor moves.
             PrjLstPnt = oPntRes.Value
             Dim oMacStr As String = ""
-            oMacStr = oMacStr & "HD: " & SupExtPoint3d.DistanceTo(PrjRefPnt, oResPnt, False).ToString("0.0000") & "   "
-            oMacStr = oMacStr & "VD: " & GenDouble.Subtract(oResPnt.Z, PrjRefPnt.Z).ToString("0.0000") & "   "
-            oMacStr = oMacStr & "SD: " & SupExtPoint3d.DistanceTo(PrjRefPnt, oResPnt, True).ToString("0.0000")
+            oMacStr = oMacStr & "HD: " & SupExtPoint3d.DistanceTo(PrjRefPnt, PrjUsePnt, False).ToString("0.0000") & "   "
+            oMacStr = oMacStr & "VD: " & GenDouble.Subtract(PrjUsePnt.Z, PrjRefPnt.Z).ToString("0.0000") & "   "
+            oMacStr = oMacStr & "SD: " & SupExtPoint3d.DistanceTo(PrjRefPnt, PrjUsePnt, True).ToString("0.0000")
             ' The distances go to the status bar through MODEMACRO, which Run clears once the drag
             ' ends.
             Application.SetSystemVariable("MODEMACRO", oMacStr)
