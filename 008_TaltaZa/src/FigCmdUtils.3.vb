@@ -79,6 +79,9 @@ Partial Module FigCmdUtils
                     New TypedValue(CInt(DxfCode.Start),
                         "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE"))
 
+            PntOpt.SetRejectMessage("" & vbCrLf & "DS> Select a curve.")
+            PntOpt.AddAllowedClass(GetType(Curve), False)
+
             Dim PntRes As Bricscad.EditorInput.PromptEntityResult = SupExtEditor.ActEdt.GetEntity(PntOpt)
 
             If PntRes.Status = PromptStatus.OK Then
@@ -228,12 +231,8 @@ Partial Module FigCmdUtils
 
                                     'Create Polyline
                                     SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> [" & strSid & "] Building, Projecting, Edging, Drawing ... ", False)
-                                    'Sort
-                                    SupExtPoint3d.SortByDist(fndPts, fndPts(0))
-
-                                    ' At least one projected point is needed, since fndPts(0)
-                                    ' above indexes the first. The points arrive here sorted by
-                                    ' distance from that first point and form an open 3D polyline.
+                                    ' The points arrive here in order along the figure and form
+                                    ' an open 3D polyline.
                                     Using PolLin As New Polyline3d(Poly3dType.SimplePoly, SupExtPntCollection.ToCollection(fndPts), False)
                                         'Appends the entity to the database.
                                         PolLin.SetDatabaseDefaults()
