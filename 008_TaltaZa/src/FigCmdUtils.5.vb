@@ -163,6 +163,7 @@ Partial Module FigCmdUtils
                         ' 0 and 1, not to their earlier values.
                         BCad.Application.SetSystemVariable("CMDECHO", 0)
                         BCad.Application.SetSystemVariable("NOMUTT", 1)
+                        Try
                         Dim LoopStart As Date = Now()
                         EchoString(ActEdt, "DS> Determining Figure Areas ... ", False)
                         ' Lets the prompt text show before the tracing loop, which may take a
@@ -186,16 +187,16 @@ Partial Module FigCmdUtils
                                         For Each DBO1 As Bcdb.Polyline In DBOC1
                                             MSR.AppendEntity(DBO1)
                                             Ts1.AddNewlyCreatedDBObject(DBO1, True)
-                                            ' Dictionary.Add allows one figure per seed key, so a
-                                            ' seed whose trace yields a second polyline throws
-                                            ' here, before Ts1 commits.
-                                            FROIDs.Add(KVP0.Key, DBO1.ObjectId)
+                                            ' Dictionary allows one figure per seed key, so only
+                                            ' the first polyline of a seed is recorded for naming.
+                                            If Not FROIDs.ContainsKey(KVP0.Key) Then FROIDs.Add(KVP0.Key, DBO1.ObjectId)
                                         Next
+                                        RP0.Dispose()
                                     ElseIf TypeOf DBO0 Is Bcdb.Polyline Then
                                         Dim PL0 As Bcdb.Polyline = CType(DBO0, Bcdb.Polyline)
                                         MSR.AppendEntity(PL0)
                                         Ts1.AddNewlyCreatedDBObject(PL0, True)
-                                        FROIDs.Add(KVP0.Key, PL0.ObjectId)
+                                        If Not FROIDs.ContainsKey(KVP0.Key) Then FROIDs.Add(KVP0.Key, PL0.ObjectId)
                                     End If
                                 Next
                             Next
@@ -203,8 +204,10 @@ Partial Module FigCmdUtils
                         End Using
                         EchoString(ActEdt, "DS> Determining Figure Areas ... " & Now.Subtract(LoopStart).TotalSeconds.ToString("0.0000 Seconds"), True)
                         GenSystem.DoEvents()
+                        Finally
                         BCad.Application.SetSystemVariable("NOMUTT", 0)
                         BCad.Application.SetSystemVariable("CMDECHO", 1)
+                        End Try
 
                         ' Figures are named in a second transaction, after the traced entities
                         ' have been committed. Each name is the label text or the picked number.
