@@ -11,7 +11,7 @@ Partial Module FigCmdUtils
         '  ------------------
         Dim seEnt As New Bricscad.EditorInput.PromptEntityOptions(vbLf & "DS> Select Figure: ")
         seEnt.SetRejectMessage(vbLf & "DS> Selection Error !")
-        seEnt.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline3d), True)
+        seEnt.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline), True)
         seEnt.AddAllowedClass(GetType(Teigha.DatabaseServices.Line), True)
         seEnt.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline3d), True)
         seEnt.AddAllowedClass(GetType(Teigha.DatabaseServices.Spline), True)
@@ -68,7 +68,7 @@ Partial Module FigCmdUtils
                         Else
                             ptStart = vertList(0).Point
                         End If
-                        If SupExtPoint3d.IsValid(ptStart) Then
+                        If (answStart.Status = Bricscad.EditorInput.PromptStatus.OK Or answStart.Status = Bricscad.EditorInput.PromptStatus.None) AndAlso SupExtPoint3d.IsValid(ptStart) Then
                             SupExtEditor.DrawTriangle(SupExtEditor.ActEdt, ptStart, 10)
                             '  set up the options
                             '  ------------------
@@ -81,7 +81,7 @@ Partial Module FigCmdUtils
                             Else
                                 ptEnd = vertList(vertList.Count - 1).Point
                             End If
-                            If SupExtPoint3d.IsValid(ptEnd) Then
+                            If (answEnd.Status = Bricscad.EditorInput.PromptStatus.OK Or answEnd.Status = Bricscad.EditorInput.PromptStatus.None) AndAlso SupExtPoint3d.IsValid(ptEnd) Then
                                 SupExtEditor.DrawTriangle(SupExtEditor.ActEdt, ptEnd, 10)
                                 Dim iIndStart As Integer = Vertex3dList.IndexOf(vertList, ptStart)
                                 Dim iIndEnd As Integer = Vertex3dList.IndexOf(vertList, ptEnd)
