@@ -118,14 +118,14 @@ Partial Module FigCmdUtils
                     Else
                         sdiLay(entAll.Layer).Add(idOTl)
                     End If
-                    intObj = intObj + sdiLay.Count
+                    intObj = intObj + 1
                 Next
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Separating Object Layers ... Done.", True)
             Else
                 ' Without layer separation there is a single group, so the key text is only a
                 ' label for the status line.
                 sdiLay.Add("ALL", New List(Of ObjectId)(lstAll))
-                intObj = intObj + sdiLay.Count
+                intObj = intObj + lstAll.Count
             End If
 
             Dim lstFig As New List(Of ObjectId)
