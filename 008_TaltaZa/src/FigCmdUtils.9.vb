@@ -55,7 +55,8 @@ Partial Module FigCmdUtils
                         RegPutValue("TaltaZa", "FigDrwOfs", "VerDis", ElvRes.Value)
                         Using CurTrs As Transaction = ActDbs.TransactionManager.StartTransaction
                             For Each Enti As ObjectId In SlcEnts.Value.GetObjectIds
-                                Dim CurCrv As Curve = Enti.GetObject(OpenMode.ForRead)
+                                Dim CurCrv As Curve = TryCast(Enti.GetObject(OpenMode.ForRead), Curve)
+                                If CurCrv Is Nothing Then Continue For
                                 ' "Both" offsets each figure once to the normal side and once to
                                 ' the reversed side, giving two results per figure.
                                 If FldRes.StringResult = "Both" Then
@@ -143,7 +144,8 @@ Partial Module FigCmdUtils
                         Dim CurEnt As Entity = CurTrs.GetObject(CurObj, OpenMode.ForRead)
                         Dim VtxLst As List(Of Vertex3d) = GenFigures.GetData(CurEnt)
                         Dim TagNam As String = GetNameDesc(CurEnt).Item1
-                        Dim CurCrv As Curve = CurEnt
+                        Dim CurCrv As Curve = TryCast(CurEnt, Curve)
+                        If CurCrv Is Nothing Then Continue For
                         ' Each figure starts with a row that holds only its name, followed by its
                         ' vertex and radius rows.
                         DrvCst.Rows.Add(TagNam, "", "", "", "", "")
