@@ -53,7 +53,7 @@ Public Class FigLabelOpt
     ''' </summary>
     Private Sub ColSel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ColSel.Click
         ' Open Dialog and Select Color
-        If WrkGrd.RowCount > 0 Then
+        If WrkGrd.RowCount > 0 AndAlso WrkGrd.CurrentCell IsNot Nothing Then
             Dim ValRed As String
             Dim ValGrn As String
             Dim ValBlu As String
@@ -164,14 +164,11 @@ Public Class FigLabelOpt
             Dim RowOne As DataGridViewRow = CType(x, DataGridViewRow)
             Dim RowTwo As DataGridViewRow = CType(y, DataGridViewRow)
 
-            ' Orders rows ascending by the Value column. Equal values compare as 0.
-            If RowOne.Cells(0).Value > RowTwo.Cells(0).Value Then
-                Return 1
-            ElseIf RowOne.Cells(0).Value < RowTwo.Cells(0).Value Then
-                Return -1
-            Else
-                Return 0
-            End If
+            ' Orders rows ascending by the number in the Value column. Equal values compare as 0.
+            Dim ValOne As Double, ValTwo As Double
+            Double.TryParse(CStr(RowOne.Cells(0).Value), ValOne)
+            Double.TryParse(CStr(RowTwo.Cells(0).Value), ValTwo)
+            Return ValOne.CompareTo(ValTwo)
         End Function
     End Class
     Private Sub TbrSrt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrSrt.Click
@@ -277,7 +274,7 @@ Public Class FigLabelOpt
                 Dim PerVal As Double
                 For GrpVal = StrVal To EndVal Step StpVal
                     IdxVal = WrkGrd.Rows.Add()
-                    PerVal = (GrpVal - StrVal) / (EndVal - StrVal)
+                    PerVal = If(EndVal = StrVal, 0, (GrpVal - StrVal) / (EndVal - StrVal))
                     WrkGrd.Item(0, IdxVal).Value = GrpVal.ToString("f2")
                     WrkGrd.Item(1, IdxVal).Value = CInt(Str1.R + (DifR * PerVal))
                     WrkGrd.Item(2, IdxVal).Value = CInt(Str1.G + (DifG * PerVal))
