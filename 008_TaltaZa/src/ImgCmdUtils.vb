@@ -167,6 +167,7 @@ Public Module ImgCmdUtils
                                     File.Copy(FilNam, TmpNam, True)
 
                                     Dim TmpBmp As New Bitmap(TmpNam)
+                                    Try
                                     Call PropItemPost(TmpBmp, 0, 1, 4, "2200")
 
                                     Call PropItemPost(TmpBmp, 18, 2, 7, "WGS-84")
@@ -187,10 +188,12 @@ Public Module ImgCmdUtils
                                     ' The original is backed up before it is overwritten in place.
                                     BackupFile(FilNam)
                                     TmpBmp.Save(FilNam)
+                                    Finally
                                     ' The bitmap must be disposed before its temporary copy can be
                                     ' deleted. The same temporary name is reused for every block.
                                     TmpBmp.Dispose()
                                     File.Delete(TmpNam)
+                                    End Try
                                     BlkCnt += 1
                                 Else
                                     EchoString(ActEdt, "DS> (" & FilNam & ") No File Found", True)
@@ -281,7 +284,7 @@ Public Module ImgCmdUtils
                                     Dim EslInt, EslFra As Integer
                                     Dim GaleAry(7) As Byte
                                     If SetVal <> "NaN" Then
-                                        RationalEstimate(Val(SetVal), EslInt, EslFra)
+                                        RationalEstimate(CDbl(SetVal), EslInt, EslFra)
                                         Array.Copy(BitConverter.GetBytes(CInt32(EslInt)), 0, GaleAry, 0, 4)
                                         Array.Copy(BitConverter.GetBytes(CInt32(EslFra)), 0, GaleAry, 4, 4)
                                     End If
