@@ -28,7 +28,8 @@ Public Class ImgLinkInspect
     '##########################################################
     Private Sub DocCreated(sender As Object, e As DocumentCollectionEventArgs)
         'Ho la necessita di inserire i monitor true point ...
-        AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf HoverCallBack
+        Dim Doc As Document = If(e Is Nothing, Application.DocumentManager.MdiActiveDocument, e.Document)
+        AddHandler Doc.Editor.PointMonitor, AddressOf HoverCallBack
     End Sub
 
     Private Sub ImgClr_Click(sender As Object, e As EventArgs) Handles ImgClr.Click
@@ -96,19 +97,22 @@ Public Class ImgLinkInspect
                                 PicBox.Image = New Bitmap(ImgPat)
                                 CrdLbl.Text = "" : DirLbl.Text = "" : PixLbl.Text = ""
                             Else
-                                Dim FlsStr As System.IO.FileStream = New FileStream(ImgPat, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                                PicBox.Image = Image.FromStream(FlsStr)
+                                Using FlsStr As System.IO.FileStream = New FileStream(ImgPat, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                                    Using TmpImg As Image = Image.FromStream(FlsStr)
+                                        PicBox.Image = New Bitmap(TmpImg)
+                                    End Using
 
-                                Dim ImgInf As ImageInfo = GetGeoInfo(ImgPat)
-                                ' Only an orientation value of 6 rotates the picture by 90
-                                ' degrees; every other value shows it as stored.
-                                If ImgInf.CamOri = 6 Then PicBox.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                                FlsStr.Close()
+                                    Dim ImgInf As ImageInfo = GetGeoInfo(ImgPat)
+                                    ' Only an orientation value of 6 rotates the picture by 90
+                                    ' degrees; every other value shows it as stored.
+                                    If ImgInf.CamOri = 6 Then PicBox.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                                    FlsStr.Close()
 
-                                'Aggiungo le informazioni su coordinate e direzione
-                                CrdLbl.Text = ImgInf.LatVal.ToString("0.000000") & "," & ImgInf.LngVal.ToString("0.000000") & "," & ImgInf.AltVal.ToString("0.00")
-                                DirLbl.Text = ImgInf.VueDir & " @ " & ImgInf.VueDis
-                                PixLbl.Text = CStr(ImgInf.PixWid) & " x " & CStr(ImgInf.PixHgt)
+                                    'Aggiungo le informazioni su coordinate e direzione
+                                    CrdLbl.Text = ImgInf.LatVal.ToString("0.000000") & "," & ImgInf.LngVal.ToString("0.000000") & "," & ImgInf.AltVal.ToString("0.00")
+                                    DirLbl.Text = ImgInf.VueDir & " @ " & ImgInf.VueDis
+                                    PixLbl.Text = CStr(ImgInf.PixWid) & " x " & CStr(ImgInf.PixHgt)
+                                End Using
                             End If
 
                             ' The label shows the name without extension, and the tooltip holds
@@ -138,6 +142,7 @@ Public Class ImgLinkInspect
     End Sub
 
     Private Sub FilLbl_Click(sender As Object, e As EventArgs) Handles FilLbl.Click
+        If String.IsNullOrEmpty(FilLbl.Text) Then Exit Sub
         Clipboard.Clear()
         ' The name without extension is copied, not the full path.
         Clipboard.SetText(FilLbl.Text)
