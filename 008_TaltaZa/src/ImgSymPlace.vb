@@ -154,6 +154,7 @@ Public Class ImgSymPlace
                                 ' When BlkLay is empty the reference stays on the current layer.
                                 CamBlr.SetDatabaseDefaults(ActDbs)
                                 CamBlr.ScaleFactors = New Scale3d(BlkScl.Value, BlkScl.Value, BlkScl.Value)
+                                CamBlr.Rotation = VueDir
                                 '
                                 '-------------------------------------------------------------------------------------------------------------
                                 '
@@ -223,20 +224,20 @@ Public Class ImgSymPlace
                                                     '
                                                     '-----------------------------------------------------------------------------------------
                                                     '
-                                                    Dim NewTxt As String = TxtVal.Substring(DatLst(1), DatLst(2))
+                                                    Dim SubIdx As Integer = Math.Min(CInt(DatLst(1)), TxtVal.Length)
+                                                    Dim NewTxt As String = TxtVal.Substring(SubIdx, Math.Min(CInt(DatLst(2)), TxtVal.Length - SubIdx))
                                                     '
                                                     '-----------------------------------------------------------------------------------------
                                                     '
                                                     LayNam = LayNam.Replace(TxtSrc, NewTxt)
                                                     '
                                                 End If
-                                            Else
-                                                '
-                                                '---------------------------------------------------------------------------------------------
-                                                '
-                                                LayNam = LayNam.Replace("[" & ImgVal.Key & "]", ImgVal.Value)
-                                                '
                                             End If
+                                            '
+                                            '-------------------------------------------------------------------------------------------------
+                                            '
+                                            LayNam = LayNam.Replace("[" & ImgVal.Key & "]", ImgVal.Value)
+                                            '
                                         End If
                                         '
                                     Next
@@ -1053,7 +1054,7 @@ Public Class ImgSymPlace
             '
             '-----------------------------------------------------------------------------------------------------------------------------
             '
-            FilTyp.Add(New TypedValue(DxfCode.Start, "POINT"))
+            FilTyp.Add(New TypedValue(DxfCode.Start, "POINT,INSERT"))
             '
             '-----------------------------------------------------------------------------------------------------------------------------
             '
@@ -1120,13 +1121,15 @@ Public Class ImgSymPlace
                         '
                         '-----------------------------------------------------------------------------------------------------------------
                         '
-                        Dim PntDatDic As Dictionary(Of String, String) = EntityData.GetDataDict(PntRef, PntTypLst(0))
+                        Dim PntDatDic As Dictionary(Of String, String) = New Dictionary(Of String, String)
+                        If (PntTypLst.Count > 0) Then PntDatDic = EntityData.GetDataDict(PntRef, PntTypLst(0))
                         ' The file path comes from the field named in TbrFil, in the first data
-                        ' table EntityData lists for the point. A point missing that field makes
-                        ' the dictionary lookup throw. Only paths ending in lower-case ".jpg" that
+                        ' table EntityData lists for the point. A point with no data or missing
+                        ' that field is passed over. Only paths ending in lower-case ".jpg" that
                         ' exist on disk become rows; ".JPG", ".jpeg" and ".tif" paths are passed
                         ' over.
-                        Dim PntTxt As String = PntDatDic(TbrFil.Text)
+                        Dim PntTxt As String = ""
+                        If (PntDatDic.ContainsKey(TbrFil.Text) = True) Then PntTxt = PntDatDic(TbrFil.Text)
                         '
                         '-----------------------------------------------------------------------------------------------------------------
                         '
