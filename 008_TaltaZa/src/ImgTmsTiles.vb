@@ -224,6 +224,7 @@ Public Class ImgTmsTiles
         If TilWin.TotCnt > 0 Then
             Try
                 'create the preview image and draw the grid lines
+                If VuePic.Image IsNot Nothing Then VuePic.Image.Dispose()
                 VuePic.Image = New Bitmap(TilWin.ColCnt * 256, TilWin.RowCnt * 256)
                 TileDrawGrid()
             Catch Exp As Exception
@@ -231,6 +232,7 @@ Public Class ImgTmsTiles
             End Try
         Else
             'clear the preview image of existing image and grid lines
+            If VuePic.Image IsNot Nothing Then VuePic.Image.Dispose()
             VuePic.Image = New Bitmap(VuePan.Width, VuePan.Height)
             'set the form message     
             Dim TmpRec As New Rectangle(New Point(0, 0), New Size(VuePan.Width, VuePan.Height))
@@ -244,6 +246,7 @@ Public Class ImgTmsTiles
                     VueG.DrawString(TmpTxt, TmpFnt, MsgCol, TmpRec, TmpSiz)
                 End Using
             End Using
+            TmpFnt.Dispose()
             'set form message
             TilLbl.Text = SrvCod.Text & " 0 Rows, 0 Columns, 0 Tiles"
             VuePic.Refresh()
@@ -427,7 +430,7 @@ Public Class ImgTmsTiles
     Private Sub GenImg_Click(sender As Object, e As EventArgs) Handles GenImg.Click
         TileGenerate()
         ' Insert becomes available only after a generate.
-        ImgIns.Enabled = True
+        ImgIns.Enabled = (TilWin.TotCnt > 0) AndAlso IO.File.Exists(TmpFil)
     End Sub
 
     Private Sub ZomLev_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ZomLev.SelectedIndexChanged
@@ -511,11 +514,12 @@ Public Class ImgTmsTiles
                             End If
 
                             'pull in the cached image file
-                            Dim TmpImg As Bitmap = Bitmap.FromFile(CacFil)
-                            Dim DesPnt As New Point(ColPos, RowPos)
-                            Dim DesSiz As New Size(256, 256)
-                            Dim DesRec As New Rectangle(DesPnt, DesSiz)
-                            BmpGrp.DrawImage(TmpImg, DesRec)
+                            Using TmpImg As Bitmap = Bitmap.FromFile(CacFil)
+                                Dim DesPnt As New Point(ColPos, RowPos)
+                                Dim DesSiz As New Size(256, 256)
+                                Dim DesRec As New Rectangle(DesPnt, DesSiz)
+                                BmpGrp.DrawImage(TmpImg, DesRec)
+                            End Using
 
                             ProgressBump(ActEdt)
                             ColPos += 256
@@ -535,7 +539,10 @@ Public Class ImgTmsTiles
                 ' The image is read through a stream instead of Image.FromFile so that TmpFil is
                 ' not locked. It is later copied and deleted.
                 Using TmpStm As New IO.FileStream(TmpFil, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                    VuePic.Image = Image.FromStream(TmpStm)
+                    Using VueImg As Image = Image.FromStream(TmpStm)
+                        If VuePic.Image IsNot Nothing Then VuePic.Image.Dispose()
+                        VuePic.Image = New Bitmap(VueImg)
+                    End Using
                     TmpStm.Close()
                 End Using
 
