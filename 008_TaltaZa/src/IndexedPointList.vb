@@ -87,8 +87,8 @@ Implements IDisposable
             PntRcd = _DatLst.Item(RecInd)
             ' Example: a height of 1000 over 500 divisions gives rows of 2. A point 7 above the
             ' minimum gives 3.5, which Math.Round takes to 4 (half to even).
-            PntRcd.R = CInt(Math.Round((PntRcd.Y - _DatExt.MinPoint.Y) / _RowHgt))
-            PntRcd.C = CInt(Math.Round((PntRcd.X - _DatExt.MinPoint.X) / _ColWid))
+            PntRcd.R = If(_RowHgt = 0, 0, CInt(Math.Round((PntRcd.Y - _DatExt.MinPoint.Y) / _RowHgt)))
+            PntRcd.C = If(_ColWid = 0, 0, CInt(Math.Round((PntRcd.X - _DatExt.MinPoint.X) / _ColWid)))
             _DatLst.Item(RecInd) = PntRcd
         Next
         _DatMod = False
@@ -137,8 +137,8 @@ Implements IDisposable
                     'Faster comparison with radius^2
                     TolLst.Add(IniRcd.D, IniRcd.D * IniRcd.D)
                 Else
-                    'Faster comparison with radius^3
-                    TolLst.Add(IniRcd.D, IniRcd.D * IniRcd.D * IniRcd.D)
+                    'Faster comparison with radius^2
+                    TolLst.Add(IniRcd.D, IniRcd.D * IniRcd.D)
                 End If
             End If
             ' Only the 3x3 cells around the point are searched, so kept points more than one cell
