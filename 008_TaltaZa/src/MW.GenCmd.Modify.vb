@@ -115,7 +115,7 @@ Public Module GenCmdUtils
 
                     Dim M_List As List(Of String) = New List(Of String)(M_Line.Split(M_Sep))
 
-                    If M_List.Count >= 3 Then
+                    If M_List.Count >= If(Dlg.FilterIndex >= 3, 4, 3) Then
                         ' FilterIndex is 1-based and follows the filter order above. M_OneNum
                         ' becomes X and M_TwoNum becomes Y in the Point3d below. ENZ therefore
                         ' reads X, Y, Z from columns 0, 1, 2, and NEZ swaps the first two.
@@ -147,7 +147,6 @@ Public Module GenCmdUtils
                                 M_ThrNum = GenStrings.ToDouble(M_List(3))
                             End If
                         End If
-                    End If
 
                     Dim M_Pnt As New Point3d(M_OneNum, M_TwoNum, M_ThrNum)
 
@@ -159,6 +158,7 @@ Public Module GenCmdUtils
                         M_Btr.AppendEntity(M_DbPnt)
                         M_Tx.AddNewlyCreatedDBObject(M_DbPnt, True)
                     End Using
+                    End If
 
                     ' The progress bar advances only when the reported percentage rises, not once
                     ' per line.
@@ -998,9 +998,8 @@ Public Module GenCmdUtils
                             M_Perp = M_Dir.GetPerpendicularVector
                             M_Fwd = M_Perp.CrossProduct(M_Dir.Negate)
                             ' The UCS is rebuilt with its origin at the view target and its Z axis
-                            ' along the negated view direction. X and Y come from a perpendicular
-                            ' of that direction and their cross product, so the UCS lies in the
-                            ' view plane.
+                            ' along the view direction. X and Y come from a perpendicular of that
+                            ' direction and their cross product, so the UCS lies in the view plane.
                             M_Mtx = Matrix3d.AlignCoordinateSystem( _
                                 Point3d.Origin, _
                                 Vector3d.XAxis, _
@@ -1009,7 +1008,7 @@ Public Module GenCmdUtils
                                 M_Vue.Target, _
                                 M_Perp, _
                                 M_Fwd, _
-                                M_Dir.Negate)
+                                M_Dir)
                             SupExtEditor.ActEdt.CurrentUserCoordinateSystem = M_Mtx
 
                             M_Tx.Commit()
