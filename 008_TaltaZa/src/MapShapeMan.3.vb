@@ -117,7 +117,7 @@ Partial Public Class MapShapeMan
                           End If
                         End If
                       End If
-                      If PrpDic.ContainsKey("Description") Then NewSho.RawDescription = RecDic(PrpDic("Description"))
+                      If PrpDic.ContainsKey("Description") Then NewSho.RawDescription = FieldParse(PrpDic("Description"), RecDic)
                       NewObjs.AddRange(Points.Add(New List(Of SurveyPoint)({NewSho}), False, Fil))
                       BigPnt -= 1
                     Case "Point"
