@@ -51,8 +51,7 @@ Partial Public Class MapShapeMan
                 ' Saved rows are matched to grid rows by their "Fil" value. Only the first
                 ' matching row is updated, and saved rows with no match are ignored.
                 If ImpGrd(FilCol.Index, ItmIdx).Value.Equals(CurRow("Fil")) Then
-                    If DrwCol.Items.Contains(CurRow(1)) Then ImpGrd(FilCol.Index, ItmIdx).Value = CurRow("Fil")
-                    ImpGrd(DrwCol.Index, ItmIdx).Value = CurRow("Drw")
+                    If DrwCol.Items.Contains(CurRow("Drw")) Then ImpGrd(DrwCol.Index, ItmIdx).Value = CurRow("Drw")
                     ImpGrd(PrpCol.Index, ItmIdx).Value = CurRow("Prp")
                     For ColIdx As Integer = 1 To ImpGrd.ColumnCount - 1
                         ' Missing values in the loaded table come back as DBNull and are shown as
