@@ -160,15 +160,15 @@ Friend Module ObjectExtract
     Function TrueColorX(ChkEnt As Entity) As Drawing.Color
 
         TrueColorX = Drawing.Color.White
-        ' Colour index 256 means ByLayer, so the layer record supplies both the colour and the
-        ' alpha.
+        ' Colour index 256 means ByLayer, so the layer record supplies the colour, and the alpha
+        ' too when the transparency is also ByLayer.
         If ChkEnt.ColorIndex = 256 Then
             Dim CurLyr As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
             TrueColorX = CurLyr.Color.ColorValue
-            If ChkEnt.Transparency.IsByAlpha Then
-                ' Any failure reading the layer alpha falls back to fully opaque (255).
+            If ChkEnt.Transparency.IsByLayer OrElse ChkEnt.Transparency.IsByAlpha Then
+                ' Any failure reading the alpha falls back to fully opaque (255).
                 Try
-                    TrueColorX = Drawing.Color.FromArgb(CurLyr.Transparency.Alpha, TrueColorX.R, TrueColorX.G, TrueColorX.B)
+                    TrueColorX = Drawing.Color.FromArgb(If(ChkEnt.Transparency.IsByLayer, CurLyr.Transparency, ChkEnt.Transparency).Alpha, TrueColorX.R, TrueColorX.G, TrueColorX.B)
                 Catch ex As Exception
                     TrueColorX = Drawing.Color.FromArgb(255, TrueColorX.R, TrueColorX.G, TrueColorX.B)
                 End Try
