@@ -250,7 +250,7 @@ Public Module PlcCmdUtils
                         For Each osel As SelectedObject In res3.Value
                           Dim oEntx As Entity = osel.ObjectId.GetObject(OpenMode.ForWrite)
                           ' Same major/minor rule as the picked-line path.
-                          oEntx.LayerId = LayerAdd(ActDbs, IIf(delv Mod minv = 0.0, slmaj, slmin), -1)
+                          oEntx.LayerId = LayerAdd(ActDbs, IIf(minv <> 0.0 AndAlso CDec(delv) Mod CDec(minv) = 0D, slmaj, slmin), -1)
                           SupExtEntity.SetElevation(oEntx, delv)
                         Next
                       End If
@@ -286,7 +286,7 @@ Public Module PlcCmdUtils
                 If dpnt.Count > 0 Then
                   For Each kvp As KeyValuePair(Of Point3d, ObjectId) In dpnt
                     Dim opllin As Polyline = kvp.Value.GetObject(OpenMode.ForWrite)
-                    opllin.LayerId = LayerAdd(ActDbs, IIf(delv Mod delm = 0.0, slmaj, slmin), -1)
+                    opllin.LayerId = LayerAdd(ActDbs, IIf(delm <> 0.0 AndAlso CDec(delv) Mod CDec(delm) = 0D, slmaj, slmin), -1)
                     ' 256 is ByLayer, so the colour follows the major or minor layer.
                     opllin.ColorIndex = 256
                     opllin.Elevation = delv
