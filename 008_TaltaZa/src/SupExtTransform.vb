@@ -94,7 +94,7 @@ Public Module SupExtTransform
                 End Using
             Case "AcDbMLeader"
                 Using ChkEnt As MLeader = ChkOid.GetObject(OpenMode.ForRead)
-                    If CBool(ChkEnt.GetLeaderIndexes()(0) > 0) Then
+                    If CBool(ChkEnt.GetLeaderIndexes().Count > 0) Then
                         RtnLst.Add(ChkEnt.GetVertex(0, 0))
                     End If
                 End Using
@@ -246,6 +246,7 @@ Public Module SupExtTransform
                     ChkEnt.XLine1Point = PntLst(1)
                     ChkEnt.XLine2Point = PntLst(2)
                 End Using
+                RtnBool = True
             Case "AcDbArc"
                 Using ChkEnt As Arc = ChkOid.GetObject(OpenMode.ForWrite)
                     ChkEnt.Center = PntLst(0)
@@ -294,6 +295,8 @@ Public Module SupExtTransform
                                 ChkObjLp.Polyline(ChkVrtx).Vertex = ChkV2d
                                 ChkPnt += 1
                             Next
+                            ChkEnt.RemoveLoopAt(ChkLoop)
+                            ChkEnt.InsertLoopAt(ChkLoop, ChkObjLp)
                         Else
                             'non polyline
                             For Each ChkCrvEnt As Curve2d In ChkObjLp.Curves
@@ -331,7 +334,7 @@ Public Module SupExtTransform
                 RtnBool = True
             Case "AcDbMLeader"
                 Using ChkEnt As MLeader = ChkOid.GetObject(OpenMode.ForWrite)
-                    ChkEnt.SetFirstVertex(0, PntLst(0))
+                    If PntLst.Count > 0 Then ChkEnt.SetFirstVertex(0, PntLst(0))
                 End Using
             Case "AcDbMline"
                 Using ChkEnt As Mline = ChkOid.GetObject(OpenMode.ForWrite)
@@ -352,7 +355,7 @@ Public Module SupExtTransform
                             Dim ChkBgLst As BulgeVertexCollection = ChkEnt.GetMPolygonLoopAt(ChkLp)
                             For ChkVrtx As Integer = 0 To ChkBgLst.Count - 1
                                 Dim ChkBgVrtx As BulgeVertex = ChkBgLst(ChkVrtx)
-                                ChkBgVrtx.Vertex = SupExtPoint3d.To2D(PntLst(ChkCount))
+                                ChkBgVrtx.Vertex = SupExtPoint3d.To2D(PntLst(ChkCount)).Subtract(ChkEnt.OffsetVector)
                                 ChkBgLst(ChkVrtx) = ChkBgVrtx
                                 ChkCount += 1
                             Next
@@ -441,8 +444,8 @@ Public Module SupExtTransform
                             Using ChkVrtx As Vertex2d = ChkVrtxOid.GetObject(OpenMode.ForWrite)
                                 ChkVrtx.Position = PntLst(ChkCnt)
                             End Using
+                            ChkCnt += 1
                         End If
-                        ChkCnt += 1
                     Next
                     ' A zero width stays zero after scaling.
                     ChkEnt.ConstantWidth = ChkEnt.ConstantWidth * AvgScl
@@ -456,8 +459,8 @@ Public Module SupExtTransform
                             Using ChkVrtx As PolylineVertex3d = ChkVrtxOid.GetObject(OpenMode.ForWrite)
                                 ChkVrtx.Position = PntLst(ChkCnt)
                             End Using
+                            ChkCnt += 1
                         End If
-                        ChkCnt += 1
                     Next
                 End Using
                 RtnBool = True
@@ -504,17 +507,24 @@ Public Module SupExtTransform
                 RtnBool = True
             Case "AcDbSpline"
                 Using ChkEnt As Spline = ChkOid.GetObject(OpenMode.ForWrite)
-                    For ChkPnt As Integer = 0 To ChkEnt.NumFitPoints - 1
-                        ChkEnt.SetFitPointAt(ChkPnt, PntLst(ChkPnt))
-                    Next
+                    If CBool(ChkEnt.NumControlPoints > 0) Then
+                        For ChkPnt As Integer = 0 To ChkEnt.NumControlPoints - 1
+                            ChkEnt.SetControlPointAt(ChkPnt, PntLst(ChkPnt))
+                        Next
+                    Else
+                        For ChkPnt As Integer = 0 To ChkEnt.NumFitPoints - 1
+                            ChkEnt.SetFitPointAt(ChkPnt, PntLst(ChkPnt))
+                        Next
+                    End If
                 End Using
                 RtnBool = True
             Case "AcDbSubDMesh"
                 Using ChkEnt As SubDMesh = ChkOid.GetObject(OpenMode.ForWrite)
-                    ChkEnt.Vertices.Clear()
-                    For ChkPnt As Integer = 0 To PntLst.Count - 1
-                        ChkEnt.Vertices(ChkPnt) = PntLst(ChkPnt)
+                    Dim ChkVrtxs As Point3dCollection = ChkEnt.Vertices
+                    For ChkPnt As Integer = 0 To ChkVrtxs.Count - 1
+                        ChkVrtxs(ChkPnt) = PntLst(ChkPnt)
                     Next
+                    ChkEnt.SetSubDMesh(ChkVrtxs, ChkEnt.FaceArray, ChkEnt.SmoothLevel)
                 End Using
             Case "AcDbText"
                 Using ChkEnt As DBText = ChkOid.GetObject(OpenMode.ForWrite)

@@ -1565,6 +1565,10 @@ Namespace Teigha.DatabaseServices
             Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
         End Function
 
+        Public Sub SetControlPointAt(index As Integer, point As Point3d)
+            Throw New Teigha.Runtime.Exception(ErrorStatus.OutOfRange)
+        End Sub
+
         Public Sub SetFitPointAt(index As Integer, point As Point3d)
             TouchMe()
             FitPts(index) = point

@@ -146,6 +146,16 @@ Namespace Teigha.DatabaseServices
             LopLst.Add(hatchLoop)
         End Sub
 
+        Public Sub InsertLoopAt(loopIndex As Integer, hatchLoop As HatchLoop)
+            TouchMe()
+            LopLst.Insert(loopIndex, hatchLoop)
+        End Sub
+
+        Public Sub RemoveLoopAt(loopIndex As Integer)
+            TouchMe()
+            LopLst.RemoveAt(loopIndex)
+        End Sub
+
         Public Function GetPlane() As Plane
             Return New Plane(New Point3d(0, 0, Elevation), Normal)
         End Function

@@ -581,7 +581,10 @@ Namespace Teigha.DatabaseServices
             TouchMe()
             VtxLst = vertexArray.Cast(Of Point3d).ToList()
             FacLst = indexArray.Cast(Of Integer).ToList()
+            Me.SmoothLevel = smoothLevel
         End Sub
+
+        Public Property SmoothLevel As Integer
 
         ''' <summary>A surface made of the mesh faces (not smoothed), each face as a fan of triangles.</summary>
         Public Function ConvertToSurface(bConvertAsSmooth As Boolean, optimize As Boolean) As Surface
