@@ -588,8 +588,8 @@ Partial Public Class SurMassPoints
                 End If
             End If
             CurCol = CStr(ClaGrd(3, CurInd).Value)
-            ' A colour equal to the 253 default is not stored.
-            If Not CurCol = "253" Then
+            ' A colour equal to the class default is not stored.
+            If Not CurCol = ClassGridColor(CurInd).ToString Then
                 GenRegistry.RegPutValue("TaltaZa", ObjKey, "Col" & CurSfx, CurCol)
             End If
         Next
@@ -605,8 +605,7 @@ Partial Public Class SurMassPoints
             Case 6 : Return 8
             Case 9 : Return 140
             Case 12 : Return 12
-            ' Classes without their own colour share 253, which is also the value ClassGridSave
-            ' skips.
+            ' Classes without their own colour share 253.
             Case Else : Return 253
         End Select
     End Function
@@ -930,7 +929,6 @@ Partial Public Class SurMassPoints
 
         Dim WrkTol As Double
         Dim WrkSqu As Boolean
-        Dim WrkCub As Double
         Dim WrkRad As Double
         Dim WrkExt As Double
         Dim WrkDis As Double
@@ -972,7 +970,7 @@ Partial Public Class SurMassPoints
         ' list applies per-area tolerances.
         If ThkLst.Count = 0 Then
             WrkCls = 0 : WrkTrs = 0 : WrkTol = CDbl(DisTol.Value)
-            WrkRad = WrkTol * WrkTol : WrkCub = WrkTol * WrkTol * WrkTol
+            WrkRad = WrkTol * WrkTol
             WrkTmp = IO.Path.GetTempFileName : WrkSqu = CBool(IIf(DisMod.Text = "2D", True, False))
             If DisRel.SelectedIndex = 0 Then 'Any point (Grid method)
                 WrkMnX = Double.MaxValue : WrkMnY = Double.MaxValue : WrkMxX = Double.MinValue : WrkMxY = Double.MinValue
@@ -1031,7 +1029,7 @@ Partial Public Class SurMassPoints
                                                     If (WrkDY * WrkDY + WrkDX * WrkDX) < WrkRad Then WrkFnd = False : Exit For
                                                 Else
                                                     WrkDZ = Math.Abs(WrkTrp.Item3 - WrkZ)
-                                                    If (WrkDY * WrkDY + WrkDX * WrkDX + WrkDZ * WrkDZ) < WrkCub Then WrkFnd = False : Exit For
+                                                    If (WrkDY * WrkDY + WrkDX * WrkDX + WrkDZ * WrkDZ) < WrkRad Then WrkFnd = False : Exit For
                                                 End If
                                             Next
                                         End If
