@@ -50,6 +50,7 @@ Public Class AppStartup
                     AppMsg = vbCr & "*** TaltaZa Autoloading Registration Updated ***" & vbCrLf
                     IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AppMsg)
                 End If
+                AppReg.Close()
             End If
 
             'Menu Check and Update
@@ -103,7 +104,10 @@ Public Class AppStartup
                 System.IO.File.Delete(UsrDir & "Update.msg")
             End If
             ' An updater staged as Update.exe.new is renamed into place at the next load.
-            If System.IO.File.Exists(UsrDir & "Update.exe.new") Then System.IO.File.Move(UsrDir & "Update.exe.new", UsrDir & "Update.exe")
+            If System.IO.File.Exists(UsrDir & "Update.exe.new") Then
+                System.IO.File.Delete(UsrDir & "Update.exe")
+                System.IO.File.Move(UsrDir & "Update.exe.new", UsrDir & "Update.exe")
+            End If
         Else
             Dim EvlDon As Boolean = False
             ' EvlDat is only read when WebDateTime returns True.
