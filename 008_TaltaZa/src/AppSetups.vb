@@ -378,7 +378,7 @@ Public Class PntSymCls
 
   Public Overrides Function GetStandardValues(context As ITypeDescriptorContext) As StandardValuesCollection
     ' Intialize array of point block names.
-    Dim arr = System.IO.Directory.GetFiles(MapDefault.GenPntFol, "*.dwg")
+    Dim arr = If(System.IO.Directory.Exists(MapDefault.GenPntFol), System.IO.Directory.GetFiles(MapDefault.GenPntFol, "*.dwg"), New String() {})
     For i As Integer = 0 To arr.Length - 1
       ' Paths are replaced in place by bare names, for example C:\Pts\Tree.dwg becomes Tree. The
       ' stored PntSymNam therefore has no folder or extension. Two files differing only in
