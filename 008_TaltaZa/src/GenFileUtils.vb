@@ -122,8 +122,8 @@ Public Module GenFileUtils
                     FileLaunch(fileName)
                 End If
 
-                saveDlg.Dispose()
             End If
+            saveDlg.Dispose()
         End If
 
         UpdatePop()
@@ -239,6 +239,7 @@ Public Module GenFileUtils
             End If
             Call ProgressStop(ActEdt)
         End If
+        dlgBrowse.Dispose()
     End Sub
 
     ''' <summary>
@@ -410,7 +411,7 @@ Public Module GenFileUtils
                                     ' at 0.
                                     newIfc.PntLst.Add(ptmLst(GenStrings.ToInteger(vertId) - 1))
                                 Next
-                                ifcFace.Add(ifcFace.Count, newIfc)
+                                ifcFace.Add(-(ifcFace.Count + 1), newIfc)
                             Next
                         End If
                     End If
