@@ -91,7 +91,7 @@ Partial Public Class MapPublish
                     HtmCod.AppendLine(StrDup(3, vbTab) + "function initialize() {")
                     ' The zoom text goes into the script as typed, so it must be a number.
                     ' google.maps.LatLng takes latitude first, so the centre is written Y then X.
-                    HtmCod.AppendLine(StrDup(4, vbTab) + "var mapOptions = {zoom: " + ZomIni.Text + ", center: new google.maps.LatLng(" + ExtCen.Y.ToString + ", " + ExtCen.X.ToString + "), mapTypeId: google.maps.MapTypeId." + SplitFirst(GmpOpt.Text, "") + "};")
+                    HtmCod.AppendLine(StrDup(4, vbTab) + "var mapOptions = {zoom: " + ZomIni.Text + ", center: new google.maps.LatLng(" + ExtCen.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + ExtCen.X.ToString(System.Globalization.CultureInfo.InvariantCulture) + "), mapTypeId: google.maps.MapTypeId." + SplitFirst(GmpOpt.Text, "") + "};")
                     HtmCod.AppendLine(StrDup(4, vbTab) + "var map = new google.maps.Map(document.getElementById('map-canvas'), mapOptions);")
                     For Each KvpLay In LayLst
                         For Each Oid As ObjectId In KvpLay.Value
@@ -140,7 +140,7 @@ Partial Public Class MapPublish
                                                         Dim StyPnt As String = ""
                                                         Dim StrKey As String = Kvp.Key
                                                         Dim StrVal As String = Kvp.Value
-                                                        HtmCod.Append("<tr><td " + StyPnt + ">" + StrKey + ":</td><td><b>" + StrVal + "</b></td></tr>")
+                                                        HtmCod.Append("<tr><td " + StyPnt + ">" + MarkupScan(StrKey) + ":</td><td><b>" + MarkupScan(StrVal) + "</b></td></tr>")
                                                     Next
                                                     HtmCod.Append("</table>]]></description>" + vbNewLine)
                                                 End If
@@ -159,8 +159,8 @@ Partial Public Class MapPublish
                                                 ' 270, and a rotation of 0 gives 360, which points
                                                 ' the same way as 0.
                                                 Dim Angle As Double = 360 - Rad2Deg(Blk.Rotation)
-                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<scale>" + Factor.ToString + "</scale>")
-                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<heading>" + Angle.ToString + "</heading>")
+                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<scale>" + Factor.ToString(System.Globalization.CultureInfo.InvariantCulture) + "</scale>")
+                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<heading>" + Angle.ToString(System.Globalization.CultureInfo.InvariantCulture) + "</heading>")
                                                 HtmCod.AppendLine(StrDup(7, vbTab) + "<Icon>")
                                                 HtmCod.AppendLine(StrDup(8, vbTab) + "<href>" + ImgFil + "</href>")
                                                 HtmCod.AppendLine(StrDup(7, vbTab) + "</Icon>")
@@ -236,7 +236,7 @@ Partial Public Class MapPublish
                                                 HtmCod.AppendLine(StrDup(4, vbTab) + "],{")
                                                 HtmCod.AppendLine(StrDup(5, vbTab) + "color: '" + ToJavaRGB(Adjust(SupExtEntity.TrueColor(Ent), ColAdj.Value)) + "',")
                                                 ' Line weight comes from LinWid, in pixels.
-                                                HtmCod.AppendLine(StrDup(5, vbTab) + "weight: " + LinWid.Value.ToString + ",")
+                                                HtmCod.AppendLine(StrDup(5, vbTab) + "weight: " + LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) + ",")
                                                 HtmCod.AppendLine(StrDup(5, vbTab) + "opacity: 1.0")
                                                 HtmCod.AppendLine(StrDup(3, vbTab) + "}).addTo(map);")
                                             ElseIf OutGmp.Checked Then
@@ -251,7 +251,7 @@ Partial Public Class MapPublish
                                                 HtmCod.AppendLine(StrDup(5, vbTab) + "],")
                                                 HtmCod.AppendLine(StrDup(5, vbTab) + "strokeColor: '" + ToHtmlRGB(Adjust(SupExtEntity.TrueColor(Ent), ColAdj.Value)) + "',")
                                                 HtmCod.AppendLine(StrDup(5, vbTab) + "strokeOpacity: 1.0,")
-                                                HtmCod.AppendLine(StrDup(5, vbTab) + "strokeWeight: " + LinWid.Value.ToString)
+                                                HtmCod.AppendLine(StrDup(5, vbTab) + "strokeWeight: " + LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
                                                 HtmCod.AppendLine(StrDup(4, vbTab) + "});")
                                                 HtmCod.AppendLine(StrDup(4, vbTab) + "PthObj.setMap(map);")
                                             End If

@@ -46,7 +46,7 @@ Partial Public Class MapPublish
             Resp.AppendLine(StrDup(5, vbTab) + "<LineStyle>")
             ' KML colours are in ABGR order, so each format uses its own colour converter.
             Resp.AppendLine(StrDup(6, vbTab) + "<color>" + GenColor.ToEarthABGR(UseCol) + "</color>")
-            Resp.AppendLine(StrDup(6, vbTab) + "<width>" + LinWid.Value.ToString + "</width>")
+            Resp.AppendLine(StrDup(6, vbTab) + "<width>" + LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) + "</width>")
             Resp.AppendLine(StrDup(5, vbTab) + "</LineStyle>")
             Resp.AppendLine(StrDup(4, vbTab) + "</Style>")
             Resp.AppendLine(StrDup(3, vbTab) + "</Placemark>")
@@ -63,7 +63,7 @@ Partial Public Class MapPublish
                 Next Num
                 Resp.AppendLine(StrDup(4, vbTab) + "],{")
                 Resp.AppendLine(StrDup(5, vbTab) + "color: '" + GenColor.ToJavaRGB(UseCol) + "',")
-                Resp.AppendLine(StrDup(5, vbTab) + "weight: " + LinWid.Value.ToString + ",")
+                Resp.AppendLine(StrDup(5, vbTab) + "weight: " + LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) + ",")
                 Resp.AppendLine(StrDup(5, vbTab) + "opacity: 1.0")
                 Resp.AppendLine(StrDup(3, vbTab) + "}).addTo(map);")
             Next Pln
@@ -82,7 +82,7 @@ Partial Public Class MapPublish
                 Resp.AppendLine(StrDup(5, vbTab) + "],")
                 Resp.AppendLine(StrDup(5, vbTab) + "strokeColor: '" + GenColor.ToHtmlRGB(UseCol) + "',")
                 Resp.AppendLine(StrDup(5, vbTab) + "strokeOpacity: 1.0,")
-                Resp.AppendLine(StrDup(5, vbTab) + "strokeWeight: " + LinWid.Value.ToString)
+                Resp.AppendLine(StrDup(5, vbTab) + "strokeWeight: " + LinWid.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 Resp.AppendLine(StrDup(4, vbTab) + "});")
                 Resp.AppendLine(StrDup(4, vbTab) + "PthObj.setMap(map);")
             Next Pln
