@@ -70,8 +70,9 @@ Partial Module FigCmdUtils
 
                             Dim oBlkTbl As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs(), OpenMode.ForWrite) ' Always work in MODEL !
 
-                            Dim oCurve1 As Curve = oIds.Item(0).GetObject(OpenMode.ForRead)
-                            Dim oCurve2 As Curve = oIds.Item(1).GetObject(OpenMode.ForRead)
+                            Dim oCurve1 As Curve = TryCast(oIds.Item(0).GetObject(OpenMode.ForRead), Curve)
+                            Dim oCurve2 As Curve = TryCast(oIds.Item(1).GetObject(OpenMode.ForRead), Curve)
+                            If oCurve1 Is Nothing OrElse oCurve2 Is Nothing Then Exit Try
 
                             Dim o2dPnts1 As New List(Of Point3d), o2dPnts2 As New List(Of Point3d)
 
@@ -465,7 +466,8 @@ Partial Module FigCmdUtils
 
                         For Each oId As ObjectId In oSelRes.Value.GetObjectIds
 
-                            Dim oCurve As Curve = oId.GetObject(OpenMode.ForRead)
+                            Dim oCurve As Curve = TryCast(oId.GetObject(OpenMode.ForRead), Curve)
+                            If oCurve Is Nothing Then Continue For
                             Dim oEnt As Entity = oId.GetObject(OpenMode.ForWrite)
 
                             ' Vertices are keyed by distance along the curve, so they come out

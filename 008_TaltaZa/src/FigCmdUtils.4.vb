@@ -24,6 +24,8 @@ Partial Module FigCmdUtils
                 New TypedValue(0, "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE")
             }
 
+        prpOptFigPrm.SetRejectMessage(vbCrLf & "DS> Selection Error !")
+        prpOptFigPrm.AddAllowedClass(GetType(Curve), False)
         resFigPrm = SupExtEditor.ActEdt.GetEntity(prpOptFigPrm)
 
         If resFigPrm.Status = PromptStatus.OK Then
@@ -54,6 +56,8 @@ Partial Module FigCmdUtils
                         Dim lstObjTypShdVal As New List(Of TypedValue) From {
                     New TypedValue(0, "ARC,LINE,MLINE,POLYLINE,LWPOLYLINE,SPLINE")
                 }
+                        prpOptFigSnd.SetRejectMessage(vbCrLf & "DS> Selection Error !")
+                        prpOptFigSnd.AddAllowedClass(GetType(Curve), False)
                         resFigSnd = SupExtEditor.ActEdt.GetEntity(prpOptFigSnd)
 
                         If resFigSnd.Status = PromptStatus.OK Then
