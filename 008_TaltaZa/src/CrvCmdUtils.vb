@@ -224,8 +224,9 @@ Public Module CrvCmdUtils
                     ' continue steps are skipped.
                     Dim ErrCmd = -1
 
-                    ' Turning CMDECHO off hides the scripted command prompts. It is set back to 1
-                    ' afterwards.
+                    ' Turning CMDECHO off hides the scripted command prompts. It is set back to its
+                    ' earlier value afterwards.
+                    Dim oCmdEcho As Object = Application.GetSystemVariable("CMDECHO")
                     Application.SetSystemVariable("CMDECHO", 0)
                     Dim rbxCmd As Teigha.DatabaseServices.ResultBuffer
                     ' The picked segment is redrawn as a copy that ends at the chosen end. This
@@ -251,7 +252,7 @@ Public Module CrvCmdUtils
                             ErrCmd = SupExtEditor.RunCommand(rbxCmd)
                         End Using
                     End If
-                    Application.SetSystemVariable("CMDECHO", 1)
+                    Application.SetSystemVariable("CMDECHO", oCmdEcho)
 
                     If ErrCmd = PromptStatus.OK Then
 
@@ -266,7 +267,7 @@ Public Module CrvCmdUtils
                             rbxEra.Add(New TypedValue(CInt(LispDataType.Text), ""))
                             ErrCmd = SupExtEditor.RunCommand(rbxEra)
                         End Using
-                        Application.SetSystemVariable("CMDECHO", 1)
+                        Application.SetSystemVariable("CMDECHO", oCmdEcho)
 
                         Dim rbxTan As Teigha.DatabaseServices.ResultBuffer = New _
                                                                              Teigha.DatabaseServices.ResultBuffer

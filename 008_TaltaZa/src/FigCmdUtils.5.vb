@@ -159,8 +159,10 @@ Partial Module FigCmdUtils
 
                     If P0.Count > 0 Then
                         Dim FROIDs As New Dictionary(Of String, Bcdb.ObjectId)
-                        ' Echo is muted only while tracing. Afterwards these variables are set to
-                        ' 0 and 1, not to their earlier values.
+                        ' Echo is muted only while tracing. Afterwards these variables are set
+                        ' back to their earlier values.
+                        Dim oCmdEcho As Object = BCad.Application.GetSystemVariable("CMDECHO")
+                        Dim oNoMutt As Object = BCad.Application.GetSystemVariable("NOMUTT")
                         BCad.Application.SetSystemVariable("CMDECHO", 0)
                         BCad.Application.SetSystemVariable("NOMUTT", 1)
                         Try
@@ -205,8 +207,8 @@ Partial Module FigCmdUtils
                         EchoString(ActEdt, "DS> Determining Figure Areas ... " & Now.Subtract(LoopStart).TotalSeconds.ToString("0.0000 Seconds"), True)
                         GenSystem.DoEvents()
                         Finally
-                        BCad.Application.SetSystemVariable("NOMUTT", 0)
-                        BCad.Application.SetSystemVariable("CMDECHO", 1)
+                        BCad.Application.SetSystemVariable("NOMUTT", oNoMutt)
+                        BCad.Application.SetSystemVariable("CMDECHO", oCmdEcho)
                         End Try
 
                         ' Figures are named in a second transaction, after the traced entities

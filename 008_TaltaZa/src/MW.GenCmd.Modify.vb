@@ -848,8 +848,9 @@ Public Module GenCmdUtils
 
                             ' With the Ucs toggle on, the UCS is set to the view just restored.
                             ' CMDECHO is switched off so the command's prompts are not echoed. It
-                            ' is then set back to 1, whatever it was before.
+                            ' is then set back to what it was before.
                             If M_SetUcs = True Then
+                                Dim M_CmdEcho As Object = TDApp.GetSystemVariable("CMDECHO")
                                 TDApp.SetSystemVariable("CMDECHO", 0)
                                 Using M_Cmds As New ResultBuffer
                                     M_Cmds.Add(New TypedValue(CInt(LispDataType.Text), "_UCS"))
@@ -857,7 +858,7 @@ Public Module GenCmdUtils
                                     M_Cmds.Add(New TypedValue(CInt(LispDataType.Text), ""))
                                     SupExtEditor.RunCommand(M_Cmds)
                                 End Using
-                                TDApp.SetSystemVariable("CMDECHO", 1)
+                                TDApp.SetSystemVariable("CMDECHO", M_CmdEcho)
                             End If
 
                         End If
@@ -890,6 +891,7 @@ Public Module GenCmdUtils
                             End Using
 
                             If M_SetUcs = True Then
+                                Dim M_CmdEcho As Object = TDApp.GetSystemVariable("CMDECHO")
                                 TDApp.SetSystemVariable("CMDECHO", 0)
                                 Using M_Cmds As New ResultBuffer
                                     M_Cmds.Add(New TypedValue(CInt(LispDataType.Text), "_UCS"))
@@ -897,7 +899,7 @@ Public Module GenCmdUtils
                                     M_Cmds.Add(New TypedValue(CInt(LispDataType.Text), ""))
                                     SupExtEditor.RunCommand(M_Cmds)
                                 End Using
-                                TDApp.SetSystemVariable("CMDECHO", 1)
+                                TDApp.SetSystemVariable("CMDECHO", M_CmdEcho)
                             End If
 
                         End If
@@ -922,6 +924,7 @@ Public Module GenCmdUtils
                             End Using
 
                             If M_SetUcs = True Then
+                                Dim M_CmdEcho As Object = TDApp.GetSystemVariable("CMDECHO")
                                 TDApp.SetSystemVariable("CMDECHO", 0)
                                 Using M_Cmds As New ResultBuffer
                                     M_Cmds.Add(New TypedValue(CInt(LispDataType.Text), "_UCS"))
@@ -929,7 +932,7 @@ Public Module GenCmdUtils
                                     M_Cmds.Add(New TypedValue(CInt(LispDataType.Text), ""))
                                     SupExtEditor.RunCommand(M_Cmds)
                                 End Using
-                                TDApp.SetSystemVariable("CMDECHO", 1)
+                                TDApp.SetSystemVariable("CMDECHO", M_CmdEcho)
                             End If
 
                         End If
