@@ -40,6 +40,10 @@ Public Class GeneralCommandTests
         Assert.Equal(4, PntLst.Count)
         AssertPnt(4, 6, 8, PntLst(1).Position)
         AssertPnt(30, 40, 5, PntLst(3).Position)
+        ' * A blank line between two point lines adds no point
+        File.WriteAllLines(PntFil, {"1,2,3", "", "4,5,6"})
+        OpenRun("", "@file=" & PntFil & vbLf & "GenPntImp")
+        Assert.Equal(2, Ents(Of DBPoint)().Count)
     End Sub
 
     <Fact>
@@ -77,6 +81,10 @@ Public Class GeneralCommandTests
         Assert.Equal(0.0, CDbl(Application.GetSystemVariable("SNAPANG")))
         Assert.Contains("Ucs:True", CmdOut)
         Assert.True(CBool(DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "GenFrmVue", "SetUcs", False)))
+        ' * In plan view the rebuilt UCS is right-handed: Z up, Y north
+        Dim UcsMtx As Matrix3d = Application.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem
+        AssertPnt(0, 0, 1, Point3d.Origin + UcsMtx * Vector3d.ZAxis)
+        AssertPnt(0, 1, 0, Point3d.Origin + UcsMtx * Vector3d.YAxis)
     End Sub
 
     <Fact>
@@ -132,6 +140,10 @@ Public Class GeneralCommandTests
         ' * 200 x 100 extents: height ratio 0.5, offset 2.5; (17.5,2.5) sits at 20/200 and 100/100 of them, times 0.95
         Assert.Contains("hgt = wid * 0.5 * 0.97;", HtmTxt)
         Assert.Contains("ctx.lineTo(wid * 0.0950,hgt * 0.9500);", HtmTxt)
+        ' * An open polyline whose last vertex carries a bulge (no segment follows it) is written too
+        Dim BlgFil As String = TmpFil("bulge.htm")
+        OpenRun("LWPOLYLINE v=0,0 v=10,0 v=10,10,0.5", "@file=" & BlgFil & vbLf & "MapFilHtm" & vbLf & "ALL" & vbLf & vbLf)
+        Assert.True(File.Exists(BlgFil))
     End Sub
 
     <Fact>
