@@ -157,6 +157,11 @@ Public Class FigureCommandTests
         Assert.DoesNotContain("Error", CmdOut)
         Dim DocFil As String = CmdOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Word: ")).Substring(6).Trim
         Assert.Contains("139.270", File.ReadAllText(DocFil))
+        ' * With stations shown, the closed figure's last row is back at the start: its station is the perimeter
+        RegPutValue("TaltaZa", "AppGenSet", "ShoSta", True)
+        CmdOut = OpenRun(FigDwg, "FigDetRep|@FigSel|#2A|@TbrWrd")
+        Dim DocTxt As String = File.ReadAllText(CmdOut.Split(CChar(vbLf)).Single(Function(L) L.StartsWith("Word: ")).Substring(6).Trim)
+        Assert.Contains("&nbsp;45.708&nbsp;", DocTxt.Substring(0, DocTxt.IndexOf("Vertices:")))
     End Sub
 
     <Fact>

@@ -50,6 +50,17 @@ Public Class FigureEditTests
             Assert.Equal({0.0, 25.0, 50.0, 75.0, 100.0}, MidPts.Select(Function(P) Math.Round(P.X, 9)).ToArray)
             Assert.All(MidPts, Sub(P) Assert.Equal(5.0, P.Y, 9))
         End Using
+        ' * A step that is not exact still gives every station: 3 divisions of 10 give 4, also on lines of 30 and 10
+        For Each EndX As Integer In {10, 30}
+            FigureTests.OpenRun("LINE handle=2A start=0,0,0 end=" & EndX & ",0,0" & vbLf & "LINE handle=2B start=0,10,0 end=10,10,0",
+                    "FigDrwMid" & vbLf & "ALL" & vbLf & vbLf & "Sampling" & vbLf & "3")
+            Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
+                Dim MidPln As Polyline = SupExtDatabase.ModelSpace(ActDbs, OpenMode.ForRead).Cast(Of ObjectId).
+                    Select(Function(O) O.GetObject(OpenMode.ForRead)).OfType(Of Polyline).Single
+                Dim MidPts As List(Of Point3d) = Vertex3dList.Points(GenFigures.GetData(MidPln))
+                Assert.Equal(If(EndX = 10, {0.0, 3.333, 6.667, 10.0}, {0.0, 6.667, 13.333, 20.0}), MidPts.Select(Function(P) Math.Round(P.X, 3)).ToArray)
+            End Using
+        Next
     End Sub
 
     <Fact>

@@ -42,6 +42,15 @@ Public Class LabelParcelTests
         OpenRun(CntDwg, "PlcSetElv" & vbLf & "50,0" & vbLf & "50,40" & vbLf & "110")
         Assert.Equal({110.0, 108.0, 106.0}, {SpineRun.Obj(Of Polyline)("2A").Elevation, SpineRun.Obj(Of Polyline)("2B").Elevation, SpineRun.Obj(Of Polyline)("2C").Elevation})
         Assert.Equal("2.00", CDbl(RegGetValue("TaltaZa", "PlcSetElv", "PrcInt", 0.0)).ToString("0.00"))
+        ' * Stepped by 0.2 from 50.6, the third contour is 51.0 and major
+        RegPutValue("TaltaZa", "PlcSetElv", "PrcDir", "Up")
+        OpenRun(CntDwg, "PlcSetElv" & vbLf & "Interval" & vbLf & "0.2" & vbLf & "50,40" & vbLf & "50,0" & vbLf & "50.6")
+        Assert.Equal({"CONTMIN", "CONTMIN", "CONTMAJ"}, {SpineRun.Obj(Of Polyline)("2C").Layer, SpineRun.Obj(Of Polyline)("2B").Layer, SpineRun.Obj(Of Polyline)("2A").Layer})
+        Assert.Equal(51.0, SpineRun.Obj(Of Polyline)("2A").Elevation, 9)
+        ' * An interval of 0 gives every contour the first elevation, on the minor layer
+        OpenRun(CntDwg, "PlcSetElv" & vbLf & "Interval" & vbLf & "0" & vbLf & "50,40" & vbLf & "50,0" & vbLf & "100")
+        Assert.Equal({100.0, 100.0, 100.0}, {SpineRun.Obj(Of Polyline)("2C").Elevation, SpineRun.Obj(Of Polyline)("2B").Elevation, SpineRun.Obj(Of Polyline)("2A").Elevation})
+        Assert.Equal({"CONTMIN", "CONTMIN", "CONTMIN"}, {SpineRun.Obj(Of Polyline)("2C").Layer, SpineRun.Obj(Of Polyline)("2B").Layer, SpineRun.Obj(Of Polyline)("2A").Layer})
     End Sub
 
     <Fact>
