@@ -118,6 +118,8 @@ Public Class GeneralCommand3Tests
         Assert.Equal(12.5, SpineRun.Obj(Of Polyline)("2A").Elevation)
         Assert.Equal(7.0, SpineRun.Obj(Of Polyline)("2B").Elevation)
         Assert.Equal(0.0, SpineRun.Obj(Of Polyline)("2C").Elevation)
+        ' * A drawing without any object data: the command ends quietly
+        Assert.DoesNotContain("Error", SpineRun.OpenRun("LWPOLYLINE handle=2C v=0,9 v=10,9", Lf("EntDatElv", "ALL", "", "")))
     End Sub
 
     <Fact>

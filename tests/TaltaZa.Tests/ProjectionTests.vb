@@ -239,7 +239,9 @@ Public Class ProjectionTests
         Dim DwgFil As String = Path.Combine(PubFol, "publish.dwg")
         ' * A road in Texas Central (US feet), near Austin
         File.WriteAllText(DwgFil, "HEADER CGEOCS=TX83-CF" & vbLf & "APPID name=DSMW_XDATA" & vbLf &
-                          "LWPOLYLINE v=3115000,10071000 v=3116000,10072000 layer=ROADS color=1" & vbLf)
+                          "LWPOLYLINE v=3115000,10071000 v=3116000,10072000 layer=ROADS color=1 x1001=DSMW_XDATA x1000=NAME¦Main" & vbLf &
+                          "LAYER name=SIGNS color=3 off=1" & vbLf & "BLOCK handle=50 name=SIGN" & vbLf & "LWPOLYLINE owner=50 v=0,0 v=10,0 v=10,10 closed=1" & vbLf &
+                          "INSERT block=SIGN position=3115500,10071500,0 layer=SIGNS" & vbLf)
         SpineRun.LoadTaltaZa()
         Run("OPEN " & DwgFil)
         ' * The file-node option is read back under the name it is saved under
@@ -259,6 +261,14 @@ Public Class ProjectionTests
         Assert.InRange(CrdLst(0)(0), -97.75, -97.73)
         Assert.InRange(CrdLst(0)(1), 30.26, 30.28)
         Assert.True(CrdLst(1)(0) > CrdLst(0)(0) AndAlso CrdLst(1)(1) > CrdLst(0)(1))
+        ' * The road's data goes in its balloon only: no table rows between the placemarks
+        Assert.DoesNotContain("<tr>", Text.RegularExpressions.Regex.Replace(KmlTxt, "<!\[CDATA\[.*?\]\]>", "", Text.RegularExpressions.RegexOptions.Singleline))
+        ' * Selected objects: the sign block on the layer that is off (not ticked) is left out, the road still written
+        Dim SelFil As String = Path.Combine(PubFol, "selected.kml")
+        Dim SelOut As String = Run("MapFilPub" & vbLf & "@OutKml=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsd=1" & vbLf & "@GeoSel" & vbLf & "ALL" & vbLf & vbLf & "@PrgFor" & vbLf &
+                                   "@KmlAsc=1" & vbLf & "@PrgFor" & vbLf & "@FilNam=" & SelFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
+        Assert.True(File.Exists(SelFil), SelOut)
+        Assert.Contains("<name>ROADS</name>", File.ReadAllText(SelFil))
         ' * Leaflet: a page with the map set on the drawing and the road drawn on it
         Dim HtmFil As String = Path.Combine(PubFol, "road.htm")
         Dim HtmOut As String = Run("MapFilPub" & vbLf & "@OutLea=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &

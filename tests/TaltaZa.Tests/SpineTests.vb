@@ -125,6 +125,12 @@ Public Class SpineTests
         End Using
         ' * The loop under an outer bound becomes a face; the colour record reaches the polylines after it
         Assert.Equal("Face Polyline3d* Polyline* Face", String.Join(" ", TypLst))
+        ' * A face set after a polyline: its three triangles are drawn beside the polyline (#3), not keyed by its id
+        OpenRun("", "@file=" & Path.Combine(Path.GetDirectoryName(IfcFil), "spine_faceset.ifc") & vbLf & "TestGM" & vbLf & "2")
+        CurDbs = Application.DocumentManager.MdiActiveDocument.Database
+        Using ActTrn As Transaction = CurDbs.TransactionManager.StartTransaction
+            Assert.Equal("Polyline Face Face Face", String.Join(" ", SupExtDatabase.ModelSpace(CurDbs, OpenMode.ForRead).Cast(Of ObjectId).Select(Function(EntOid) EntOid.GetObject(OpenMode.ForRead).GetType.Name)))
+        End Using
     End Sub
 
     <Fact>
