@@ -166,14 +166,14 @@ Public Module GenPanel
                                 CurGrp.DrawRectangle(Pen, Rect)
                             End Using
                         Case "S" ' Set pen colour & size
-                            Dim CurR As Byte = OpsLst(1)
-                            Dim CurG As Byte = OpsLst(2)
-                            Dim CurB As Byte = OpsLst(3)
-                            Dim CurA As Byte = OpsLst(4)
+                            Dim CurA As Byte = OpsLst(1)
+                            Dim CurR As Byte = OpsLst(2)
+                            Dim CurG As Byte = OpsLst(3)
+                            Dim CurB As Byte = OpsLst(4)
                             Dim CurS As Byte = OpsLst(5)
                             ' PenCol is module-level, so the colour of the last "S" entry carries
                             ' into the start of the next redraw.
-                            PenCol = Color.FromArgb(CurR, CurG, CurB, CurA)
+                            PenCol = Color.FromArgb(CurA, CurR, CurG, CurB)
                             CurPen.Dispose()
                             CurBrush.Dispose()
                             CurPen = New Pen(PenCol, CurS)
