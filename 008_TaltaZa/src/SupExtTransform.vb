@@ -70,7 +70,7 @@ Public Module SupExtTransform
                     'prelim Hatch outline
                     For ChkLoop As Integer = 0 To ChkEnt.NumberOfLoops - 1
                         Dim ChkObjLp As HatchLoop = ChkEnt.GetLoopAt(ChkLoop)
-                        If CBool(ChkObjLp.IsPolyline) Then
+                        If ChkObjLp.IsPolyline Then
                             'classic polyline boundary
                             For Each ChkVrtx As BulgeVertex In ChkObjLp.Polyline
                                 ' Boundary vertices are 2D, so Z comes from the hatch elevation.
@@ -94,7 +94,7 @@ Public Module SupExtTransform
                 End Using
             Case "AcDbMLeader"
                 Using ChkEnt As MLeader = ChkOid.GetObject(OpenMode.ForRead)
-                    If CBool(ChkEnt.GetLeaderIndexes().Count > 0) Then
+                    If ChkEnt.GetLeaderIndexes().Count > 0 Then
                         RtnLst.Add(ChkEnt.GetVertex(0, 0))
                     End If
                 End Using
@@ -169,7 +169,7 @@ Public Module SupExtTransform
                 Using ChkEnt As Polyline2d = ChkOid.GetObject(OpenMode.ForRead)
                     For Each ChkVrtxOid As ObjectId In ChkEnt
                         ' Erased vertices are skipped, so the list holds only live vertices.
-                        If Not CBool(ChkVrtxOid.IsErased) Then
+                        If Not ChkVrtxOid.IsErased Then
                             Using ChkVrtx As Vertex2d = ChkVrtxOid.GetObject(OpenMode.ForRead)
                                 RtnLst.Add(ChkVrtx.Position)
                             End Using
@@ -179,7 +179,7 @@ Public Module SupExtTransform
             Case "AcDb3dPolyline"
                 Using ChkEnt As Polyline3d = ChkOid.GetObject(OpenMode.ForRead)
                     For Each ChkVrtxOid As ObjectId In ChkEnt
-                        If Not CBool(ChkVrtxOid.IsErased) Then
+                        If Not ChkVrtxOid.IsErased Then
                             Using ChkVrtx As PolylineVertex3d = ChkVrtxOid.GetObject(OpenMode.ForRead)
                                 RtnLst.Add(ChkVrtx.Position)
                             End Using
@@ -205,12 +205,12 @@ Public Module SupExtTransform
                 Using ChkEnt As Spline = ChkOid.GetObject(OpenMode.ForRead)
                     ' Control points are used when present. Fit points are read only when there
                     ' are no control points.
-                    If CBool(ChkEnt.NumControlPoints > 0) Then
+                    If ChkEnt.NumControlPoints > 0 Then
                         For ChkPnt As Integer = 0 To ChkEnt.NumControlPoints - 1
                             RtnLst.Add(ChkEnt.GetControlPointAt(ChkPnt))
                         Next
                     Else
-                        If CBool(ChkEnt.NumFitPoints > 0) Then
+                        If ChkEnt.NumFitPoints > 0 Then
                             For ChkPnt As Integer = 0 To ChkEnt.NumFitPoints - 1
                                 RtnLst.Add(ChkEnt.GetFitPointAt(ChkPnt))
                             Next
@@ -440,7 +440,7 @@ Public Module SupExtTransform
                 Using ChkEnt As Polyline2d = ChkOid.GetObject(OpenMode.ForWrite)
                     Dim ChkCnt As Integer = 0
                     For Each ChkVrtxOid As ObjectId In ChkEnt
-                        If Not CBool(ChkVrtxOid.IsErased) Then
+                        If Not ChkVrtxOid.IsErased Then
                             Using ChkVrtx As Vertex2d = ChkVrtxOid.GetObject(OpenMode.ForWrite)
                                 ChkVrtx.Position = PntLst(ChkCnt)
                             End Using
@@ -455,7 +455,7 @@ Public Module SupExtTransform
                 Using ChkEnt As Polyline3d = ChkOid.GetObject(OpenMode.ForWrite)
                     Dim ChkCnt As Integer = 0
                     For Each ChkVrtxOid As ObjectId In ChkEnt
-                        If Not CBool(ChkVrtxOid.IsErased) Then
+                        If Not ChkVrtxOid.IsErased Then
                             Using ChkVrtx As PolylineVertex3d = ChkVrtxOid.GetObject(OpenMode.ForWrite)
                                 ChkVrtx.Position = PntLst(ChkCnt)
                             End Using
@@ -479,7 +479,7 @@ Public Module SupExtTransform
 
                     ' At a rotation of zero, the rotation formula gives these same vectors, so
                     ' this branch only skips the trig.
-                    If CBool(ChkEnt.Rotation = 0) Then
+                    If ChkEnt.Rotation = 0 Then
                         ChkV3dX = New Vector3d(ChkH, 0, 0)
                         ChkV3dY = New Vector3d(0, ChkW, 0)
                     Else
@@ -507,7 +507,7 @@ Public Module SupExtTransform
                 RtnBool = True
             Case "AcDbSpline"
                 Using ChkEnt As Spline = ChkOid.GetObject(OpenMode.ForWrite)
-                    If CBool(ChkEnt.NumControlPoints > 0) Then
+                    If ChkEnt.NumControlPoints > 0 Then
                         For ChkPnt As Integer = 0 To ChkEnt.NumControlPoints - 1
                             ChkEnt.SetControlPointAt(ChkPnt, PntLst(ChkPnt))
                         Next
