@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-' Defects seen when the built commands were tried as a new user would (issue 13, plug-in code): one
+' Defects seen when the built commands were tried as a new user would (plug-in code): one
 ' test per mend, each run through the command's real name in the host.
 
 Public Class DefectTests
