@@ -1,5 +1,5 @@
 ' Written for the build: the form's layout, from the controls that MapPublish.Designer.vb and
-' MapPublish.2.Designer.vb declare and that the handlers use.
+' MapPublish.Controls.Designer.vb declare and that the handlers use.
 Partial Class MapPublish
     Inherits System.Windows.Forms.Form
 

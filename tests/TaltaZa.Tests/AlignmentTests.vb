@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports TaltaZa
 
 ''' <summary>
-''' The alignment commands of AppCommand.3 by their real names: AliCmdUtils from the command line,
+''' The alignment commands of AppCommand by their real names: AliCmdUtils from the command line,
 ''' the alignment dialogs, and the transparent station/offset points SO2/SO3. The alignment A0 runs
 ''' east 100 then north 100 from station 1000, so right of it is south, then east.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-' The borehole (GEO) jobs of AppCommand.3: logs imported from and exported to a file, edited,
+' The borehole (GEO) jobs of AppCommand: logs imported from and exported to a file, edited,
 ' turned into points, strata columns and cylinders, zoomed to from a modeless list; strata
 ' definitions edited into the strata file.
 

@@ -5,7 +5,7 @@ Imports TaltaZa
 Imports WebServices
 
 ''' <summary>
-''' The PRJ commands of AppCommand.5 by their names, on a drawing in UTM zone 31 north (Paris
+''' The PRJ commands of AppCommand by their names, on a drawing in UTM zone 31 north (Paris
 ''' near 448000,5411000) and once without a system; the web services and the GPS receiver are
 ''' the stand-ins of stubs/WebServices.
 ''' </summary>

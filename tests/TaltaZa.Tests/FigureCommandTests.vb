@@ -4,7 +4,7 @@ Imports TaltaZa
 Imports DotNetSupp
 
 ''' <summary>
-''' The figure (FIG) commands of AppCommand.3 that FigCmdUtils, its Vertex class and the figure
+''' The figure (FIG) commands of AppCommand that FigCmdUtils, its Vertex class and the figure
 ''' dialogs carry, through their real names.
 ''' </summary>
 Public Class FigureCommandTests

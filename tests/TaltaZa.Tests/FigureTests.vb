@@ -6,7 +6,7 @@ Imports Teigha.Runtime
 Imports TaltaZa
 
 ' The figure (FIG) vertex edits of FigCmdUtils: area slide, break, close, audit and join, run in the
-' host with their prompts as AppCommand.3 calls them.
+' host with their prompts as AppCommand calls them.
 
 Public Class FigureTests
 

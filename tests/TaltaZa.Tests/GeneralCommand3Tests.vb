@@ -4,7 +4,7 @@ Imports Teigha.GraphicsInterface
 Imports TaltaZa
 
 ''' <summary>
-''' The general, entity-data, figure and image commands of AppCommand.3 and its Lisp function
+''' The general, entity-data, figure and image commands of AppCommand and its Lisp function
 ''' dsmw_maketin, run by their real names in the host.
 ''' </summary>
 Public Class GeneralCommand3Tests

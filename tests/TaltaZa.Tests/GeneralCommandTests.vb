@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-''' <summary>The general and map-file commands of AppCommand.6, run by their names in the host.</summary>
+''' <summary>The general and map-file commands of AppCommand, run by their names in the host.</summary>
 Public Class GeneralCommandTests
 
     Private Shared ReadOnly TstFol As String = Path.Combine(Path.GetTempPath, "taltaza_general")

@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-' The curve commands of AppCommand.6 run under their real names in the host (TaltaZa loaded behind
+' The curve commands of AppCommand run under their real names in the host (TaltaZa loaded behind
 ' its check), then the curve helpers they rest on.
 
 Public Class GeometryTests

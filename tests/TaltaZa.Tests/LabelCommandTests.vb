@@ -6,7 +6,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-' The label (LAB) commands of AppCommand.4 on the label block files shipped beside the add-in
+' The label (LAB) commands of AppCommand on the label block files shipped beside the add-in
 ' (Support\*.dwg), and the point compare, image link and image symbol commands beside them.
 
 Public Class LabelCommandTests

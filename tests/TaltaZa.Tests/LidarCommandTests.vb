@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-' The LiDAR commands of AppCommand.5 (SurLid*) by their command names, on small LAS files written
+' The LiDAR commands of AppCommand (SurLid*) by their command names, on small LAS files written
 ' here, and the surface dialogs SurDrpObj and SurMasPts.
 
 Public Class LidarCommandTests

@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports TaltaZa
 
 ''' <summary>
-''' Parcels (PAR) and contours (PLC) of AppCommand.4 through their command names: the parcel
+''' Parcels (PAR) and contours (PLC) of AppCommand through their command names: the parcel
 ''' manager, reports, legal descriptions, shapefiles and deed entry; contour deletion, elevation
 ''' change, index layers, labels, shapefiles and volumes.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports TaltaZa
 Imports DotNetSupp
 
 ''' <summary>
-''' The survey point commands of AppCommand.4 that PntCmdUtils carries, by their real names, on a
+''' The survey point commands of AppCommand that PntCmdUtils carries, by their real names, on a
 ''' drawing of four points (1 at 0,0,10 IP; 2 at 100,0,20 IP; 3 at 100,100,30 TREE; 4 at 0,100,40 TREE).
 ''' </summary>
 Public Class PointCommandTests

@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports TaltaZa
 
 ''' <summary>
-''' The point dialogs of AppCommand.4 that add, convert, draw, edit and exchange survey points,
+''' The point dialogs of AppCommand that add, convert, draw, edit and exchange survey points,
 ''' run by their command names and driven through their controls.
 ''' </summary>
 Public Class PointDialogTests

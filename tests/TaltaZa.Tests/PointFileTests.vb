@@ -2,7 +2,7 @@ Imports System.IO
 Imports TaltaZa
 
 ''' <summary>
-''' The point file, point group and point report dialogs of AppCommand.4, run by their command
+''' The point file, point group and point report dialogs of AppCommand, run by their command
 ''' names in the host: point text files read and written in column orders and delimiters.
 ''' </summary>
 Public Class PointFileTests

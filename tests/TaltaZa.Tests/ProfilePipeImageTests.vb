@@ -9,7 +9,7 @@ Imports WebServices
 
 ''' <summary>
 ''' Profiles (PRO), pipe networks (PIP), images (IMG) and the coordinate leader (LAB) of
-''' AppCommand.4 through their command names: profile graphs from a polyline, crossing objects
+''' AppCommand through their command names: profile graphs from a polyline, crossing objects
 ''' and a surface, grade labels and the profile export; networks converted from lines and blocks,
 ''' their pipes connected, listed and drawn in 3D, structures renamed; the thumbnail palette and
 ''' the WMS image.

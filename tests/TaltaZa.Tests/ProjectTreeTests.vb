@@ -5,7 +5,7 @@ Imports TaltaZa
 Imports WinApp = System.Windows.Forms.Application
 Imports WinFrm = System.Windows.Forms.Form
 
-' The other AppCommand.3 jobs: the project tree palette, the About box, parking
+' The other AppCommand jobs: the project tree palette, the About box, parking
 ' stalls, text along a curve, and entity data copied without the source's handle.
 
 Public Class ProjectTreeTests

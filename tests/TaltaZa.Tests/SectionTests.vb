@@ -4,7 +4,7 @@ Imports DotNetSupp
 Imports TaltaZa
 
 ''' <summary>
-''' The section commands of AppCommand.5 by their real names. The alignment Main runs east from
+''' The section commands of AppCommand by their real names. The alignment Main runs east from
 ''' 0,0 to 100,0 from station 1000, so right of it is south; the surface EG falls from 20 in the
 ''' north to 10 in the south with a low point of 12 at 50,0. Sample lines every 50 reach 20 left
 ''' and 30 right: E1, E3 and E4 at 1000, 1050 and 1100. The edge C1 rises from 11 to 31, C2 is flat at 13.

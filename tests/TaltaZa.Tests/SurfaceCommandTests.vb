@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-''' <summary>The SUR commands of AppCommand.5 that SurCmdUtils carries, through their real names.</summary>
+''' <summary>The SUR commands of AppCommand that SurCmdUtils carries, through their real names.</summary>
 Public Class SurfaceCommandTests
 
     ''' <summary>A surface block of 3D faces, each given as its three corners.</summary>

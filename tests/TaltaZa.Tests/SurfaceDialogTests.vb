@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TaltaZa
 
-' The surface dialogs of AppCommand.5 by their command names: TIN and grid surfaces made, rebuilt,
+' The surface dialogs of AppCommand by their command names: TIN and grid surfaces made, rebuilt,
 ' combined, contoured, coloured, reported, written and read as files, graded, padded, annotated
 ' and filled to a datum, and the LiDAR class-editing palette.
 
