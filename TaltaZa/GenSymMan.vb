@@ -122,7 +122,7 @@ Public Class GenSymMan
         Dim HSL As MsgBoxResult = MsgBox("Download Sample Symbol Library?" & vbCrLf & vbCrLf & "The drawing files will be extracted to the target" & vbCrLf & "folders, replacing existing files of the same name!", MsgBoxStyle.OkCancel, "TaltaZa Symbols")
         If HSL <> MsgBoxResult.Ok Then Exit Sub
 
-        Dim Ritz As String = "http://www.symbol-downloads.example/patches/symbols.zip"
+        Dim Ritz As String = "https://www.symbol-downloads.example/patches/symbols.zip"
         Dim Zfil As String = Path.GetTempPath & "symbols.zip"
         Dim Start As Date
 
@@ -132,7 +132,12 @@ Public Class GenSymMan
         EchoString(ActEdt, "DS> Downloading Library ... ", False)
         DoEvents()
 
-        My.Computer.Network.DownloadFile(Ritz, Zfil)
+        Try
+            My.Computer.Network.DownloadFile(Ritz, Zfil)
+        Catch ex As Exception
+            EchoString(ActEdt, "DS> Downloading Library ... " & ex.Message, True)
+            Exit Sub
+        End Try
         EchoString(ActEdt, "DS> Downloading Library ... " & Now.Subtract(Start).TotalSeconds.ToString("0.000 Seconds"), True)
         DoEvents()
 

@@ -152,8 +152,9 @@ Public Class GeneralCommandTests
         Directory.CreateDirectory(Path.Combine(SymFol, "TREES"))
         File.WriteAllText(Path.Combine(SymFol, "TREES", "oak.dwg"), "CIRCLE center=0,0,0 radius=1" & vbLf)
         File.WriteAllText(Path.Combine(SymFol, "TREES", "pine.dwg"), "CIRCLE center=0,0,0 radius=2" & vbLf)
-        ' * Only the local folder choice is driven; the sample library download is left alone
-        OpenRun("", "GenSymMan" & vbLf & "@file=" & SymFol & vbLf & "@FolSel")
+        ' * The sample library can't be downloaded here: the failure is told on the command line
+        Dim CmdOut As String = OpenRun("", "GenSymMan" & vbLf & "@file=" & SymFol & vbLf & "@FolSel" & vbLf & "@WebLod" & vbLf & "@OK")
+        Assert.Matches("DS> Downloading Library \.\.\. .+", CmdOut)
         Dim PalFrm As Windows.Forms.Form = Windows.Forms.Application.OpenForms("GenSymMan")
         Try
             Dim FilGrd As Windows.Forms.DataGridView = CType(PalFrm.Controls.Find("FilGrd", True).Single, Windows.Forms.DataGridView)
