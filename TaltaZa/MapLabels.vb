@@ -942,17 +942,20 @@ Public Module MapLabels
                         peo.AddAllowedClass(GetType(BlockReference), True)
                         Dim per As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(peo)
                         If per.Status = PromptStatus.OK Then
-                            Dim TagOid As ObjectId = per.ObjectId
-                            Dim BRef As BlockReference = TagOid.GetObject(OpenMode.ForRead)
-                            Dim BAtt As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(BRef)
-                            If BAtt.ContainsKey(AttTag) Then
-                                Dim OldVal As String = BAtt(AttTag)
-                                Dim NewVal As String = InputBox("Enter the desired tag value:", "TaltaZa", OldVal)
-                                If DotNetSupp.GenStrings.IsValid(NewVal) And NewVal <> OldVal Then
-                                    BAtt(AttTag) = NewVal
-                                    SupExtBlockRef.SetAttributes(BRef, BAtt)
+                            Using tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
+                                Dim TagOid As ObjectId = per.ObjectId
+                                Dim BRef As BlockReference = TagOid.GetObject(OpenMode.ForRead)
+                                Dim BAtt As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(BRef)
+                                If BAtt.ContainsKey(AttTag) Then
+                                    Dim OldVal As String = BAtt(AttTag)
+                                    Dim NewVal As String = InputBox("Enter the desired tag value:", "TaltaZa", OldVal)
+                                    If DotNetSupp.GenStrings.IsValid(NewVal) And NewVal <> OldVal Then
+                                        BAtt(AttTag) = NewVal
+                                        SupExtBlockRef.SetAttributes(BRef, BAtt)
+                                    End If
                                 End If
-                            End If
+                                tr.Commit()
+                            End Using
                         End If
 
                     Case "Find"
