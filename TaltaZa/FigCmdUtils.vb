@@ -241,6 +241,7 @@ Partial Module FigCmdUtils
         If SelOpt = "Distance" Then
 
             Dim PdoPns As New PromptDoubleOptions(vbCrLf & "DS> Break Distance:")
+            PdoPns.AllowZero = False
             Dim PdrPds As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(PdoPns)
             If PdrPds.Status <> PromptStatus.OK Then Exit Sub
 

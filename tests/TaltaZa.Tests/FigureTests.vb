@@ -74,6 +74,15 @@ Public Class FigureTests
     End Sub
 
     <Fact>
+    Public Sub BreakByDistanceAsksAgainForZeroDistance()
+        ' * A zero distance is refused at the prompt; 100 then breaks the 250 long figure in three
+        Dim RunOut As String = OpenRun("LWPOLYLINE handle=2A v=0,0 v=250,0",
+                                       "FigBrkOpt" & vbLf & "ALL" & vbLf & vbLf & "Distance" & vbLf & "0" & vbLf & "100")
+        Assert.Contains("Value must be nonzero.", RunOut)
+        Assert.Equal(3, Figures().Count)
+    End Sub
+
+    <Fact>
     Public Sub CloseStandardDropsRepeatedEndAndBuildingAddsSquareCorner()
         ' * Standard: a figure ending on its start point becomes closed without the repeated vertex
         OpenRun("POLYLINE3D handle=2A v=0,0,5 v=10,0,5 v=10,5,5 v=0,0,5",
