@@ -290,7 +290,7 @@ Public Class TinFile
 								ElvVal = EndianSingle(TnzBin.ReadSingle)	'elevation value
 								' Nodes whose elevation lies outside the header range are not
 								' added. Their file positions are kept so that every triangle
-								' touching one is dropped below.
+								' touching one is dropped below, and the later nodes renumbered.
 								If GenDouble.Between(GenSingle.ToDouble(ElvVal), _MinElv, _MaxElv) Then
 									_PntLst.Add(New Point3d(CinEas, CinNor, ElvVal))
 								Else
@@ -305,17 +305,17 @@ Public Class TinFile
 						With NxtBin
 							For TriIdx As Integer = 0 To NumTri - 1
 								' Vertex numbers in the file are 1-based. They are shifted to
-								' 0-based first, and then by the header base offset only after the
-								' exclusion check.
+								' 0-based first, and then by the header base offset and the count of
+								' excluded nodes before them only after the exclusion check.
 								CurTri.Id1 = CUInt(EndianInt32(.ReadInt32) - 1)	'first triangle vertex
 								CurTri.Id2 = CUInt(EndianInt32(.ReadInt32) - 1)	'second triangle vertex
 								CurTri.Id3 = CUInt(EndianInt32(.ReadInt32) - 1)	'third triangle vertex
 								If Not ExlNde.Contains(CInt(CurTri.Id1)) Then
 									If Not ExlNde.Contains(CInt(CurTri.Id2)) Then
 										If Not ExlNde.Contains(CInt(CurTri.Id3)) Then
-											CurTri.Id1 = CUInt(CurTri.Id1 - BasOff)
-											CurTri.Id2 = CUInt(CurTri.Id2 - BasOff)
-											CurTri.Id3 = CUInt(CurTri.Id3 - BasOff)
+											CurTri.Id1 = CUInt(CurTri.Id1 - BasOff - ExlNde.FindAll(Function(ExlIdx) ExlIdx < CurTri.Id1).Count)
+											CurTri.Id2 = CUInt(CurTri.Id2 - BasOff - ExlNde.FindAll(Function(ExlIdx) ExlIdx < CurTri.Id2).Count)
+											CurTri.Id3 = CUInt(CurTri.Id3 - BasOff - ExlNde.FindAll(Function(ExlIdx) ExlIdx < CurTri.Id3).Count)
 											' Swapping the first and third vertex reverses the
 											' winding of every imported triangle.
 											GenSystem.SwapWith(CurTri.Id1, CurTri.Id3)

@@ -139,6 +139,23 @@ Public Class SurfaceTests
     End Sub
 
     <Fact>
+    Public Sub AdfSurfaceKeepsTheTrianglesOnTheirNodesPastAnExcludedOne()
+        Dim AdfFol As String = TmpFile("")
+        Directory.CreateDirectory(AdfFol)
+        ' * Big-endian ArcInfo TIN: four nodes, the second above the header's range 0..100; triangles 1-2-3 and 1-3-4
+        Dim AdfWrt = Sub(FilNam As String, ValAry As Object()) File.WriteAllBytes(Path.Combine(AdfFol, FilNam), ValAry.SelectMany(Function(CurVal) CType(BitConverter.GetBytes(CurVal), Byte()).Reverse).ToArray)
+        AdfWrt("tdenv.adf", {4, 2, 0, 0, 0, 0, 0, 0.0F, 100.0F, 0, 0.0, 0.0, 10.0, 10.0, 0.0, 0.0, 0.0, 0.0})
+        AdfWrt("tnxy.adf", {0.0, 0.0, 5.0, 5.0, 10.0, 0.0, 0.0, 10.0})
+        AdfWrt("tnz.adf", {10.0F, 999.0F, 20.0F, 30.0F})
+        AdfWrt("tnod.adf", {1, 2, 3, 1, 3, 4})
+        Dim InpTin As New TinFile With {.EchoOutput = False}
+        InpTin.Import(Path.Combine(AdfFol, "tnxy.adf"), False)
+        Assert.Equal(3, InpTin.PointCount)
+        Dim AdfTri As TinSupport.TinTriangle = InpTin.Triangles.Single
+        Assert.Equal({30.0, 20.0, 10.0}, {AdfTri.Id1, AdfTri.Id2, AdfTri.Id3}.Select(Function(PntNum) InpTin.Points()(CInt(PntNum)).Z))
+    End Sub
+
+    <Fact>
     Public Sub LasFileWrittenThenReadPointByPoint()
         Dim LasFil As String = TmpFile(".las")
         Using LasWtr As New LidarWriter
