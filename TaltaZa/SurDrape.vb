@@ -206,6 +206,9 @@ Partial Public Class SurDrape
         ' The interval box and its pick button matter only in spacing mode.
         IntVal.Enabled = IntSpc.Checked
         IntPik.Enabled = IntSpc.Checked
+        ' Resampled points come from the flattened object and have no heights of their own, so
+        ' keeping the existing heights is switched off.
+        If IntSpc.Checked And VerExi.Checked Then VerNon.Checked = True
     End Sub
 
     Private Sub VerOpt_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerNon.CheckedChanged, VerCon.CheckedChanged, VerExi.CheckedChanged

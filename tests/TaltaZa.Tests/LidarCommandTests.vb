@@ -283,6 +283,13 @@ Public Class LidarCommandTests
     End Sub
 
     <Fact>
+    Public Sub SurDrpObjSpacingTurnsOffKeepingTheVertexHeights()
+        ' * Resampled points come from the flattened object, so they have no heights of their own to keep
+        SpineRun.OpenRun(PlnSur, Lf("SurDrpObj", "@VerExi=1", "@IntSpc=1", "@Cancel"))
+        Assert.Equal("False", CStr(DotNetSupp.GenRegistry.RegGetValue("TaltaZa", "SurDrpObj", "VerExi", "")))
+    End Sub
+
+    <Fact>
     Public Sub SurMasPtsBuildsTheSurfaceOfTheKeptPoints()
         ' * Ground on the plane z = 100 + x / 2, a building point and a ground point too high for the elevation filter
         Dim LasFil As String = LasFile("mas.las", "0,0,100,2", "20,0,110,2", "20,20,110,2", "0,20,100,2", "10,10,200,6", "10,5,500,2")
