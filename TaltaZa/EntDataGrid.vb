@@ -181,9 +181,11 @@ Public Class EntDataGrid
                 ' are deselected. The value in column 0 of each match is collected so the matching
                 ' objects can also be selected and highlighted in the drawing.
                 Dim SelLst As New List(Of String)
+                ' The cells are copied first because deselecting one shrinks SelectedCells.
+                Dim CelLst As List(Of DataGridViewCell) = WrkGrd.SelectedCells.Cast(Of DataGridViewCell).ToList
                 For I As Integer = 0 To CelCnt - 1
-                    Dim R As Integer = WrkGrd.SelectedCells(I).RowIndex
-                    Dim C As Integer = WrkGrd.SelectedCells(I).ColumnIndex
+                    Dim R As Integer = CelLst(I).RowIndex
+                    Dim C As Integer = CelLst(I).ColumnIndex
                     Dim Val As String = WrkGrd.Item(C, R).Value
                     If ValOne.Text.ToUpper.Equals(Val.ToUpper) = True Then
                         WrkGrd.Item(C, R).Selected = True

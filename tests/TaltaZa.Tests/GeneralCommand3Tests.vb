@@ -130,6 +130,14 @@ Public Class GeneralCommand3Tests
     End Sub
 
     <Fact>
+    Public Sub EntDatManSelectContentOnAColumnSelectsTheObjectOfTheMatchingCell()
+        ' * The whole LANES column selected: only the cell holding 3 stays, and its object is selected
+        Dim CmdOut As String = SpineRun.OpenRun(LotDwg, Lf("EntDatMan", "@FldLst=LANES", "@ActLst=Select Content", "@ValOne=3", "@CmdBeg", "@Accept"))
+        Assert.DoesNotContain("Error", CmdOut)
+        Assert.Equal({SpineRun.Obj(Of Entity)("2B").ObjectId}, Application.DocumentManager.MdiActiveDocument.Editor.SelectImplied().Value.GetObjectIds())
+    End Sub
+
+    <Fact>
     Public Sub EntDatLabLabelsTheCentroidsOfClosedObjectsFromTheTemplate()
         SpineRun.OpenRun(LotDwg, Lf("EntDatLab", "@LabMth=Centroids", "@DatTpl=Name [NAME]", "@Accept", "ALL", "", ""))
         Dim LabLst As List(Of MText) = Ents(Of MText)()
