@@ -77,8 +77,7 @@ Public Module SupExtObjectId
     Dim RetVal As ObjectId = ObjectId.Null
     If TypeOf ChkObj Is Handle Then
       Dim HndObj As Handle = ChkObj
-      Dim TmpOid = ActDbs.GetObjectId(False, HndObj, 0)
-      RetVal = TmpOid
+      ActDbs.TryGetObjectId(HndObj, RetVal)
     ElseIf TypeOf ChkObj Is Integer Then
       RetVal = New ObjectId(New IntPtr(CInt(ChkObj)))
     ElseIf TypeOf ChkObj Is String AndAlso ChkObj.ToString.IsValid Then
