@@ -970,6 +970,8 @@ Public Module Project
                 KeyIdx = PrjStr.IndexOf("EPSG", KeyIdx)
                 If KeyIdx > -1 Then
                     Dim KeyEnd As Integer = PrjStr.IndexOf("]", KeyIdx)
+                    ' An EPSG with no closing bracket after it (a proj-style init string) ends the search.
+                    If KeyEnd < 0 Then Exit Do
 
                     ' Stops one character short of the closing bracket so the trailing quote is
                     ' dropped. For example, AUTHORITY["EPSG","26915"] yields EPSG","26915, which

@@ -40,6 +40,14 @@ Public Class ProjectionTests
     End Sub
 
     <Fact>
+    Public Sub ProjStringSidecarWithEpsgAndNoBracketGivesNoCode()
+        Dim PtsFil As String = Path.Combine(Path.GetTempPath, "taltaza_proj_init.xyz")
+        File.WriteAllText(Path.ChangeExtension(PtsFil, ".prj"), "+proj=utm +zone=15 +datum=NAD83 +units=m +init=epsg:26915")
+        ' * Nothing here names a known system: no code, and no exception
+        Assert.Equal("", Project.FindProjection(PtsFil))
+    End Sub
+
+    <Fact>
     Public Sub ShapefileWrittenThenRead()
         Dim ShpPth As String = Path.Combine(Path.GetTempPath, "taltaza_lines.shp")
         Dim FldLst As New List(Of DotNetSupp.GenDataTable.DataField) From {
