@@ -152,6 +152,7 @@ Module ParCmdUtils
                         Else
                             ' Failed polylines are coloured with index 1 and highlighted. They are
                             ' collected to be moved to the top of the draw order and reported.
+                            If Not pllCur.IsWriteEnabled Then pllCur.UpgradeOpen()
                             pllCur.ColorIndex = 1
                             pllCur.Highlight()
                             idsObj.Add(idnCur)
@@ -761,11 +762,11 @@ Module ParCmdUtils
                                         Next
 
                                         'Join Lines
-                                        Dim entLin As Entity = CType(lstJoi(0).GetObject(OpenMode.ForRead), Entity)
+                                        Dim entLin As Entity = CType(lstJoi(0).GetObject(OpenMode.ForWrite), Entity)
                                         lstJoi.RemoveAt(0)
                                         Dim lstLin As List(Of Entity) = New List(Of Entity)
                                         For Each idnLin As ObjectId In lstJoi
-                                            lstLin.Add(CType(idnLin.GetObject(OpenMode.ForRead), Entity))
+                                            lstLin.Add(CType(idnLin.GetObject(OpenMode.ForWrite), Entity))
                                         Next
                                         Dim intJoi As IntegerCollection =
                                             entLin.JoinEntities(lstLin.ToArray())
