@@ -102,8 +102,8 @@ Partial Public Class PntEditClusters
             ' Work on a copy, because clustering removes items and TotLst is needed intact for
             ' Accept.
             Dim LocLst As New List(Of SurveyPoint)(TotLst.ToArray)
+            WrkGrd.Rows.Clear()
             If LocLst.Count > 0 Then
-                WrkGrd.Rows.Clear()
                 WrkGrd.SuspendLayout()
                 '*** Set Next Point
                 Dim NxtPnt As Integer = Points.GetNext
