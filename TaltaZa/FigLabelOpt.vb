@@ -252,7 +252,7 @@ Public Class FigLabelOpt
 #End Region
     Private Sub RngBld_Click(sender As Object, e As EventArgs) Handles RngBld.Click
         If MinVal.Text.Length > 0 AndAlso MaxVal.Text.Length > 0 Then
-            If IsNumeric(MinVal.Text) AndAlso IsNumeric(MaxVal.Text) Then
+            If IsNumeric(MinVal.Text) AndAlso IsNumeric(MaxVal.Text) AndAlso ToDouble(IntVal.Text) <> 0 Then
                 WrkGrd.Rows.Clear()
                 Dim StrVal As Double = ToDouble(MinVal.Text)
                 Dim EndVal As Double = ToDouble(MaxVal.Text)

@@ -210,6 +210,12 @@ Public Class FigureCommandTests
     End Sub
 
     <Fact>
+    Public Sub LabelOverrulesRangeOfZeroIntervalBuildsNothing()
+        Dim RunOut As String = OpenRun(FigDwg, "FigLabInf|@IntVal=0|@RngBld|@IntVal=5.0|@Cancel")
+        Assert.DoesNotContain("Error:", RunOut)
+    End Sub
+
+    <Fact>
     Public Sub MarkElevationCrossingsWithDots()
         OpenRun("POLYLINE3D handle=2A v=10,10,5 v=20,10,15 v=30,10,5" & vbLf & "POLYLINE3D handle=2B v=30,10,5 v=30,30,5 v=10,30,25",
                 "FigMrkOpt|ALL||Type|Dot|300|FigMrkOpt|ALL||Elevation|10")
