@@ -73,11 +73,13 @@ Public Class PntAddObjects
               PntLst.AddRange(ObjLst.ToArray)
 
             ElseIf PrcEnd.Checked = True Then
-              ' The implicit cast depends on Option Strict Off. The entity must derive from Curve
-              ' for StartPoint and EndPoint to be read.
-              Dim Crv As Curve = Ent                                                ' Cast entity as a curve type
-              PntLst.Add(Crv.StartPoint)
-              PntLst.Add(Crv.EndPoint)
+              ' Only an entity that derives from Curve has StartPoint and EndPoint; the others
+              ' (block inserts, points, 3D faces, multilines) give no end points.
+              Dim Crv As Curve = TryCast(Ent, Curve)                                ' Cast entity as a curve type
+              If Crv IsNot Nothing Then
+                PntLst.Add(Crv.StartPoint)
+                PntLst.Add(Crv.EndPoint)
+              End If
 
             ElseIf PrcGeo.Checked = True Then
               PntLst.Add(SupExtExtents3d.Center(Ent.GeometricExtents))

@@ -22,4 +22,14 @@ Public Class PointAddObjectsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PntAddObjEndPointsTakeTheLineAndPassAPointObject()
+        OpenRun("LINE handle=2A start=0,0,0 end=30,0,0" & vbLf & "POINT handle=2B position=5,5,0",
+            "PntAddObj" & vbLf & "@PtsAlo=1" & vbLf & "@PtsInt=0" & vbLf & "@PrcVtx=0" & vbLf & "@PrcEnd=1" & vbLf & "@PrcGeo=0" & vbLf &
+            "@BegNum=1" & vbLf & "@IntNum=1" & vbLf & "@PntDes=EP" & vbLf & "@ObjSel" & vbLf & "#2A #2B" & vbLf & vbLf & "@Accept")
+        Using ActTrn As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
+            Assert.Equal({0.0, 30.0}, Points.GetAll.Select(Function(CurPnt) Math.Round(CurPnt.Location.X, 6)).OrderBy(Function(PntX) PntX))
+        End Using
+    End Sub
+
 End Class
