@@ -308,8 +308,9 @@ Partial Friend Module FigCmdUtils
                         ' The pick's segment parameter decides which vertex moves. The one nearer
                         ' the pick becomes intBeg and is moved, and the other stays fixed.
                         ' Example: 2.3 moves vertex 2 and keeps 3, 2.7 moves vertex 3 and keeps 2,
-                        ' and exactly 2.0 moves vertex 2 and keeps vertex 1.
-                        If dblFrc = 0 Then
+                        ' and exactly 2.0 moves vertex 2 and keeps vertex 1. At exactly 0 the first
+                        ' vertex moves and vertex 1 stays, as there is no vertex before it.
+                        If dblFrc = 0 AndAlso dblSeg > 0 Then
                             intBeg = CInt(Fix(dblSeg) - 0) ' Beg
                             intEnd = CInt(Fix(dblSeg) - 1) ' End
                         ElseIf dblFrc < 0.5 Then

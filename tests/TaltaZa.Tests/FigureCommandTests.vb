@@ -268,8 +268,10 @@ Public Class FigureCommandTests
     <Fact>
     Public Sub SegmentAdjustToThreeDDistanceAlongGradeAndFlatRefused()
         ' * The pick is 5/8 along the grade in plan (3D nearest point 2/5 along): its end vertex moves
-        Dim RunOut As String = OpenRun(SegDwg, "FigSegAdj|35,0|Distance|100|FigSegAdj|45,10|Elevation")
+        Dim RunOut As String = OpenRun(SegDwg, "FigSegAdj|35,0|Distance|100|FigSegAdj|45,10|Elevation|FigSegAdj|10,0|Distance|50")
         Near(New Point3d(90, 0, 60), Vtx("2A")(1))
+        ' * A pick on the first vertex moves it, vertex 1 stays
+        Near(New Point3d(50, 0, 30), Vtx("2A")(0))
         Assert.Contains("DS> Flat Segment, Elevation Option Not Applicable !!!", RunOut)
     End Sub
 
