@@ -13,6 +13,8 @@ Partial Module FigCmdUtils
         SupExtEditor.DrawClear(SupExtEditor.ActEdt)
 
         Dim PneEnt As New PromptEntityOptions(vbCrLf & "Select Segment:")
+        PneEnt.SetRejectMessage(vbCrLf & "DS> Selection Error !")
+        PneEnt.AddAllowedClass(GetType(Curve), False)
         Dim PerEnt As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(PneEnt)
         If PerEnt.Status <> PromptStatus.OK Then Exit Sub
 

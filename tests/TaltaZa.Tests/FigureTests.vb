@@ -48,6 +48,8 @@ Public Class FigureTests
         ' * An open figure is refused
         RunOut = OpenRun("LWPOLYLINE handle=2A v=0,0 v=100,0 v=100,50", "FigAreSld" & vbLf & "100,25")
         Assert.Contains("DS> Selected Object Is Not Closed !!!", RunOut)
+        ' * Text is refused at the pick
+        Assert.Contains("DS> Selection Error !", OpenRun("TEXT handle=30 position=50,25 height=2 text=LotA", "FigAreSld" & vbLf & "50,25" & vbLf))
     End Sub
 
     <Fact>
