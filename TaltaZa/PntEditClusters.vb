@@ -158,7 +158,7 @@ Partial Public Class PntEditClusters
                             End If
                         End If
                         '*** Update Coordinates and Elevation
-                        Dim TmpExt As New Extents3D
+                        Dim TmpExt As New Extents3D(TmpLst(0).Location, TmpLst(0).Location)
                         For Each Item As SurveyPoint In TmpLst : TmpExt.AddPoint(Item.Location) : Next
                         ' This is the middle of the bounding box, not the mean. For X values 0, 1
                         ' and 10 it gives 5, not 3.67.
