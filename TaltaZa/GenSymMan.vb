@@ -26,7 +26,7 @@ Public Class GenSymMan
 
         If ProductType(ActEdt) = ProductEnum.IntelliCAD Then
             SymFil = SymFil.Replace("\", "/")
-            SendCommand(ActEdt, "_-Insert " & SymFil & " ", False, True, True)
+            SendCommand(ActEdt, "_-Insert " & InQuotes(SymFil, """") & " ", False, True, True)
         Else
             SendCommand(ActEdt, "_-Insert" & vbCr & SymFil & vbCr, False, True, True)
         End If
