@@ -246,13 +246,14 @@ Public Module Project
 
                 End Using
             Catch ex As Exception
-
+                ' Nothing is committed, so the drawing keeps its old geolocation.
+                Return IsSet
             End Try
 
             cTrn.Commit()
         End Using
-        ' Returns True whenever the transaction commits, including when one of the steps above
-        ' threw.
+        ' Returns True whenever the transaction commits, including when the old geolocation
+        ' object could not be erased.
         IsSet = True
 
 
