@@ -635,7 +635,8 @@ Public Class EntDataGrid
     ''' then tagged "*".
     ''' </summary>
     Private Sub ColDel_Click(sender As Object, e As EventArgs) Handles ColDel.Click
-        If WrkGrd.ColumnCount > 0 AndAlso FldLst.SelectedIndex > -1 Then
+        ' The handle column cannot be deleted.
+        If WrkGrd.ColumnCount > 0 AndAlso FldLst.SelectedIndex > -1 AndAlso FldLst.Text.ToUpper.Equals(HndStr.ToUpper) = False Then
             Dim Str As String = FldLst.Text
             EntityData.FieldDelete(TblNam.Text, Str, OidLst)
             WrkGrd.Columns.Remove(Str)

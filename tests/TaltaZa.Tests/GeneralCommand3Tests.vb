@@ -130,6 +130,12 @@ Public Class GeneralCommand3Tests
     End Sub
 
     <Fact>
+    Public Sub EntDatManKeepsTheHandleColumnWhenAskedToDeleteIt()
+        SpineRun.OpenRun(LotDwg, Lf("EntDatMan", "@FldLst=Handle", "@ColDel", "@WrkGrd[1,LANES]=4", "@Accept"))
+        Assert.Equal("4", Fields("2B")("LANES"))
+    End Sub
+
+    <Fact>
     Public Sub EntDatManSelectContentOnAColumnSelectsTheObjectOfTheMatchingCell()
         ' * The whole LANES column selected: only the cell holding 3 stays, and its object is selected
         Dim CmdOut As String = SpineRun.OpenRun(LotDwg, Lf("EntDatMan", "@FldLst=LANES", "@ActLst=Select Content", "@ValOne=3", "@CmdBeg", "@Accept"))
