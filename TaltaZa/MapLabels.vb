@@ -1922,10 +1922,11 @@ Public Module MapLabels
                         Dim LabTxt As String = Attr1(AttTag)
                         ' StartsWith is case sensitive, so a tag typed "c5" does not count toward
                         ' the C numbers.
-                        If LabTxt.StartsWith(TblTyp) Then
-                            ' The text after the one-letter prefix must convert with CInt. "C12"
-                            ' yields 12.
-                            LabVal = Math.Max(LabVal, CInt(LabTxt.Substring(1)))
+                        Dim TagNum As Integer
+                        If LabTxt.StartsWith(TblTyp) AndAlso Integer.TryParse(LabTxt.Substring(1), TagNum) Then
+                            ' The text after the one-letter prefix counts only when it is a whole
+                            ' number. "C12" yields 12; "CX" is passed over.
+                            LabVal = Math.Max(LabVal, TagNum)
                         End If
                     End If
                 Next

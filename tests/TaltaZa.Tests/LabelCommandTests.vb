@@ -185,6 +185,14 @@ Public Class LabelCommandTests
     End Sub
 
     <Fact>
+    Public Sub LabCrvTblNumbersOnPastATagWhoseTextIsNotANumber()
+        RunLab("BLOCK handle=10 name=LabTagBlk" & vbLf & "ATTDEF owner=10 tag=TAGATT prompt=Tag text=TAG position=0,0,0 height=1" & vbLf &
+               "INSERT handle=3A block=LabTagBlk position=0,-5" & vbLf & "ATTRIB owner=3A tag=TAGATT text=CX position=0,-5,0 height=1" & vbLf &
+               "INSERT handle=3B block=LabTagBlk position=0,-8" & vbLf & "ATTRIB owner=3B tag=TAGATT text=C4 position=0,-8,0 height=1" & vbLf & TagDwg, "LabCrvTbl|Add|51.4142,1.4142||")
+        Assert.Equal({"CX", "C4", "C5"}, Tags().Select(Function(BlkRef) Atts(BlkRef)("TAGATT")).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub LabLinObjLabelsLongSidesTagsShortOnesAndLabelsTheArea()
         RunLab("LWPOLYLINE handle=2A v=0,0 v=40,0 v=40,30,0.41421356 v=10,60 v=0,60 v=0,2 closed=1", "LabLinObj|#2A|")
         Dim LabLst As List(Of BlockReference) = Ents(Of BlockReference)()
