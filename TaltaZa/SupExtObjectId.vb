@@ -81,13 +81,13 @@ Public Module SupExtObjectId
     ElseIf TypeOf ChkObj Is Integer Then
       RetVal = New ObjectId(New IntPtr(CInt(ChkObj)))
     ElseIf TypeOf ChkObj Is String AndAlso ChkObj.ToString.IsValid Then
-      ' The parse width follows the editor's bit depth; any other depth leaves the result Null.
+      ' Handles are 64-bit at either bit depth; text that is not hex, or any other depth, leaves
+      ' the result Null.
+      Dim TmpInt As Long
       If SupExtEditor.BitDepth(ActEdt) = 32 Then
-        Dim TmpInt = Integer.Parse(ChkObj.ToString.Replace("'", ""), System.Globalization.NumberStyles.HexNumber)
-        ActDbs.TryGetObjectId(New Handle(TmpInt), RetVal)
+        If Long.TryParse(ChkObj.ToString.Replace("'", ""), System.Globalization.NumberStyles.HexNumber, Nothing, TmpInt) Then ActDbs.TryGetObjectId(New Handle(TmpInt), RetVal)
       ElseIf SupExtEditor.BitDepth(ActEdt) = 64 Then
-        Dim TmpInt = Long.Parse(ChkObj.ToString.Replace("'", ""), System.Globalization.NumberStyles.HexNumber)
-        ActDbs.TryGetObjectId(New Handle(TmpInt), RetVal)
+        If Long.TryParse(ChkObj.ToString.Replace("'", ""), System.Globalization.NumberStyles.HexNumber, Nothing, TmpInt) Then ActDbs.TryGetObjectId(New Handle(TmpInt), RetVal)
       End If
     End If
     Return RetVal

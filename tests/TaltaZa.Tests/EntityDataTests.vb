@@ -90,6 +90,13 @@ Public Class EntityDataTests
     End Sub
 
     <Fact>
+    Public Sub HandleTextThatIsNotHexGivesTheNullId()
+        OpenDrawing("LINE handle=2A start=0,0 end=10,0")
+        Assert.Equal(Oid("2A"), SupExtObjectId.ObjMix2Oid("2A"))
+        Assert.Equal(ObjectId.Null, SupExtObjectId.ObjMix2Oid("XYZ"))
+    End Sub
+
+    <Fact>
     Public Sub BreakGivesEveryPieceTheData()
         OpenDrawing("LINE handle=2A start=0,0 end=10,0 x1001=DSMW_XDATA x1000=NAME¦Main" & vbLf & "POINT handle=2B position=5,5")
         Run("EntDatBrk" & vbLf & "#2A" & vbLf & "3,1" & vbLf & "6,-1")
