@@ -1836,7 +1836,7 @@ Public Module SurLidarUtils
                                                         ' rgb array. A point with every element at zero has
                                                         ' no colour and falls back to being coloured by its
                                                         ' class.
-                                                        If rgbasc(0) + rgbasc(1) + rgbasc(2) + rgbasc(3) > 0 Then
+                                                        If CLng(rgbasc(0)) + rgbasc(1) + rgbasc(2) + rgbasc(3) > 0 Then
                                                             ' After scaling, a channel can still be exactly 256,
                                                             ' because 256 is not above the threshold. Clamping
                                                             ' to 255 keeps FromArgb within its 0-255 range.

@@ -188,6 +188,18 @@ Public Class LidarCommandTests
     End Sub
 
     <Fact>
+    Public Sub SurLidPltTakesPointsWithALargeNearInfrared()
+        ' * Point format 8 (LAS 1.4) keeps the near infrared in rgb(3); the LidarWriter writes format 2 only
+        Dim LasFil As String = TmpFile("nir.las"), LasZip As New LASzip.Net.laszip
+        LasZip.header.version_minor = 4 : LasZip.header.point_data_format = 8
+        Assert.Equal(0, LasZip.open_writer(LasFil, False))
+        LasZip.set_coordinates({5.0, 5.0, 10.0})
+        LasZip.point.classification = 2 : LasZip.point.rgb = {65280US, 0US, 0US, 65535US}
+        LasZip.write_point() : LasZip.update_inventory() : LasZip.close_writer()
+        Assert.Contains("DS> Plotting (1 Points) ... ", SpineRun.OpenRun("", Lf("SurLidPlt", "@Yes", "@file=" & LasFil, "2", "-1,-1", "20,20")))
+    End Sub
+
+    <Fact>
     Public Sub SurLidPrjProjectsTheFileToTheTargetSystem()
         Dim LasFil As String = LasFile("prj.las", "-97.74,30.27,150,2", "-97.73,30.28,160,6")
         SpineRun.OpenRun("", Lf("SurLidPrj", "@file=" & LasFil, "LL84", "TX83-CF"))
