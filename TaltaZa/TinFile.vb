@@ -1185,8 +1185,8 @@ Public Class TinFile
 										Vtx2 = .ReadInt16
 								End Select
 								CurEdg = Nothing
-								CurEdg.Id1 = CUInt(Vtx1)
-								CurEdg.Id2 = CUInt(Vtx2)
+								CurEdg.Id1 = CUInt(Vtx1 - 1)
+								CurEdg.Id2 = CUInt(Vtx2 - 1)
 								_EdgLst.Add(CurEdg)
 							Next EdgIdx
 							'extra records
@@ -1822,7 +1822,7 @@ Public Class TinFile
 				Using XmlTxt As New IO.StreamWriter(FilNam, False, Text.Encoding.Default)
 					XmlTxt.WriteLine("<?xml version='1.0'?>")
 					XmlTxt.WriteLine("<LandXML xmlns='http://www.landxml.org/schema/LandXML-1.2' xmlns:xsi='http://www.w3.org/2001/XMLSchema-instance' xsi:schemaLocation='http://www.landxml.org/schema/LandXML-1.2 http://www.landxml.org/schema/LandXML-1.2/LandXML-1.2.xsd' date='2020-06-29' time='18:14:22' version='1.2' language='English' readOnly='false'>")
-					XmlTxt.WriteLine("  <Project name='" & IO.Path.GetFileNameWithoutExtension(FilNam) & "'/>")
+					XmlTxt.WriteLine("  <Project name='" & MarkupScan(IO.Path.GetFileNameWithoutExtension(FilNam)) & "'/>")
 					' A Units element is written only for positive unit values. Values other than
 					' 2 and 6 produce an empty Units element.
 					If _InsUni > 0 Then
@@ -1837,7 +1837,7 @@ Public Class TinFile
 					End If
 					XmlTxt.WriteLine("  <Application name='TaltaZa' version='" & My.Application.Info.Version.ToString & "' manufacturer='AlreMex LLC' manufacturerURL='www.alremex.com'/>")
 					XmlTxt.WriteLine("  <Surfaces>")
-					XmlTxt.WriteLine("    <Surface name=" & InQuotes(IO.Path.GetFileNameWithoutExtension(FilNam), """") & " desc=" & InQuotes(_DesStr, """") & ">")
+					XmlTxt.WriteLine("    <Surface name=" & InQuotes(MarkupScan(IO.Path.GetFileNameWithoutExtension(FilNam)), """") & " desc=" & InQuotes(MarkupScan(_DesStr), """") & ">")
 					XmlTxt.WriteLine("      <Definition surfType=" & InQuotes("TIN", """") & ">")
 					XmlTxt.WriteLine("        <Pnts>")
 					For PntIdx As Long = 0 To _PntLst.Count - 1

@@ -126,7 +126,7 @@ Public Class SurfaceTests
             InpTin.Import(SurFil, False)
             Assert.Equal(25, InpTin.PointCount)
             Assert.Equal(TriLst.Count, InpTin.Triangles.Count)
-            If FilExt = ".net" Then Assert.Equal(OutTin.Edges, InpTin.Edges)
+            If FilExt = ".net" OrElse FilExt = ".ttm" Then Assert.Equal(OutTin.Edges, InpTin.Edges)
             ' * Each triangle comes back with the same corners (to the file's precision; .net gives them anticlockwise from its edges)
             Dim OldPnt As List(Of Point3d) = OutTin.Points, NewPnt As List(Of Point3d) = InpTin.Points
             For TriNum As Integer = 0 To TriLst.Count - 1
@@ -136,6 +136,20 @@ Public Class SurfaceTests
             Next
             File.Delete(SurFil)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub LandXmlFileWithMarkupInItsNameAndDescriptionReadsBack()
+        SpineRun.LoadTaltaZa()
+        Dim OutTin As New TinFile With {.EchoOutput = False, .Description = "Cut & ""Fill"" <A>", .Points = PlanePoints(),
+                                        .Triangles = New List(Of TinSupport.TinTriangle) From {New TinSupport.TinTriangle With {.Id1 = 0, .Id2 = 1, .Id3 = 5}}}
+        Dim SurFil As String = TmpFile(" R&D's.xml")
+        Assert.True(OutTin.Export(SurFil))
+        Dim InpTin As New TinFile With {.EchoOutput = False}
+        InpTin.Import(SurFil, False)
+        Assert.Equal(25, InpTin.PointCount)
+        Assert.Single(InpTin.Triangles)
+        File.Delete(SurFil)
     End Sub
 
     <Fact>
