@@ -70,7 +70,7 @@ Public Class ImgSymReport
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "VerSpl", VerSpl.Panel1.Width)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "PrvWid", PrvWid.Text)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "PrvBas", PrvBas.Checked)
-        GenRegistry.RegPutValue("TaltaZa", ObjKey, "PreLnk", PrvLnk.Checked)
+        GenRegistry.RegPutValue("TaltaZa", ObjKey, "PrvLnk", PrvLnk.Checked)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "PrvTog", PrvTog.Checked)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "NamTog", NamTog.Checked)
         GenRegistry.RegPutValue("TaltaZa", ObjKey, "CrdTog", CrdTog.Checked)

@@ -37,4 +37,15 @@ Public Class ImageReportTests
         Assert.Equal(RepTxt, File.ReadAllText(XlsFil))
     End Sub
 
+    <Fact>
+    Public Sub LinkedPreviewKeptForNextSession()
+        Using ImgBmp As New Bitmap(40, 30) : ImgBmp.Save(Path.Combine(Path.GetTempPath, "sym_40.png")) : End Using
+        For Each RegNam As String In {"PrvTog", "PrvBas"} : DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "ImgSymRep", RegNam, True) : Next
+        DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "ImgSymRep", "PrvLnk", False)
+        SpineRun.OpenRun("BLOCK name=CAM" & vbLf & "INSERT handle=2A block=CAM position=100,200 hyperlink=sym_40.png||",
+                         "ImgSymRep" & vbLf & "@PrvLnk=1" & vbLf & "ImgSymRep")
+        ' * The next session opens with Linked checked: its preview links the image file
+        Assert.Contains("longdesc=", File.ReadAllText(Path.Combine(Path.GetTempPath, "spine_test.htm")))
+    End Sub
+
 End Class
