@@ -234,6 +234,7 @@ Public Class ImgSymReport
                         Dim ImgHgt As Integer = ((ImgPrv * BmpPic.Height) / BmpPic.Width)
                         Dim BmpPrv As Bitmap = BmpPic.GetThumbnailImage(ImgPrv, ImgHgt, Nothing, IntPtr.Zero)
                         CurSym.PrvStr = "data:image/png;base64," & GenImage.ToBase64(BmpPrv, "BMP")
+                        BmpPrv.Dispose()
                     End If
                     '------------------------------------------------------------------
                     CurSym.FilRel = HypDat.Name
@@ -289,6 +290,7 @@ Public Class ImgSymReport
                         ' Any pixel format without a listed bpp value is shown as "?bit".
                         CurSym.BitDep += "?bit"
                     End If
+                    BmpPic.Dispose()
                     CurSym.DesStr = HypDat.Description
                     ' Cannot collide, because NamDic keys are unique.
                     ImgDic.Add(SymPar.Key, CurSym)
