@@ -146,8 +146,7 @@ Partial Public Class MapPublish
                     sCom = "<a target=""blank"" href=""http://www.vendor.example/taltaza.htm""></a>"
                     strBld.AppendLine(Strings.StrDup(2, vbTab) & "<script src='http://cdn.leafletjs.com/leaflet-0.7.3/leaflet.js'></script>")
                     strBld.AppendLine(Strings.StrDup(2, vbTab) & "<script>")
-                    ' Leaflet takes latitude first, so Y is written before X. The KML coordinates
-                    ' below use XY because KML takes longitude first.
+                    ' Leaflet takes latitude first, so Y is written before X.
                     strBld.AppendLine(Strings.StrDup(3, vbTab) & "var map = L.map('map').setView([" & SupExtPoint3d.ToStringYX(RefPnt) & "], " & ZomIni.Text & ");")
                     strBld.AppendLine(Strings.StrDup(3, vbTab) & "map.attributionControl.addAttribution('" & sCom & "');")
                     'Add Base Layer
@@ -195,8 +194,8 @@ Partial Public Class MapPublish
                                             Dim sImgFil As String = KmlGrd.Item("ImgFil", iRow).Value
                                             Dim sImgScl As Single = KmlGrd.Item("ImgScl", iRow).Value
                                             Dim bColRef As Boolean = CBool(KmlGrd.Item("ImgCol", iRow).Value)
-                                            strBld.AppendLine(Strings.StrDup(3, vbTab) & "<Placemark>")
-                                            strBld.AppendLine(Strings.StrDup(4, vbTab) & "<name></name>")
+                                            strBld.AppendLine(Strings.StrDup(3, vbTab) & "markers.push(L.marker([" & SupExtPoint3d.ToStringYX(wCoo) & "], {")
+                                            strBld.AppendLine(Strings.StrDup(4, vbTab) & "title: ''})")
                                             ' XData entries are loaded first. A hyperlink is added
                                             ' only when its DisplayString is not already a key, so
                                             ' XData wins when the same key appears in both.
@@ -207,42 +206,35 @@ Partial Public Class MapPublish
                                                 End If
                                             Next
                                             If dbHlt.Count > 0 Then
-                                                ' The CDATA wrapper keeps the HTML table from being
-                                                ' read as XML. It is closed with
-                                                ' </table></description> after the loop.
-                                                strBld.Append(Strings.StrDup(4, vbTab) & "<description><![CDATA[<table>")   'close on </table></description>
+                                                ' The HTML table is the popup's one JavaScript string,
+                                                ' so backslashes are doubled. It is closed with
+                                                ' </table>') after the loop.
+                                                strBld.Append(Strings.StrDup(4, vbTab) & ".bindPopup('<table>")   'close on </table>')
                                                 For Each kvpHlt As KeyValuePair(Of String, String) In dbHlt
                                                     Dim sTagAtt As String = ""
                                                     Dim link As String = kvpHlt.Key
                                                     Dim name As String = kvpHlt.Value
-                                                    strBld.Append("<tr><td " & sTagAtt & ">" & GenStrings.MarkupScan(link) & ":</td><td><b>" & GenStrings.MarkupScan(name) & "</b></td></tr>")
+                                                    strBld.Append("<tr><td " & sTagAtt & ">" & GenStrings.MarkupScan(link).Replace("\", "\\") & ":</td><td><b>" & GenStrings.MarkupScan(name).Replace("\", "\\") & "</b></td></tr>")
                                                 Next
-                                                strBld.Append("</table>]]></description>" & vbNewLine)
+                                                strBld.Append("</table>')" & vbNewLine)
                                             End If
 
-                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "<Style>")
-                                            strBld.AppendLine(Strings.StrDup(6, vbTab) & "<IconStyle>")
+                                            ' L.icon neither tints nor turns its image, so the
+                                            ' colour and the heading are only kept in its options.
+                                            strBld.AppendLine(Strings.StrDup(4, vbTab) & ".setIcon(L.icon({")
                                             If bColRef Then
-                                                strBld.AppendLine(Strings.StrDup(6, vbTab) & "<color>" & GenColor.ToEarthABGR(GenColor.Adjust(SupExtEntity.TrueColor(enuEnt), ColAdj.Value)) & "</color>")
-                                                strBld.AppendLine(Strings.StrDup(6, vbTab) & "<colorMode>normal</colorMode>")
+                                                strBld.AppendLine(Strings.StrDup(5, vbTab) & "color: '" & GenColor.ToJavaRGB(GenColor.Adjust(SupExtEntity.TrueColor(enuEnt), ColAdj.Value)) & "',")
                                             End If
                                             ' CAD rotation runs counter-clockwise while heading
                                             ' runs clockwise. For example, a rotation of π/2 (90°)
                                             ' gives a heading of 270.
                                             Dim dRotDeg As Double = 360 - GenMath.Rad2Deg(BlkRef.Rotation)
-                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<scale>" & sImgScl.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</scale>")
-                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<heading>" & dRotDeg.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</heading>")
-                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "<Icon>")
-                                            strBld.AppendLine(Strings.StrDup(8, vbTab) & "<href>" & sImgFil & "</href>")
-                                            strBld.AppendLine(Strings.StrDup(7, vbTab) & "</Icon>")
-                                            strBld.AppendLine(Strings.StrDup(6, vbTab) & "</IconStyle>")
-                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "</Style>")
-                                            strBld.AppendLine(Strings.StrDup(4, vbTab) & "<Point>")
-                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "<coordinates>")
-                                            strBld.AppendLine(Strings.StrDup(6, vbTab) & SupExtPoint3d.ToStringXY(wCoo, ""))
-                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "</coordinates>")
-                                            strBld.AppendLine(Strings.StrDup(4, vbTab) & "</Point>")
-                                            strBld.AppendLine(Strings.StrDup(3, vbTab) & "</Placemark>")
+                                            ' Scale 1 is taken as an icon 32 pixels square.
+                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "iconSize: [32 * " & sImgScl.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", 32 * " & sImgScl.ToString(System.Globalization.CultureInfo.InvariantCulture) & "],")
+                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "heading: " & dRotDeg.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",")
+                                            strBld.AppendLine(Strings.StrDup(5, vbTab) & "iconUrl: """ & Strings.Replace(sImgFil, "\", "\\") & """")
+                                            strBld.AppendLine(Strings.StrDup(4, vbTab) & "}))")
+                                            strBld.AppendLine(Strings.StrDup(3, vbTab) & ".addTo(map));")
                                             bKmlFnd = True
                                             ' Only the first grid row that matches the block name
                                             ' is used.

@@ -277,15 +277,21 @@ Public Class ProjectionTests
                                    "@KmlAsc=1" & vbLf & "@PrgFor" & vbLf & "@FilNam=" & SelFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
         Assert.True(File.Exists(SelFil), SelOut)
         Assert.Contains("<name>ROADS</name>", File.ReadAllText(SelFil))
-        ' * Leaflet: a page with the map set on the drawing and the road drawn on it
+        ' * Leaflet: a page with the map set on the drawing and the road drawn on it, the sign block (all layers) as its image
         Dim HtmFil As String = Path.Combine(PubFol, "road.htm")
-        Dim HtmOut As String = Run("MapFilPub" & vbLf & "@OutLea=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@PrgFor" & vbLf &
+        File.WriteAllText(Path.Combine(PubFol, "signs.mks"), "MapPublish KML Settings 1.0" & vbLf & "1" & vbLf & "SIGN¦sign.png¦1.5¦True" & vbLf)
+        DotNetSupp.GenRegistry.RegPutValue("TaltaZa", "MapFilPub", "LstSet", Path.Combine(PubFol, "signs.mks"))
+        Dim HtmOut As String = Run("MapFilPub" & vbLf & "@OutLea=1" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@LayAll" & vbLf & "@PrgFor" & vbLf &
                                    "@LeaBak=<None>" & vbLf & "@PrgFor" & vbLf & "@ZomIni=15" & vbLf & "@PrgFor" & vbLf &
                                    "@FilNam=" & HtmFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
         Assert.True(File.Exists(HtmFil), HtmOut)
         Dim HtmTxt As String = File.ReadAllText(HtmFil)
         Assert.Contains("L.map('map').setView([30.2", HtmTxt)
         Assert.Contains("], 15);", HtmTxt)
+        Dim ScrTxt As String = HtmTxt.Substring(HtmTxt.IndexOf("<script>"))
+        Assert.DoesNotContain("<Placemark>", ScrTxt)
+        Assert.Contains("markers.push(L.marker([30.2", ScrTxt)
+        Assert.Contains("iconUrl: ""sign.png""", ScrTxt)
     End Sub
 
 End Class
