@@ -121,8 +121,8 @@ Partial Public Class MapPublish
                                                 Dim ImgFil As String = KmlGrd("ImgFil", NdxPnt).Value
                                                 Dim Factor As Single = KmlGrd("ImgScl", NdxPnt).Value
                                                 Dim Coloring As Boolean = KmlGrd("ImgCol", NdxPnt).Value
-                                                HtmCod.AppendLine(StrDup(3, vbTab) + "<Placemark>")
-                                                HtmCod.AppendLine(StrDup(4, vbTab) + "<name></name>")
+                                                HtmCod.AppendLine(StrDup(4, vbTab) + "var MrkObj = new google.maps.Marker({")
+                                                HtmCod.AppendLine(StrDup(5, vbTab) + "position: new google.maps.LatLng(" + SupExtPoint3d.ToStringYX(LatLon) + "), map: map, title: ''});")
 
                                                 ' Xdata entries go in first, and a hyperlink is
                                                 ' added only when its display string is not already
@@ -135,45 +135,35 @@ Partial Public Class MapPublish
                                                     End If
                                                 Next
                                                 If XdtDic.Count > 0 Then
-                                                    HtmCod.Append(StrDup(4, vbTab) + "<description><![CDATA[<table>")
+                                                    ' The HTML table is the info window's one JavaScript
+                                                    ' string, so backslashes are doubled. The handler's
+                                                    ' this is the marker clicked.
+                                                    HtmCod.Append(StrDup(4, vbTab) + "google.maps.event.addListener(MrkObj, 'click', function() {new google.maps.InfoWindow({content: '<table>")
                                                     For Each Kvp As KeyValuePair(Of String, String) In XdtDic
                                                         Dim StyPnt As String = ""
                                                         Dim StrKey As String = Kvp.Key
                                                         Dim StrVal As String = Kvp.Value
-                                                        HtmCod.Append("<tr><td " + StyPnt + ">" + MarkupScan(StrKey) + ":</td><td><b>" + MarkupScan(StrVal) + "</b></td></tr>")
+                                                        HtmCod.Append("<tr><td " + StyPnt + ">" + MarkupScan(StrKey).Replace("\", "\\") + ":</td><td><b>" + MarkupScan(StrVal).Replace("\", "\\") + "</b></td></tr>")
                                                     Next
-                                                    HtmCod.Append("</table>]]></description>" + vbNewLine)
+                                                    HtmCod.Append("</table>'}).open(map, this);});" + vbNewLine)
                                                 End If
-                                                HtmCod.AppendLine(StrDup(5, vbTab) + "<Style>")
-                                                HtmCod.AppendLine(StrDup(6, vbTab) + "<IconStyle>")
+                                                ' A marker icon neither tints nor turns its image, so the
+                                                ' colour and the heading are only kept in its options.
+                                                HtmCod.AppendLine(StrDup(4, vbTab) + "MrkObj.setIcon({")
                                                 If Coloring Then
-                                                    ' KML colours are written alpha, blue, green, red,
-                                                    ' which is why the ABGR conversion is used rather
-                                                    ' than the HTML one.
-                                                    HtmCod.AppendLine(StrDup(6, vbTab) + "<color>" + ToEarthABGR(Adjust(SupExtEntity.TrueColor(Ent), ColAdj.Value)) + "</color>")
-                                                    HtmCod.AppendLine(StrDup(6, vbTab) + "<colorMode>normal</colorMode>")
+                                                    HtmCod.AppendLine(StrDup(5, vbTab) + "color: '" + ToHtmlRGB(Adjust(SupExtEntity.TrueColor(Ent), ColAdj.Value)) + "',")
                                                 End If
                                                 ' AutoCAD rotation is counter-clockwise in radians,
-                                                ' while a KML heading is clockwise in degrees. A
+                                                ' while a heading is clockwise in degrees. A
                                                 ' rotation of pi/2 (90 degrees) becomes a heading of
                                                 ' 270, and a rotation of 0 gives 360, which points
                                                 ' the same way as 0.
                                                 Dim Angle As Double = 360 - Rad2Deg(Blk.Rotation)
-                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<scale>" + Factor.ToString(System.Globalization.CultureInfo.InvariantCulture) + "</scale>")
-                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<heading>" + Angle.ToString(System.Globalization.CultureInfo.InvariantCulture) + "</heading>")
-                                                HtmCod.AppendLine(StrDup(7, vbTab) + "<Icon>")
-                                                HtmCod.AppendLine(StrDup(8, vbTab) + "<href>" + ImgFil + "</href>")
-                                                HtmCod.AppendLine(StrDup(7, vbTab) + "</Icon>")
-                                                HtmCod.AppendLine(StrDup(6, vbTab) + "</IconStyle>")
-                                                HtmCod.AppendLine(StrDup(5, vbTab) + "</Style>")
-                                                HtmCod.AppendLine(StrDup(4, vbTab) + "<Point>")
-                                                HtmCod.AppendLine(StrDup(5, vbTab) + "<coordinates>")
-                                                ' KML coordinates put longitude before latitude, so
-                                                ' X comes first here, unlike in the script outputs.
-                                                HtmCod.AppendLine(StrDup(6, vbTab) + SupExtPoint3d.ToStringXY(LatLon, ""))
-                                                HtmCod.AppendLine(StrDup(5, vbTab) + "</coordinates>")
-                                                HtmCod.AppendLine(StrDup(4, vbTab) + "</Point>")
-                                                HtmCod.AppendLine(StrDup(3, vbTab) + "</Placemark>")
+                                                ' Scale 1 is taken as an icon 32 pixels square.
+                                                HtmCod.AppendLine(StrDup(5, vbTab) + "scaledSize: new google.maps.Size(32 * " + Factor.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", 32 * " + Factor.ToString(System.Globalization.CultureInfo.InvariantCulture) + "),")
+                                                HtmCod.AppendLine(StrDup(5, vbTab) + "heading: " + Angle.ToString(System.Globalization.CultureInfo.InvariantCulture) + ",")
+                                                HtmCod.AppendLine(StrDup(5, vbTab) + "url: """ + Replace(ImgFil, "\", "\\") + """")
+                                                HtmCod.AppendLine(StrDup(4, vbTab) + "});")
                                                 AnyImg = True : Exit For
                                             End If
                                         Next

@@ -292,6 +292,14 @@ Public Class ProjectionTests
         Assert.DoesNotContain("<Placemark>", ScrTxt)
         Assert.Contains("markers.push(L.marker([30.2", ScrTxt)
         Assert.Contains("iconUrl: ""sign.png""", ScrTxt)
+        ' * Google Maps: the sign block is a marker in the script too
+        Dim GmpFil As String = Path.Combine(PubFol, "road_gmp.htm")
+        Dim GmpOut As String = Run("MapFilPub" & vbLf & "@OutGmp=1" & vbLf & "@GmpKey=KEY" & vbLf & "@PrgFor" & vbLf & "@GeoUsl=1" & vbLf & "@LayAll" & vbLf & "@PrgFor" & vbLf &
+                                   "@PrgFor" & vbLf & "@FilNam=" & GmpFil & vbLf & "@ShoNow=0" & vbLf & "@PrgFor" & vbLf)
+        Assert.True(File.Exists(GmpFil), GmpOut)
+        Dim GmpScr As String = File.ReadAllText(GmpFil).Substring(File.ReadAllText(GmpFil).IndexOf("<script"))
+        Assert.DoesNotContain("<Placemark>", GmpScr)
+        Assert.Contains("new google.maps.Marker(", GmpScr)
     End Sub
 
 End Class
